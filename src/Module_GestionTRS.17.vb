@@ -1,0 +1,434 @@
+Imports System.IO
+Imports Microsoft.Win32
+
+Partial Module Module_GestionTRS
+
+    Private ObservateurFichierEchangeGPAO_ON As Boolean
+
+    Private Gestionnaire As Module_Commun.GestionTableAccess
+
+    ''' <summary>
+    ''' Scans the exchange folder once, reads each *.TXT as key=value lines and acts by the first
+    ''' six letters of its name. With ArchiveLesFichiersPresentON every file is archived unread,
+    ''' including empty or locked ones.
+    ''' </summary>
+    Public Sub TraiteFichierEchangeGPAOTRSEssai(Optional ByVal ArchiveLesFichiersPresentON As Boolean = False)
+
+        Dim CodeMachine As Short
+        Dim LaDateDebutTRS As DateTime
+        Dim LaDateFinTRS As DateTime
+
+        If PubComInterceptionErrON Then On Error GoTo GestionErr
+
+        Dim FichierArchivage As String
+        Dim NomFichier As String
+        Dim NomFichierABasculer As String
+        Dim LigneEnrgTxt As String
+        Dim NomFichierCourt As String
+
+        Dim NoRepereOFTxt As String = vbNullString
+        Dim NoRepereOPTxt As String = vbNullString
+        Dim CodeSousTraitTxt As Integer
+        Dim CodeArticleTxt As Integer = 0
+        Dim CodeTRSTxt As String = vbNullString
+        Dim CodeSousTraitREG As String = vbNullString
+
+        Dim VarSplit() As String
+
+        Dim NbMachineSurPosteTRS As Short
+        Dim NbSecArretTRS As Short = 0
+
+        Dim DeplaceFichierON As Boolean
+        Dim NoFichier As String
+        Dim NomFichierTablette As String
+
+        Dim StreamDeLect As StreamReader
+        Dim StreamDEcri As StreamWriter
+
+        Dim NbPceEnMemeTps As Short
+        Dim NePasPasserEnRegl As Boolean
+        Dim NbPieceEnMemeTemps As Integer
+
+        Dim NoFichEnrg As Long = 0
+
+        ' Static values survive between calls. After the first call the maximum is never 0, so
+        ' registry changes are only picked up on restart, and PassageAutoEnReglON never goes back
+        ' to False.
+        Static NbMaxiPceEnMemeTpsON As Short
+        Static PassageAutoEnReglON As Boolean = False
+
+        Dim PblParamNbPceEnMemeTpsON As Boolean
+
+        ' The maximum must be 1 to 250; a missing, zero, negative or larger value falls back to
+        ' 100.
+        If NbMaxiPceEnMemeTpsON = 0 Then
+            LigneEnrgTxt = TestVide2(Registry.GetValue(PubNomClefParamTRS, "NbPceEnMemTpsMax", ""))
+            If LigneEnrgTxt = "" Then
+                NbMaxiPceEnMemeTpsON = 100
+            ElseIf Val(LigneEnrgTxt) = 0 Then
+                NbMaxiPceEnMemeTpsON = 100
+            ElseIf Val(LigneEnrgTxt) < 0 Then
+                NbMaxiPceEnMemeTpsON = 100
+            ElseIf Val(LigneEnrgTxt) > 250 Then
+                NbMaxiPceEnMemeTpsON = 100
+            Else
+                NbMaxiPceEnMemeTpsON = Val(LigneEnrgTxt)
+            End If
+
+            LigneEnrgTxt = TestVide2(Registry.GetValue(PubNomClefParamTRS, "PassageAutoEnRegl", ""))
+            If LigneEnrgTxt = "1" Then
+                PassageAutoEnReglON = True
+            End If
+        End If
+
+        CodeSousTraitREG = ""
+        NomFichierTablette = ""
+
+        If Len(DossierEchangeInfoGPAFC) <= 20 Then Exit Sub
+        If My.Computer.FileSystem.DirectoryExists(DossierEchangeInfoGPAFC) = False Then Exit Sub
+
+        NbMachineSurPosteTRS = NbMachine
+
+        PauseEnSeconde(CDec(0.128))
+
+        ' Timer and watcher are paused so the renames and moves below do not start a second pass
+        ' while this one runs.
+        Formulaire_SuiviTRS.Minuterie.Enabled = False
+        ObservateurFichierEchangeGPAO.EnableRaisingEvents = False
+
+        ' This updates the shared folder variable itself, so every later path built from it
+        ' already ends with "\".
+        If Right(DossierEchangeInfoGPAFC, 1) <> "\" Then DossierEchangeInfoGPAFC = DossierEchangeInfoGPAFC & "\"
+
+        For Each foundFile As String In My.Computer.FileSystem.GetFiles(DossierEchangeInfoGPAFC, FileIO.SearchOption.SearchTopLevelOnly, "*.TXT")
+
+            ' Every parsed value is reset per file, so a key missing from one file cannot inherit
+            ' the previous file's value.
+            NoRepereOFTxt = "" : CodeTRSTxt = "" : NoRepereOPTxt = "" : CodeSousTraitTxt = 0
+            NomFichier = foundFile
+
+            NomFichierCourt = "" : NoFichier = ""
+            PblParamNbPceEnMemeTpsON = False
+            NbPieceEnMemeTemps = 0
+
+            CodeSousTraitREG = ""
+            NomFichierTablette = ""
+            NbPceEnMemeTps = 0
+            NePasPasserEnRegl = False
+            NbPieceEnMemeTemps = 0
+
+            NbSecArretTRS = 0
+            CodeArticleTxt = 0
+
+            If ArchiveLesFichiersPresentON = True Then
+                RenvoiDossierPourUnCheminFichierComplet(NomFichier, NomFichierCourt, NoFichier)
+                DeplaceFichierON = True
+                GoTo InsertionSuivante
+            Else
+                ' Empty and in-use files stay where they are and are retried on a later pass.
+                If My.Computer.FileSystem.GetFileInfo(foundFile).Length <= 0 Then GoTo InsertionSuivante
+                If VerifieSiFichierEnCourUtil(foundFile) = True Then
+                    EnregistreLesLogPrg("PROBLEME", "Module_GestionTRS.TraiteFichierEchangeGPAOTRS - Fichier suivant en cours d'utilisation : " & NomFichier)
+                    GoTo InsertionSuivante
+                End If
+                RenvoiDossierPourUnCheminFichierComplet(NomFichier, NomFichierCourt, NoFichier)
+                DeplaceFichierON = False
+            End If
+
+            StreamDeLect = New StreamReader(foundFile)
+
+            ' At end of stream ReadLine gives Nothing, which Split turns into one empty element,
+            ' so that last round is skipped before the loop test ends it.
+            Do
+                LigneEnrgTxt = StreamDeLect.ReadLine
+
+                ' Only the text between the first and second "=" is kept, e.g. "NOMFICASUP=a=b"
+                ' yields "a".
+                VarSplit = Split(LigneEnrgTxt, "=")
+
+                If UBound(VarSplit) < 1 Then GoTo ProchainLigne
+
+                ' Keys are case-insensitive; if a key repeats, the last occurrence wins.
+                Select Case UCase(VarSplit(0))
+
+                    ' The machine code is held in NoRepereOFTxt and later picks the machine and
+                    ' the archive subfolder.
+                    Case "CODEMACHINE"
+                        NoRepereOFTxt = VarSplit(1)
+
+                    Case "CODETYPEOF"
+                        NoRepereOPTxt = VarSplit(1)
+
+                    Case "NOOF"
+                        ' Val gives 0 for non-numeric text.
+                        CodeSousTraitTxt = Val(VarSplit(1))
+
+                    Case "NOOP"
+                        CodeArticleTxt = Val(VarSplit(1))
+
+                    Case "CODETRS"
+                        CodeTRSTxt = VarSplit(1)
+
+                    Case "CODETRSREGLAGE"
+                        CodeSousTraitREG = VarSplit(1)
+
+                    Case "NBSECARRETTRS"
+                        NbSecArretTRS = Val(VarSplit(1))
+
+                    Case "DATEDEB"
+                        ' The text is converted with the current culture; an unreadable date
+                        ' raises a conversion error.
+                        LaDateDebutTRS = VarSplit(1)
+
+                    Case "DATEFIN"
+                        LaDateFinTRS = VarSplit(1)
+
+                    Case "NOMFICASUP"
+                        NomFichierTablette = VarSplit(1)
+
+                    Case "NBPIECEDEMARRAGE"
+                        NbPceEnMemeTps = Val(VarSplit(1))
+
+                    Case "NEPASPASSERENREGL"
+                        If VarSplit(1) = "1" Then
+                            NePasPasserEnRegl = True
+                        End If
+
+                    Case "NBPIECEENMEMETEMPS"
+                        NbPieceEnMemeTemps = Val(VarSplit(1))
+
+                End Select
+
+ProchainLigne:
+
+            Loop While LigneEnrgTxt IsNot Nothing
+
+            StreamDeLect.Close()
+
+            EnregistreLesLogSuiviJour(NoRepereOFTxt, "FicEch", "Traitement fichier " & foundFile)
+
+            ' With a maximum of 100, a file asking for 120 pieces at once is logged and archived
+            ' without being acted on.
+            If NbPieceEnMemeTemps > NbMaxiPceEnMemeTpsON Then
+                PblParamNbPceEnMemeTpsON = True
+            End If
+
+            If PblParamNbPceEnMemeTpsON = True Then
+                EnregistreLesLogSuiviJour(NoRepereOFTxt, "ERREUR", "Fichier " & foundFile & " impossible à traiter - Nb de pièces en même temps supérieur au maxi (" & Format(NbMaxiPceEnMemeTpsON, "0") & ")")
+                DeplaceFichierON = True
+                GoTo RenommerFichier
+            End If
+
+            Select Case UCase(Left(NomFichierCourt, 6))
+
+                Case "CHGTOF"
+
+                    Call TraiteFichierEchangeGPAOTRSRoutineMarchePas("CHGTOF", NoRepereOFTxt, CodeTRSTxt, NoRepereOPTxt,
+                                                        CodeSousTraitTxt, CodeArticleTxt, "Fichier " & foundFile, DeplaceFichierON,
+                                                        NbPieceEnMemeTemps, NbSecArretTRS, NomFichierTablette, CodeMachine, NbMachineSurPosteTRS,
+                                                        NbPceEnMemeTps, NePasPasserEnRegl, PassageAutoEnReglON, CodeSousTraitREG)
+
+                    ' CHGTOF is always archived, whatever the routine left in DeplaceFichierON.
+                    DeplaceFichierON = True
+
+                Case "CHCTRS"
+                    ' An empty CODETYPEOF is treated as "REEL".
+                    If String.IsNullOrEmpty(NoRepereOPTxt) Then NoRepereOPTxt = "REEL"
+
+                    Call TraiteFichierEchangeGPAOTRSRoutineMarchePas("CHCTRS", NoRepereOFTxt, CodeTRSTxt, NoRepereOPTxt,
+                                                        CodeSousTraitTxt, CodeArticleTxt, "Fichier " & foundFile, DeplaceFichierON,
+                                                        NbPieceEnMemeTemps, NbSecArretTRS, NomFichierTablette, CodeMachine, NbMachineSurPosteTRS,
+                                                        NbPceEnMemeTps, NePasPasserEnRegl, PassageAutoEnReglON, CodeSousTraitREG)
+
+                    ' Not forced here: the file is archived only if DeplaceFichierON is True after
+                    ' the call, since ProchainFichier falls straight into RenommerFichier.
+                    GoTo ProchainFichier
+
+                Case "ANCTRS"
+
+                    ' With no machine code or an unknown machine, DeplaceFichierON is still False,
+                    ' so the file stays and is retried.
+                    If String.IsNullOrEmpty(NoRepereOFTxt) = True Then GoTo ProchainFichier
+
+                    CodeMachine = VerifieLsMachine(NoRepereOFTxt, 3, 0, "", 0, 0, 0, 0)
+
+                    If CodeMachine <= 0 Then GoTo ProchainFichier
+
+                    EnregistreMessageUDPDansBDD(CodeMachine, "TravailNRPrisEnCompte", False, 0, DateTime.MinValue, DateTime.MinValue)
+
+                    ' Set before the tablet-file steps so the file is archived even when those
+                    ' steps are skipped.
+                    DeplaceFichierON = True
+
+                    If String.IsNullOrEmpty(NomFichierTablette) = True Then GoTo ProchainFichier
+                    If String.IsNullOrEmpty(DossierEchangeTabletteTRS) = True Then GoTo ProchainFichier
+
+                    If Right(DossierEchangeTabletteTRS, 1) = "\" Then
+                        NomFichierTablette = DossierEchangeTabletteTRS & NomFichierTablette
+                    Else
+                        NomFichierTablette = DossierEchangeTabletteTRS & "\" & NomFichierTablette
+                    End If
+
+                    ' A name that resolves outside the tablet folder, e.g. one containing "..\",
+                    ' is not deleted.
+                    If CheminDansDossier(DossierEchangeTabletteTRS, NomFichierTablette) = False Then GoTo ProchainFichier
+
+                    If My.Computer.FileSystem.FileExists(NomFichierTablette) = False Then GoTo ProchainFichier
+
+                    My.Computer.FileSystem.DeleteFile(NomFichierTablette, FileIO.UIOption.OnlyErrorDialogs,
+                                                        FileIO.RecycleOption.DeletePermanently)
+
+                Case "MAJBDD"
+
+                    EnregistreMessageUDPDansBDD(0, "MiseAjourDonneeMacEtPlanMAJ", False, 0, DateTime.MinValue, DateTime.MinValue)
+                    DeplaceFichierON = True
+
+                Case "DDRECJ"
+                    EnregistreMessageUDPDansBDD(0, "MiseAjourPointageTRSRecap", False, 0, LaDateDebutTRS, LaDateFinTRS)
+                    DeplaceFichierON = True
+
+                Case "INDOOF"
+
+                    ' An unknown machine writes no answer file but still archives the request.
+                    CodeMachine = VerifieLsMachine(NoRepereOFTxt, 3, 0, "", 0, 0, 0, 0)
+
+                    If CodeMachine > 0 Then
+                        Dim MonResultat As TypeDonneeGPouERP
+                        Dim NomFichierRedressement As String
+                        Dim LigneFichTxt2 As String
+
+                        MonResultat = ConnexionGPouERPInterroge(NoRepereOPTxt, CodeSousTraitTxt, LsMachine(CodeMachine).CodeMachine, CodeArticleTxt)
+
+                        If Right(DossierEchangeTabletteTRS, 1) = "\" Then
+                            NomFichierRedressement = DossierEchangeTabletteTRS & "Machines\" & LsMachine(CodeMachine).CodeMachine & "\REDOOF.Txt"
+                        Else
+                            NomFichierRedressement = DossierEchangeTabletteTRS & "\Machines\" & LsMachine(CodeMachine).CodeMachine & "\REDOOF.Txt"
+                        End If
+
+
+                        LigneFichTxt2 = "CodeTypeOF|" & MonResultat.CodeTypeOF & vbCrLf
+                        LigneFichTxt2 = LigneFichTxt2 & "NoOF|" & Format(MonResultat.NoOF, "0") & vbCrLf
+                        LigneFichTxt2 = LigneFichTxt2 & "NoOP|" & Format(MonResultat.NoOP, "0") & vbCrLf
+                        LigneFichTxt2 = LigneFichTxt2 & "CodeArticle|" & MonResultat.CodeArticle & vbCrLf
+                        LigneFichTxt2 = LigneFichTxt2 & "Designation|" & MonResultat.Designation & vbCrLf
+                        ' Without a GP/ERP connection string, the machine code from the request is
+                        ' echoed back.
+                        If String.IsNullOrEmpty(ParLiaisonGPERP.ChaineConnexion) = True Then
+                            LigneFichTxt2 = LigneFichTxt2 & "CodeMachineGamme|" & NoRepereOFTxt & vbCrLf
+                        Else
+                            LigneFichTxt2 = LigneFichTxt2 & "CodeMachineGamme|" & MonResultat.CodeMachineGamme & vbCrLf
+                        End If
+
+                        LigneFichTxt2 = LigneFichTxt2 & "NbPceEnMemeTps|" & Format(MonResultat.NbPceEnMemeTps, "0") & vbCrLf
+                        LigneFichTxt2 = LigneFichTxt2 & "NbSecArretTRS|" & Format(MonResultat.NbSecArretTRS, "0") & vbCrLf
+
+                        ' REDOOF.Txt is overwritten each time; the Machines\<code> folder must
+                        ' already exist.
+                        StreamDEcri = New StreamWriter(NomFichierRedressement, False)
+                        StreamDEcri.WriteLine(LigneFichTxt2)
+                        StreamDEcri.Close()
+                    End If
+
+                    DeplaceFichierON = True
+
+                Case "MPARGP"
+                    ParLiaisonGPERP.TParLiaisonOKON = False
+                    DeplaceFichierON = True
+                Case "DBLMAC"
+
+                    CodeMachine = VerifieLsMachine(NoRepereOFTxt, 3, NoFichEnrg, "", 0, 0, 0, 0)
+
+                    If CodeMachine <> 0 Then
+                        If String.IsNullOrEmpty(LsMachine(CodeMachine).AdresseIP) = False Then
+
+                            ' Only machines with an IP address and a blocking relay get the
+                            ' unblock message and have their block state cleared.
+                            If LsMachine(CodeMachine).NoRelaisBlocage > 0 Then
+
+
+                                AjouteMessageUDPEnvoi(CodeMachine, "DEBLOCAGE")
+
+                                LsMachine(CodeMachine).BloqEnCourON = False
+                                LsMachine(CodeMachine).NbCycleSurBloq = 0
+
+                            End If
+                        End If
+                    End If
+
+                    DeplaceFichierON = True
+
+                Case Else
+
+                    EnregistreLesLogPrg("PROBLEME", "La gestion de ce type de fichier n'est pas prévu : " & NomFichierCourt)
+
+                    ' The short name loses the trailing NoFichier and the character before it and
+                    ' gets ".ERR", so the "*.TXT" scan no longer picks it up; it is not archived.
+                    NomFichierABasculer = Left(NomFichierCourt, Len(NomFichierCourt) - (Len(NoFichier) + 1)) & ".ERR"
+
+                    My.Computer.FileSystem.RenameFile(foundFile, NomFichierABasculer)
+
+            End Select
+
+ProchainFichier:
+
+RenommerFichier:
+
+            If DeplaceFichierON = True Then
+
+                ' Because of the earlier trailing-"\" step, this first branch is the one taken.
+                If Right(DossierEchangeInfoGPAFC, 1) = "\" Then
+                    FichierArchivage = DossierEchangeInfoGPAFC & "Archives\" & Format(Now, "yy") & "\" & Format(Now, "MM") & "\"
+                Else
+                    FichierArchivage = DossierEchangeInfoGPAFC & "\Archives\" & Format(Now, "yy") & "\" & Format(Now, "MM") & "\"
+                End If
+
+                If String.IsNullOrEmpty(NoRepereOFTxt) = False Then
+                    ' The machine subfolder is used only if it stays inside the month folder;
+                    ' otherwise the file goes straight into Archives\yy\MM\.
+                    If CheminDansDossier(FichierArchivage, FichierArchivage & NoRepereOFTxt & "\") = True Then
+                        FichierArchivage = FichierArchivage & NoRepereOFTxt & "\"
+                    End If
+                End If
+
+                NomFichierABasculer = FichierArchivage & NomFichierCourt
+
+                ' An archived file of the same name is replaced.
+                My.Computer.FileSystem.MoveFile(NomFichier, NomFichierABasculer, True)
+
+                DeplaceFichierON = False
+
+            End If
+
+InsertionSuivante:
+
+        Next
+
+        Formulaire_SuiviTRS.Minuterie.Enabled = True
+        ObservateurFichierEchangeGPAO.EnableRaisingEvents = True
+
+        Exit Sub
+
+GestionErr:
+
+        EnregistreLesLogPrg("ERREUR", "Module_GestionTRS.TraiteFichierEchangeGPAOTRS - Erreur suivante : " &
+                            Err.Description)
+
+    End Sub
+
+    ''' <summary>
+    ''' True only when Chemin resolves inside Dossier. Any path error gives False.
+    ''' </summary>
+    Private Function CheminDansDossier(ByVal Dossier As String, ByVal Chemin As String) As Boolean
+        Try
+            Dim DossierComplet As String = Path.GetFullPath(Dossier)
+            ' The trailing separator stops "C:\A" from matching "C:\AB\x".
+            If Not DossierComplet.EndsWith(Path.DirectorySeparatorChar.ToString()) Then
+                DossierComplet = DossierComplet & Path.DirectorySeparatorChar
+            End If
+            Return Path.GetFullPath(Chemin).StartsWith(DossierComplet, StringComparison.OrdinalIgnoreCase)
+        Catch
+            Return False
+        End Try
+    End Function
+
+End Module

@@ -1,0 +1,337 @@
+Imports System.Math
+Imports System.ComponentModel
+Imports System.IO
+Imports System.Net.Mail
+Imports MailKit
+Imports MailKit.Net.Imap
+Imports MailKit.Net.Smtp
+Imports MimeKit
+Imports System.Drawing.Color
+Imports System.Reflection
+Imports System.Data.OleDb
+Imports System.Web.HttpUtility
+
+Imports System.Data.SqlClient
+
+Partial Module Module_GestionTRS
+
+	Private BvCreatDirMachinesOK As Boolean
+
+	''' <summary>
+	''' Builds the status files for one machine: one set per tablet display, with an HTML copy when
+	''' enabled. It also sends the display device a UDP update when its text has changed. Does
+	''' nothing when no exchange folder is set.
+	''' </summary>
+	Public Sub ConnexionGPOuERPCreatFicTexteSuivi(ByVal NoMachine As Integer, ByVal BvCycle30SON As Boolean, Optional ByVal BvParCFTS As PubStParCFTS = Nothing)
+		Dim BvExecCreatFicSuiviOK As Boolean
+		If PubComInterceptionErrON Then
+		    ' Errors are caught and logged only when interception is on. Otherwise they reach the
+		    ' caller.
+		    On Error GoTo ErrGest
+		End If
+		'-----------------------------------
+		Dim TxtOFOP As String
+		'-----------------------------------
+		Dim KTPLT As PubStParCreatLngTxtAff = Nothing
+		'-----------------------------------
+		Dim BvTraitFicTxtOK As Boolean
+		'-----------------------------------
+		Dim ChFicLngTxtAff As String
+		'-----------------------------------
+		Dim LsElementFicXml(100) As TypeElementXML
+		Dim NoElementFicXml As Integer
+		'-----------------------------------
+		Dim ChContenuFicXml As String
+		Dim ChFicEnID As String
+		Dim ChContenuFicHtml As String
+		'-----------------------------------
+		Dim Ki As Integer
+		Dim StChnu As String
+		'-----------------------------------
+		Dim StRndwrTxt As StreamWriter
+		Dim ContenuFicTexte As String
+		'-----------------------------------
+		Dim StRndwrHTML As StreamWriter
+		'-----------------------------------
+		Dim NoIp As Integer
+		'-----------------------------------
+		Dim KI2 As Byte
+		'-----------------------------------
+		Dim ChLigneTxtAff As String
+
+		If DossierEchangeTabletteTRS = "" Then
+			TxtOFOP = ""
+			Exit Sub
+		End If
+
+		'-----------------------------------
+		If ParLiaisonGPERP.TParLiaisonOKON = False Then
+			' Loads the link parameters on the first call, or after they were flagged as not
+			' loaded.
+			ConnexionGPouERPLitParam()
+		End If
+        '-----------------------------------
+
+		TxtOFOP = ""
+
+		' Cleared every call so conditions never see order data from a previous machine or call.
+		KTPLT.RecupDonneeOF = Nothing
+		KTPLT.RecupDonneeOF.DonneeOK = False
+		' The order is queried only when it has both a type code and a number above zero.
+		If TestVide2(LsMachine(NoMachine).OfOPActu.CodeTypeOF) <> "" AndAlso TestVideL(LsMachine(NoMachine).OfOPActu.NoOF) > 0 Then
+			BvExecCreatFicSuiviOK = True
+		End If
+        '-----------------------------------
+        If BvExecCreatFicSuiviOK Then
+			KTPLT.RecupDonneeOF = ConnexionGPouERPInterroge(LsMachine(NoMachine).OfOPActu.CodeTypeOF, LsMachine(NoMachine).OfOPActu.NoOF, LsMachine(NoMachine).CodeMachine, LsMachine(NoMachine).OfOPActu.NoOP)
+		Else
+			' Without a query, one piece at a time is assumed.
+			KTPLT.RecupDonneeOF.NbPceEnMemeTps = 1
+		End If
+
+		'-----------------------------------
+		KTPLT.NoIpCodeTRS = 0
+		' Index 0 means no status code matched. The mapped code takes precedence over the client
+		' code for the lookup.
+		If LsMachine(NoMachine).CodeTRSEnCour <> "" Then
+			For Ki = 1 To NbCodeTRS
+				If TestVide2(LsMachine(NoMachine).CodeTRSMAP) <> "" Then
+					'-----------------------------------
+					If LsMachine(NoMachine).CodeTRSMAP = LsCodeTRS(Ki).CodeTRS Then
+						KTPLT.NoIpCodeTRS = Ki
+						Exit For
+					End If
+					'-----------------------------------
+				Else
+					If LsMachine(NoMachine).CodeTRSClient = LsCodeTRS(Ki).CodeTRS Then
+						KTPLT.NoIpCodeTRS = Ki
+						Exit For
+					End If
+				End If
+			Next
+		End If
+		'-----------------------------------
+		NoElementFicXml = 0
+		NoElementFicXml += 1
+
+		' Element 1 is always Version and element 2 always CodeTRS. The display text elements
+		' follow.
+		LsElementFicXml(NoElementFicXml).NomElement = "Version"
+		LsElementFicXml(NoElementFicXml).Element = PubParamLicEtVersTRS.NoVersionFicEch
+
+		' CodeTRS field layout: code|colour|flag|A|R|G|B. An unmatched code gets the fixed
+		' fallback colour value.
+		If TestVide2(LsMachine(NoMachine).CodeTRSMAP) <> "" Then
+			TxtOFOP = LsMachine(NoMachine).CodeTRSMAP
+			If KTPLT.NoIpCodeTRS = 0 Then
+				TxtOFOP += "|16777215"
+			Else
+				TxtOFOP += "|" & Format(LsCodeTRS(KTPLT.NoIpCodeTRS).CouleurAssocie, "0")
+			End If
+
+			' The mapped code always sends flag 1. Otherwise the flag follows
+			' TravailNRPrisEnCompte.
+			TxtOFOP += "|1"
+			'-----------------------------------
+			NoIp = LsCodeTRS(KTPLT.NoIpCodeTRS).CouleurAssocie
+			' A colour of 0 leaves the four ARGB fields empty, so the field count stays at seven.
+			If NoIp = 0 Then
+				TxtOFOP += "||||"
+			Else
+				' The Win32 value is in BGR order. For example, 255 gives A 255, R 255, G 0, B 0,
+				' so the tail is "|255|255|0|0".
+				KTPLT.CouleurCodeTRS = FromArgb(CType(ColorTranslator.FromWin32(NoIp).A, Integer), CType(ColorTranslator.FromWin32(NoIp).R, Integer), CType(ColorTranslator.FromWin32(NoIp).G, Integer), CType(ColorTranslator.FromWin32(NoIp).B, Integer))
+				TxtOFOP += "|" & Format(KTPLT.CouleurCodeTRS.A, "0") & "|" & Format(KTPLT.CouleurCodeTRS.R, "0") & "|" & Format(KTPLT.CouleurCodeTRS.G, "0") & "|" & Format(KTPLT.CouleurCodeTRS.B, "0")
+			End If
+		Else
+			If LsMachine(NoMachine).CodeTRSClient = "" Then
+				TxtOFOP = LsMachine(NoMachine).CodeTRSEnCour
+			Else
+				TxtOFOP = LsMachine(NoMachine).CodeTRSClient
+			End If
+			If KTPLT.NoIpCodeTRS = 0 Then
+				'-----------------------------------
+				TxtOFOP += "|16777215"
+			Else
+				TxtOFOP += "|" & Format(LsCodeTRS(KTPLT.NoIpCodeTRS).CouleurAssocie, "0")
+			End If
+			'-----------------------------------------------
+			If LsMachine(NoMachine).TravailNRPrisEnCompte = False Then
+				TxtOFOP += "|0"
+			Else
+                TxtOFOP += "|1"
+            End If
+            '-----------------------------------------------
+
+            NoIp = LsCodeTRS(KTPLT.NoIpCodeTRS).CouleurAssocie
+			If NoIp = 0 Then
+				TxtOFOP += "||||"
+			Else
+				KTPLT.CouleurCodeTRS = FromArgb(CType(ColorTranslator.FromWin32(NoIp).A, Integer), CType(ColorTranslator.FromWin32(NoIp).R, Integer), CType(ColorTranslator.FromWin32(NoIp).G, Integer), CType(ColorTranslator.FromWin32(NoIp).B, Integer))
+				TxtOFOP += "|" & Format(KTPLT.CouleurCodeTRS.A, "0") & "|" & Format(KTPLT.CouleurCodeTRS.R, "0") & "|" & Format(KTPLT.CouleurCodeTRS.G, "0") & "|" & Format(KTPLT.CouleurCodeTRS.B, "0")
+			End If
+		End If
+
+
+		NoElementFicXml += 1
+		LsElementFicXml(NoElementFicXml).NomElement = "CodeTRS"
+		LsElementFicXml(NoElementFicXml).Element = TxtOFOP
+
+		'-----------------------------------------------
+        If LsMachine(NoMachine).NbPieceEnMemeTps = 0 Then
+			' Zero means one piece at a time.
+			KTPLT.NbPceEnMemTpsMac = 1
+		Else
+			KTPLT.NbPceEnMemTpsMac = LsMachine(NoMachine).NbPieceEnMemeTps
+		End If
+		' Elapsed time in hours. For example, 5400 s gives 1.5.
+		KTPLT.TempsEnCour = RenvoiNbSeconde(LsMachine(NoMachine).DateHeureDebut, Now) / 3600
+		'-----------------------------------
+		MAJTbOFRecapRoutine(NoMachine, "MajOF", False)
+
+		' Display 0 writes into Machines itself. Displays 1 and up write into the subfolders AT01,
+		' AT02 and so on.
+		For Ki2 = 0 To ParLiaisonGPERP.NbTxtAffTab 'Calcul des lignes de textes affichés et création du fichier .txt et .htm
+            '-----------------------------------
+            If LsMachine(NoMachine).TexteHTMLIni = False Then
+				' Sized once, to NbTxtAffTab + 1 entries (indexes 0 to NbTxtAffTab).
+				ReDim LsMachine(NoMachine).TexteHTML(ParLiaisonGPERP.NbTxtAffTab)
+				LsMachine(NoMachine).TexteHTMLIni = True
+			End If
+            '-----------------------------------
+            ChLigneTxtAff = ""
+			' Lines are 1-based. A conditional line is added only when its condition is true.
+			' Lines are joined with no separator.
+			For KI = 1 To ParLiaisonGPERP.TxtAffTab(Ki2).NbLinTxtAffTablette 'Calcul des lignes de textes affichés
+				'-----------------------------------
+				If ParLiaisonGPERP.TxtAffTab(Ki2).LinTxtAffTablette(KI).ConditionON = True Then
+                    '-----------------------------------
+                    BvTraitFicTxtOK = ConnexionGPOuERPTestCondition(ParLiaisonGPERP.TxtAffTab(Ki2).LinTxtAffTablette(KI).TexteCondition, NoMachine, KTPLT.RecupDonneeOF)
+				Else
+					BvTraitFicTxtOK = True
+                End If
+                '-----------------------------------
+                If BvTraitFicTxtOK = True Then 'OK, création de la ligne de texte affiché
+                    '-----------------------------------
+                    ChLigneTxtAff += ConnexionGPOuERPCreatFicTexteSuiviCreeUneLigne(NoMachine, ParLiaisonGPERP.TxtAffTab(Ki2).LinTxtAffTablette(KI).LigneTxt, KTPLT)
+				End If
+                '-----------------------------------
+            Next
+            '-----------------------------------
+            NoElementFicXml += 1
+			' The element count is not reset per display. Each file therefore also holds the
+			' TexteAff elements of the displays before it. Slots run to 100, and Version and
+			' CodeTRS take two of them.
+			LsElementFicXml(NoElementFicXml).NomElement = "TexteAff"
+			LsElementFicXml(NoElementFicXml).Element = ChLigneTxtAff
+            '-----------------------------------
+            ChContenuFicXml = ""
+			' The root tag is the machine code. Element values are written as they are.
+			ChContenuFicXml = "<" & LsMachine(NoMachine).CodeMachine & ">" & vbCrLf
+			For Ki = 1 To NoElementFicXml
+				ChContenuFicXml += "<" & LsElementFicXml(Ki).NomElement & ">" & vbCrLf
+				ChContenuFicXml += LsElementFicXml(Ki).Element & vbCrLf
+				ChContenuFicXml += "</" & LsElementFicXml(Ki).NomElement & ">" & vbCrLf
+			Next
+			ChContenuFicXml += "</" & LsMachine(NoMachine).CodeMachine & ">"
+            '-----------------------------------
+            If Right(DossierEchangeTabletteTRS, 1) = "\" Then
+				'-----------------------------------
+				If BvCreatDirMachinesOK = False Then '1ère passge on créer le dossier s'il n'exite pas
+					' Checked only once per run. If Machines is removed later, it is not created
+					' again. The AT folders are checked on every call.
+					If Directory.Exists(DossierEchangeTabletteTRS & "Machines") = False Then
+						Directory.CreateDirectory(DossierEchangeTabletteTRS & "Machines")
+					End If
+					BvCreatDirMachinesOK = True
+				End If
+                '-----------------------------------
+                If Ki2 = 0 Then
+					ChFicLngTxtAff = DossierEchangeTabletteTRS & "Machines\" & LsMachine(NoMachine).CodeMachine & ".Txt"
+					ChFicEnID = DossierEchangeTabletteTRS & "Machines\" & LsMachine(NoMachine).CodeMachine & ".Htm"
+				Else
+					' Format "00" pads the display number. For example, 3 gives AT03.
+					StChnu = DossierEchangeTabletteTRS & "Machines\AT" & Format(Ki2, "00")
+					If My.Computer.FileSystem.DirectoryExists(StChnu) = False Then
+						My.Computer.FileSystem.CreateDirectory(StChnu)
+					End If
+					ChFicLngTxtAff = DossierEchangeTabletteTRS & "Machines\AT" & Format(Ki2, "00") & "\" & LsMachine(NoMachine).CodeMachine & ".Txt"
+					ChFicEnID = DossierEchangeTabletteTRS & "Machines\AT" & Format(Ki2, "00") & "\" & LsMachine(NoMachine).CodeMachine & ".Htm"
+				End If
+			Else
+				'-----------------------------------
+				If BvCreatDirMachinesOK = False Then '1ère passge on créer le dossier s'il n'exite pas
+					If Directory.Exists(DossierEchangeTabletteTRS & "\Machines") = False Then
+						Directory.CreateDirectory(DossierEchangeTabletteTRS & "\Machines")
+					End If
+					BvCreatDirMachinesOK = True
+				End If
+                '-----------------------------------
+                If Ki2 = 0 Then
+					ChFicLngTxtAff = DossierEchangeTabletteTRS & "\Machines\" & LsMachine(NoMachine).CodeMachine & ".Txt"
+					ChFicEnID = DossierEchangeTabletteTRS & "\Machines\" & LsMachine(NoMachine).CodeMachine & ".Htm"
+				Else
+					StChnu = DossierEchangeTabletteTRS & "\Machines\AT" & Format(Ki2, "00")
+					If My.Computer.FileSystem.DirectoryExists(StChnu) = False Then
+						My.Computer.FileSystem.CreateDirectory(StChnu)
+					End If
+					ChFicLngTxtAff = DossierEchangeTabletteTRS & "\Machines\AT" & Format(Ki2, "00") & "\" & LsMachine(NoMachine).CodeMachine & ".Txt"
+					ChFicEnID = DossierEchangeTabletteTRS & "\Machines\AT" & Format(Ki2, "00") & "\" & LsMachine(NoMachine).CodeMachine & ".Htm"
+				End If
+			End If
+
+            '-----------------------------------
+            'Création du fichier texte
+            StRndwrTxt = New StreamWriter(ChFicLngTxtAff)
+			' A StreamWriter opened on a path overwrites the file, so each call replaces the whole
+			' content.
+			ContenuFicTexte = ChContenuFicXml
+			StRndwrTxt.Write(ContenuFicTexte)
+			StRndwrTxt.Close()
+            '-----------------------------------
+            If ParLiaisonGPERP.FicHTMOuiNon = True Then
+				' The HTML page is written only when enabled and a template is loaded. It holds
+				' header, display text, then footer.
+				If ModHTMLMac.ExisteOn = True Then
+                    StRndwrHTML = New StreamWriter(ChFicEnID)
+                    ChContenuFicHtml = ModHTMLMac.EnteteFic
+                    ChContenuFicHtml += ChLigneTxtAff & vbCrLf
+                    ChContenuFicHtml += ModHTMLMac.FinFic
+                    '-----------------------------------
+                    StRndwrHTML.Write(ChContenuFicHtml)
+                    '-----------------------------------
+                    StRndwrHTML.Close()
+                End If
+            End If
+
+            '-----------------------------------
+            LsMachine(NoMachine).TexteHTML(Ki2) = ChLigneTxtAff
+		Next
+        '-----------------------------------
+        If ParLiaisonGPERP.NbADP > 0 Then
+			' Only the device whose number equals NoADP is updated. A NoADP above NbADP matches
+			' none.
+			If LsMachine(NoMachine).NoADP > 0 Then
+				For Ki = 1 To ParLiaisonGPERP.NbADP
+					If Ki = LsMachine(NoMachine).NoADP Then
+						ChLigneTxtAff = ConnexionGPOuERPCreatFicTexteSuiviCreeUneLigne(NoMachine, ParLiaisonGPERP.LsADP(Ki).TxtOFOP, KTPLT)
+                        '-----------------------------------
+                        If LsMachine(NoMachine).TxtOFOPADP <> ChLigneTxtAff Then
+                            LsMachine(NoMachine).TxtOFOPADP = ChLigneTxtAff
+                            If String.IsNullOrEmpty(LsMachine(NoMachine).AdresseIP) = False Then
+                                ' The message is "A11@" followed by the display text.
+                                EnvoiMessageUDP(LsMachine(NoMachine).AdresseIP, LsMachine(NoMachine).NoPortUdp, "A11@" & ChLigneTxtAff)
+                            End If
+                        End If
+                    End If
+                Next
+			End If
+        End If
+        '-----------------------------------
+        Exit Sub
+ErrGest:
+		' Files already written for earlier displays in this call stay as they are.
+		EnregistreLesLogPrg("ERREUR", "Module_GestionTRS.ConnexionGPOuERPCreatTexteSuivi - Erreur suivante : " & Err.Description)
+	End Sub
+
+End Module
