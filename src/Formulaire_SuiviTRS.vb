@@ -457,16 +457,16 @@ GestionErreur:
                 CheminSysteme = ChoixBase & "EchTab\css\phone.css"
                 System.IO.File.WriteAllText(CheminSysteme, My.Resources.phone)
 
-                CheminSysteme = ChoixBase & "EchTab\HTMLAtVELDANIA.Txt"
+                CheminSysteme = ChoixBase & "EchTab\HTMLAtVELDANIA.txt"
                 System.IO.File.WriteAllText(CheminSysteme, My.Resources.HTMLAtVELDANIA)
 
-                CheminSysteme = ChoixBase & "EchTab\HTMLMAC.Txt"
+                CheminSysteme = ChoixBase & "EchTab\HTMLMAC.txt"
                 System.IO.File.WriteAllText(CheminSysteme, My.Resources.HTMLMAC)
 
-                CheminSysteme = ChoixBase & "EchTab\LsCodeMAC.Txt"
+                CheminSysteme = ChoixBase & "EchTab\lsCodeMac.Txt"
                 System.IO.File.WriteAllText(CheminSysteme, My.Resources.LsCodeMAC)
 
-                CheminSysteme = ChoixBase & "EchTab\LsCodeTRS.txt"
+                CheminSysteme = ChoixBase & "EchTab\lsCodeTRS.Txt"
                 ' Written in the system ANSI code page, unlike the other text files written here.
                 System.IO.File.WriteAllText(CheminSysteme, My.Resources.LsCodeTRS, System.Text.Encoding.Default)
 
@@ -479,7 +479,8 @@ GestionErreur:
                 End If
 
                 CheminSysteme = ChoixBase & "EchTab\Images\SAFC.png"
-                My.Resources.SAFC.Save(CheminSysteme)
+                ' Image.Save writes through GDI+, which does not take "\" as a separator off Windows.
+                My.Resources.SAFC.Save(CheminSysteme.Replace("\", IO.Path.DirectorySeparatorChar))
 
                 MessageBox.Show(Form.ActiveForm, "Merci de définir les horaires pas défaut" & vbCrLf & "Penser à les enregistrer avant de fermer la fenètre" & vbCrLf & "Vous pourrez les changer ensuite!", "OBLIGATOIRE", MessageBoxButtons.OK, MessageBoxIcon.Warning)
                 ' The default hours must be saved in this dialog; they are read back from the
@@ -492,6 +493,7 @@ GestionErreur:
                 Else
                     MessageBox.Show(Form.ActiveForm, "L'application doit maintenant redémarrer!", "POUR INFO", MessageBoxButtons.OK, MessageBoxIcon.Warning)
                     Application.Restart()
+                    Exit Sub
                 End If
             End If
 

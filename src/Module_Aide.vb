@@ -12,6 +12,16 @@ Module Module_Aide
     Public PileMessageUDPCpt As New Queue
 
     ''' <summary>
+    ''' A UDP message received from a box, with its arrival time and the sender's address.
+    ''' </summary>
+    Public Class MessageUDP
+        Public Message As String
+        Public DateHeureMessage As Date
+        Public AdresseIP As String
+        Public TraiteON As Boolean
+    End Class
+
+    ''' <summary>
     ''' An unset DateJour is 01/01/0001 00:00 and TravailON is False, because structures start
     ''' zeroed.
     ''' </summary>
@@ -129,6 +139,24 @@ Module Module_Aide
         Public TxtAffTab() As PubStTParLiaisonGPERPTxtTabAt
         Public NbADP As Integer
         Public LsADP() As PubStParADP
+    End Structure
+
+    ''' <summary>
+    ''' One ERP field described in ParamLiaisonGP.Xml (Existe, Type, NomChamp).
+    ''' </summary>
+    Public Structure TParLiaisonGPERPChamp
+        Public ChampExisteON As Boolean
+        Public TypeChamp As String
+        Public NomChamp As String
+    End Structure
+
+    ''' <summary>
+    ''' One tablet text line and the condition that shows it.
+    ''' </summary>
+    Public Structure TparLiaisonGPERPLnTxt
+        Public ConditionON As Boolean
+        Public TexteCondition As String
+        Public LigneTxt As String
     End Structure
 
     Public Structure PubStTParLiaisonGPERPTxtTabAt

@@ -304,13 +304,13 @@ PubErr:
         If NoVersionBddAccess < 1 Then
             ' The OleDb connection is closed just above, and each upgrade opens its own
             ' connections. One call applies every upgrade above the version passed, in ascending
-            ' order; for example, revision 27 runs upgrades 28 to 31.
+            ' order; for example, revision 27 runs upgrades 28 to 31. It then sets NoVersionBddAccess
+            ' to 31, so the blocks below are skipped.
             If VerificationStructureBaseDeDonneeTRSMAJ(NoVersionBddAccess, CheminEtNomBaseDeDonneeAccess, CheminEtNomBaseDeDonneeSystem) = False Then
                 Return False
             Else
-                ' The message shows the stored revision plus one: revision 0 displays "Version 01"
-                ' and revision 7 displays "Version 08".
-                MsgBox("Mise à jour application TRS terminée - Version " & Format(NoVersionBddAccess + 1, "00") & vbCrLf & "Merci de redémarrer l'application", MsgBoxStyle.Information, "POUR INFO")
+                ' The call leaves NoVersionBddAccess at the revision reached, which the message shows.
+                MsgBox("Mise à jour application TRS terminée - Version " & Format(NoVersionBddAccess, "00") & vbCrLf & "Merci de redémarrer l'application", MsgBoxStyle.Information, "POUR INFO")
             End If
         End If
 
@@ -319,7 +319,7 @@ PubErr:
             If VerificationStructureBaseDeDonneeTRSMAJ(NoVersionBddAccess, CheminEtNomBaseDeDonneeAccess, CheminEtNomBaseDeDonneeSystem) = False Then
                 Return False
             Else
-                MsgBox("Mise à jour application TRS terminée - Version " & Format(NoVersionBddAccess + 1, "00") & vbCrLf & "Merci de redémarrer l'application", MsgBoxStyle.Information, "POUR INFO")
+                MsgBox("Mise à jour application TRS terminée - Version " & Format(NoVersionBddAccess, "00") & vbCrLf & "Merci de redémarrer l'application", MsgBoxStyle.Information, "POUR INFO")
             End If
         End If
 
@@ -328,7 +328,7 @@ PubErr:
             If VerificationStructureBaseDeDonneeTRSMAJ(NoVersionBddAccess, CheminEtNomBaseDeDonneeAccess, CheminEtNomBaseDeDonneeSystem) = False Then
                 Return False
             Else
-                MsgBox("Mise à jour application TRS terminée - Version " & Format(NoVersionBddAccess + 1, "00") & vbCrLf & "Merci de redémarrer l'application", MsgBoxStyle.Information, "POUR INFO")
+                MsgBox("Mise à jour application TRS terminée - Version " & Format(NoVersionBddAccess, "00") & vbCrLf & "Merci de redémarrer l'application", MsgBoxStyle.Information, "POUR INFO")
             End If
         End If
 
@@ -337,7 +337,7 @@ PubErr:
             If VerificationStructureBaseDeDonneeTRSMAJ(NoVersionBddAccess, CheminEtNomBaseDeDonneeAccess, CheminEtNomBaseDeDonneeSystem) = False Then
                 Return False
             Else
-                MsgBox("Mise à jour application TRS terminée - Version " & Format(NoVersionBddAccess + 1, "00") & vbCrLf & "Merci de redémarrer l'application", MsgBoxStyle.Information, "POUR INFO")
+                MsgBox("Mise à jour application TRS terminée - Version " & Format(NoVersionBddAccess, "00") & vbCrLf & "Merci de redémarrer l'application", MsgBoxStyle.Information, "POUR INFO")
             End If
         End If
 
@@ -346,7 +346,7 @@ PubErr:
             If VerificationStructureBaseDeDonneeTRSMAJ(NoVersionBddAccess, CheminEtNomBaseDeDonneeAccess, CheminEtNomBaseDeDonneeSystem) = False Then
                 Return False
             Else
-                MsgBox("Mise à jour application TRS terminée - Version " & Format(NoVersionBddAccess + 1, "00") & vbCrLf & "Merci de redémarrer l'application", MsgBoxStyle.Information, "POUR INFO")
+                MsgBox("Mise à jour application TRS terminée - Version " & Format(NoVersionBddAccess, "00") & vbCrLf & "Merci de redémarrer l'application", MsgBoxStyle.Information, "POUR INFO")
             End If
         End If
 
@@ -355,7 +355,7 @@ PubErr:
             If VerificationStructureBaseDeDonneeTRSMAJ(NoVersionBddAccess, CheminEtNomBaseDeDonneeAccess, CheminEtNomBaseDeDonneeSystem) = False Then
                 Return False
             Else
-                MsgBox("Mise à jour application TRS terminée - Version " & Format(NoVersionBddAccess + 1, "00") & vbCrLf & "Merci de redémarrer l'application", MsgBoxStyle.Information, "POUR INFO")
+                MsgBox("Mise à jour application TRS terminée - Version " & Format(NoVersionBddAccess, "00") & vbCrLf & "Merci de redémarrer l'application", MsgBoxStyle.Information, "POUR INFO")
             End If
         End If
 
@@ -364,7 +364,7 @@ PubErr:
             If VerificationStructureBaseDeDonneeTRSMAJ(NoVersionBddAccess, CheminEtNomBaseDeDonneeAccess, CheminEtNomBaseDeDonneeSystem) = False Then
                 Return False
             Else
-                MsgBox("Mise à jour application TRS terminée - Version " & Format(NoVersionBddAccess + 1, "00") & vbCrLf & "Merci de redémarrer l'application", MsgBoxStyle.Information, "POUR INFO")
+                MsgBox("Mise à jour application TRS terminée - Version " & Format(NoVersionBddAccess, "00") & vbCrLf & "Merci de redémarrer l'application", MsgBoxStyle.Information, "POUR INFO")
             End If
         End If
 
@@ -373,7 +373,7 @@ PubErr:
             If VerificationStructureBaseDeDonneeTRSMAJ(NoVersionBddAccess, CheminEtNomBaseDeDonneeAccess, CheminEtNomBaseDeDonneeSystem) = False Then
                 Return False
             Else
-                MsgBox("Mise à jour application TRS terminée - Version " & Format(NoVersionBddAccess + 1, "00") & vbCrLf & "Merci de redémarrer l'application", MsgBoxStyle.Information, "POUR INFO")
+                MsgBox("Mise à jour application TRS terminée - Version " & Format(NoVersionBddAccess, "00") & vbCrLf & "Merci de redémarrer l'application", MsgBoxStyle.Information, "POUR INFO")
             End If
         End If
 
@@ -382,7 +382,7 @@ PubErr:
             If VerificationStructureBaseDeDonneeTRSMAJ(NoVersionBddAccess, CheminEtNomBaseDeDonneeAccess, CheminEtNomBaseDeDonneeSystem) = False Then
                 Return False
             Else
-                MsgBox("Mise à jour application TRS terminée - Version " & Format(NoVersionBddAccess + 1, "00") & vbCrLf & "Merci de redémarrer l'application", MsgBoxStyle.Information, "POUR INFO")
+                MsgBox("Mise à jour application TRS terminée - Version " & Format(NoVersionBddAccess, "00") & vbCrLf & "Merci de redémarrer l'application", MsgBoxStyle.Information, "POUR INFO")
             End If
         End If
 
@@ -391,7 +391,7 @@ PubErr:
             If VerificationStructureBaseDeDonneeTRSMAJ(NoVersionBddAccess, CheminEtNomBaseDeDonneeAccess, CheminEtNomBaseDeDonneeSystem) = False Then
                 Return False
             Else
-                MsgBox("Mise à jour application TRS terminée - Version " & Format(NoVersionBddAccess + 1, "00") & vbCrLf & "Merci de redémarrer l'application", MsgBoxStyle.Information, "POUR INFO")
+                MsgBox("Mise à jour application TRS terminée - Version " & Format(NoVersionBddAccess, "00") & vbCrLf & "Merci de redémarrer l'application", MsgBoxStyle.Information, "POUR INFO")
             End If
         End If
 
@@ -400,7 +400,7 @@ PubErr:
             If VerificationStructureBaseDeDonneeTRSMAJ(NoVersionBddAccess, CheminEtNomBaseDeDonneeAccess, CheminEtNomBaseDeDonneeSystem) = False Then
                 Return False
             Else
-                MsgBox("Mise à jour application TRS terminée - Version " & Format(NoVersionBddAccess + 1, "00") & vbCrLf & "Merci de redémarrer l'application", MsgBoxStyle.Information, "POUR INFO")
+                MsgBox("Mise à jour application TRS terminée - Version " & Format(NoVersionBddAccess, "00") & vbCrLf & "Merci de redémarrer l'application", MsgBoxStyle.Information, "POUR INFO")
             End If
         End If
 
@@ -409,7 +409,7 @@ PubErr:
             If VerificationStructureBaseDeDonneeTRSMAJ(NoVersionBddAccess, CheminEtNomBaseDeDonneeAccess, CheminEtNomBaseDeDonneeSystem) = False Then
                 Return False
             Else
-                MsgBox("Mise à jour application TRS terminée - Version " & Format(NoVersionBddAccess + 1, "00") & vbCrLf & "Merci de redémarrer l'application", MsgBoxStyle.Information, "POUR INFO")
+                MsgBox("Mise à jour application TRS terminée - Version " & Format(NoVersionBddAccess, "00") & vbCrLf & "Merci de redémarrer l'application", MsgBoxStyle.Information, "POUR INFO")
             End If
         End If
 
@@ -418,7 +418,7 @@ PubErr:
             If VerificationStructureBaseDeDonneeTRSMAJ(NoVersionBddAccess, CheminEtNomBaseDeDonneeAccess, CheminEtNomBaseDeDonneeSystem) = False Then
                 Return False
             Else
-                MsgBox("Mise à jour application TRS terminée - Version " & Format(NoVersionBddAccess + 1, "00") & vbCrLf & "Merci de redémarrer l'application", MsgBoxStyle.Information, "POUR INFO")
+                MsgBox("Mise à jour application TRS terminée - Version " & Format(NoVersionBddAccess, "00") & vbCrLf & "Merci de redémarrer l'application", MsgBoxStyle.Information, "POUR INFO")
             End If
         End If
 
@@ -427,7 +427,7 @@ PubErr:
             If VerificationStructureBaseDeDonneeTRSMAJ(NoVersionBddAccess, CheminEtNomBaseDeDonneeAccess, CheminEtNomBaseDeDonneeSystem) = False Then
                 Return False
             Else
-                MsgBox("Mise à jour application TRS terminée - Version " & Format(NoVersionBddAccess + 1, "00") & vbCrLf & "Merci de redémarrer l'application", MsgBoxStyle.Information, "POUR INFO")
+                MsgBox("Mise à jour application TRS terminée - Version " & Format(NoVersionBddAccess, "00") & vbCrLf & "Merci de redémarrer l'application", MsgBoxStyle.Information, "POUR INFO")
             End If
         End If
 
@@ -436,7 +436,7 @@ PubErr:
             If VerificationStructureBaseDeDonneeTRSMAJ(NoVersionBddAccess, CheminEtNomBaseDeDonneeAccess, CheminEtNomBaseDeDonneeSystem) = False Then
                 Return False
             Else
-                MsgBox("Mise à jour application TRS terminée - Version " & Format(NoVersionBddAccess + 1, "00") & vbCrLf & "Merci de redémarrer l'application", MsgBoxStyle.Information, "POUR INFO")
+                MsgBox("Mise à jour application TRS terminée - Version " & Format(NoVersionBddAccess, "00") & vbCrLf & "Merci de redémarrer l'application", MsgBoxStyle.Information, "POUR INFO")
             End If
         End If
 
@@ -445,7 +445,7 @@ PubErr:
             If VerificationStructureBaseDeDonneeTRSMAJ(NoVersionBddAccess, CheminEtNomBaseDeDonneeAccess, CheminEtNomBaseDeDonneeSystem) = False Then
                 Return False
             Else
-                MsgBox("Mise à jour application TRS terminée - Version " & Format(NoVersionBddAccess + 1, "00") & vbCrLf & "Merci de redémarrer l'application", MsgBoxStyle.Information, "POUR INFO")
+                MsgBox("Mise à jour application TRS terminée - Version " & Format(NoVersionBddAccess, "00") & vbCrLf & "Merci de redémarrer l'application", MsgBoxStyle.Information, "POUR INFO")
             End If
         End If
 
@@ -454,7 +454,7 @@ PubErr:
             If VerificationStructureBaseDeDonneeTRSMAJ(NoVersionBddAccess, CheminEtNomBaseDeDonneeAccess, CheminEtNomBaseDeDonneeSystem) = False Then
                 Return False
             Else
-                MsgBox("Mise à jour application TRS terminée - Version " & Format(NoVersionBddAccess + 1, "00") & vbCrLf & "Merci de redémarrer l'application", MsgBoxStyle.Information, "POUR INFO")
+                MsgBox("Mise à jour application TRS terminée - Version " & Format(NoVersionBddAccess, "00") & vbCrLf & "Merci de redémarrer l'application", MsgBoxStyle.Information, "POUR INFO")
             End If
         End If
 
@@ -463,7 +463,7 @@ PubErr:
             If VerificationStructureBaseDeDonneeTRSMAJ(NoVersionBddAccess, CheminEtNomBaseDeDonneeAccess, CheminEtNomBaseDeDonneeSystem) = False Then
                 Return False
             Else
-                MsgBox("Mise à jour application TRS terminée - Version " & Format(NoVersionBddAccess + 1, "00") & vbCrLf & "Merci de redémarrer l'application", MsgBoxStyle.Information, "POUR INFO")
+                MsgBox("Mise à jour application TRS terminée - Version " & Format(NoVersionBddAccess, "00") & vbCrLf & "Merci de redémarrer l'application", MsgBoxStyle.Information, "POUR INFO")
             End If
         End If
 
@@ -472,7 +472,7 @@ PubErr:
             If VerificationStructureBaseDeDonneeTRSMAJ(NoVersionBddAccess, CheminEtNomBaseDeDonneeAccess, CheminEtNomBaseDeDonneeSystem) = False Then
                 Return False
             Else
-                MsgBox("Mise à jour application TRS terminée - Version " & Format(NoVersionBddAccess + 1, "00") & vbCrLf & "Merci de redémarrer l'application", MsgBoxStyle.Information, "POUR INFO")
+                MsgBox("Mise à jour application TRS terminée - Version " & Format(NoVersionBddAccess, "00") & vbCrLf & "Merci de redémarrer l'application", MsgBoxStyle.Information, "POUR INFO")
             End If
         End If
 
@@ -481,7 +481,7 @@ PubErr:
             If VerificationStructureBaseDeDonneeTRSMAJ(NoVersionBddAccess, CheminEtNomBaseDeDonneeAccess, CheminEtNomBaseDeDonneeSystem) = False Then
                 Return False
             Else
-                MsgBox("Mise à jour application TRS terminée - Version " & Format(NoVersionBddAccess + 1, "00") & vbCrLf & "Merci de redémarrer l'application", MsgBoxStyle.Information, "POUR INFO")
+                MsgBox("Mise à jour application TRS terminée - Version " & Format(NoVersionBddAccess, "00") & vbCrLf & "Merci de redémarrer l'application", MsgBoxStyle.Information, "POUR INFO")
             End If
         End If
 
@@ -490,7 +490,7 @@ PubErr:
             If VerificationStructureBaseDeDonneeTRSMAJ(NoVersionBddAccess, CheminEtNomBaseDeDonneeAccess, CheminEtNomBaseDeDonneeSystem) = False Then
                 Return False
             Else
-                MsgBox("Mise à jour application TRS terminée - Version " & Format(NoVersionBddAccess + 1, "00") & vbCrLf & "Merci de redémarrer l'application", MsgBoxStyle.Information, "POUR INFO")
+                MsgBox("Mise à jour application TRS terminée - Version " & Format(NoVersionBddAccess, "00") & vbCrLf & "Merci de redémarrer l'application", MsgBoxStyle.Information, "POUR INFO")
             End If
         End If
 
@@ -499,7 +499,7 @@ PubErr:
             If VerificationStructureBaseDeDonneeTRSMAJ(NoVersionBddAccess, CheminEtNomBaseDeDonneeAccess, CheminEtNomBaseDeDonneeSystem) = False Then
                 Return False
             Else
-                MsgBox("Mise à jour application TRS terminée - Version " & Format(NoVersionBddAccess + 1, "00") & vbCrLf & "Merci de redémarrer l'application", MsgBoxStyle.Information, "POUR INFO")
+                MsgBox("Mise à jour application TRS terminée - Version " & Format(NoVersionBddAccess, "00") & vbCrLf & "Merci de redémarrer l'application", MsgBoxStyle.Information, "POUR INFO")
             End If
         End If
 
@@ -508,7 +508,7 @@ PubErr:
             If VerificationStructureBaseDeDonneeTRSMAJ(NoVersionBddAccess, CheminEtNomBaseDeDonneeAccess, CheminEtNomBaseDeDonneeSystem) = False Then
                 Return False
             Else
-                MsgBox("Mise à jour application TRS terminée - Version " & Format(NoVersionBddAccess + 1, "00") & vbCrLf & "Merci de redémarrer l'application", MsgBoxStyle.Information, "POUR INFO")
+                MsgBox("Mise à jour application TRS terminée - Version " & Format(NoVersionBddAccess, "00") & vbCrLf & "Merci de redémarrer l'application", MsgBoxStyle.Information, "POUR INFO")
             End If
         End If
 
@@ -517,7 +517,7 @@ PubErr:
             If VerificationStructureBaseDeDonneeTRSMAJ(NoVersionBddAccess, CheminEtNomBaseDeDonneeAccess, CheminEtNomBaseDeDonneeSystem) = False Then
                 Return False
             Else
-                MsgBox("Mise à jour application TRS terminée - Version " & Format(NoVersionBddAccess + 1, "00") & vbCrLf & "Merci de redémarrer l'application", MsgBoxStyle.Information, "POUR INFO")
+                MsgBox("Mise à jour application TRS terminée - Version " & Format(NoVersionBddAccess, "00") & vbCrLf & "Merci de redémarrer l'application", MsgBoxStyle.Information, "POUR INFO")
             End If
         End If
 
@@ -526,7 +526,7 @@ PubErr:
             If VerificationStructureBaseDeDonneeTRSMAJ(NoVersionBddAccess, CheminEtNomBaseDeDonneeAccess, CheminEtNomBaseDeDonneeSystem) = False Then
                 Return False
             Else
-                MsgBox("Mise à jour application TRS terminée - Version " & Format(NoVersionBddAccess + 1, "00") & vbCrLf & "Merci de redémarrer l'application", MsgBoxStyle.Information, "POUR INFO")
+                MsgBox("Mise à jour application TRS terminée - Version " & Format(NoVersionBddAccess, "00") & vbCrLf & "Merci de redémarrer l'application", MsgBoxStyle.Information, "POUR INFO")
             End If
         End If
 
@@ -535,7 +535,7 @@ PubErr:
             If VerificationStructureBaseDeDonneeTRSMAJ(NoVersionBddAccess, CheminEtNomBaseDeDonneeAccess, CheminEtNomBaseDeDonneeSystem) = False Then
                 Return False
             Else
-                MsgBox("Mise à jour application TRS terminée - Version " & Format(NoVersionBddAccess + 1, "00") & vbCrLf & "Merci de redémarrer l'application", MsgBoxStyle.Information, "POUR INFO")
+                MsgBox("Mise à jour application TRS terminée - Version " & Format(NoVersionBddAccess, "00") & vbCrLf & "Merci de redémarrer l'application", MsgBoxStyle.Information, "POUR INFO")
             End If
         End If
 
@@ -544,7 +544,7 @@ PubErr:
             If VerificationStructureBaseDeDonneeTRSMAJ(NoVersionBddAccess, CheminEtNomBaseDeDonneeAccess, CheminEtNomBaseDeDonneeSystem) = False Then
                 Return False
             Else
-                MsgBox("Mise à jour application TRS terminée - Version " & Format(NoVersionBddAccess + 1, "00") & vbCrLf & "Merci de redémarrer l'application", MsgBoxStyle.Information, "POUR INFO")
+                MsgBox("Mise à jour application TRS terminée - Version " & Format(NoVersionBddAccess, "00") & vbCrLf & "Merci de redémarrer l'application", MsgBoxStyle.Information, "POUR INFO")
             End If
         End If
 
@@ -553,7 +553,7 @@ PubErr:
             If VerificationStructureBaseDeDonneeTRSMAJ(NoVersionBddAccess, CheminEtNomBaseDeDonneeAccess, CheminEtNomBaseDeDonneeSystem) = False Then
                 Return False
             Else
-                MsgBox("Mise à jour application TRS terminée - Version " & Format(NoVersionBddAccess + 1, "00") & vbCrLf & "Merci de redémarrer l'application", MsgBoxStyle.Information, "POUR INFO")
+                MsgBox("Mise à jour application TRS terminée - Version " & Format(NoVersionBddAccess, "00") & vbCrLf & "Merci de redémarrer l'application", MsgBoxStyle.Information, "POUR INFO")
             End If
         End If
 
@@ -562,7 +562,7 @@ PubErr:
             If VerificationStructureBaseDeDonneeTRSMAJ(NoVersionBddAccess, CheminEtNomBaseDeDonneeAccess, CheminEtNomBaseDeDonneeSystem) = False Then
                 Return False
             Else
-                MsgBox("Mise à jour application TRS terminée - Version " & Format(NoVersionBddAccess + 1, "00") & vbCrLf & "Merci de redémarrer l'application", MsgBoxStyle.Information, "POUR INFO")
+                MsgBox("Mise à jour application TRS terminée - Version " & Format(NoVersionBddAccess, "00") & vbCrLf & "Merci de redémarrer l'application", MsgBoxStyle.Information, "POUR INFO")
             End If
         End If
 
@@ -571,7 +571,7 @@ PubErr:
             If VerificationStructureBaseDeDonneeTRSMAJ(NoVersionBddAccess, CheminEtNomBaseDeDonneeAccess, CheminEtNomBaseDeDonneeSystem) = False Then
                 Return False
             Else
-                MsgBox("Mise à jour application TRS terminée - Version " & Format(NoVersionBddAccess + 1, "00") & vbCrLf & "Merci de redémarrer l'application", MsgBoxStyle.Information, "POUR INFO")
+                MsgBox("Mise à jour application TRS terminée - Version " & Format(NoVersionBddAccess, "00") & vbCrLf & "Merci de redémarrer l'application", MsgBoxStyle.Information, "POUR INFO")
             End If
         End If
 
@@ -582,7 +582,7 @@ PubErr:
             If VerificationStructureBaseDeDonneeTRSMAJ(NoVersionBddAccess, CheminEtNomBaseDeDonneeAccess, CheminEtNomBaseDeDonneeSystem) = False Then
                 Return False
             Else
-                MsgBox("Mise à jour application TRS terminée - Version " & Format(NoVersionBddAccess + 1, "00") & vbCrLf & "Merci de redémarrer l'application", MsgBoxStyle.Information, "POUR INFO")
+                MsgBox("Mise à jour application TRS terminée - Version " & Format(NoVersionBddAccess, "00") & vbCrLf & "Merci de redémarrer l'application", MsgBoxStyle.Information, "POUR INFO")
             End If
         End If
 
@@ -595,7 +595,7 @@ PubErr:
     ''' Table_RevisionBaseDeDonnee after each. Nothing here catches exceptions, so an ADOX or OleDb
     ''' error leaves the function and skips the remaining upgrades.
     ''' </summary>
-    Private Function VerificationStructureBaseDeDonneeTRSMAJ(ByVal VersionEnCour As Integer, ByVal CheminEtNomBaseDeDonneeAccess As String, ByVal CheminEtNomBaseDeDonneeSystem As String) As Boolean
+    Private Function VerificationStructureBaseDeDonneeTRSMAJ(ByRef VersionEnCour As Integer, ByVal CheminEtNomBaseDeDonneeAccess As String, ByVal CheminEtNomBaseDeDonneeSystem As String) As Boolean
 
         Dim ADMCatalogueBDD As ADOX.Catalog
         Dim ADMConnexionBDD As ADODB.Connection
@@ -2180,6 +2180,8 @@ PubErr:
 
         End If
 
+        ' Every upgrade above the revision passed is now applied: the caller's later blocks have nothing left to do.
+        VersionEnCour = 31
         Return True
 
     End Function

@@ -591,10 +591,10 @@ ErrGravity:
         '14/01/2020
         If PubComInterceptionErrON Then On Error GoTo ErrGravity
 
-        Dim MonPort As Net.Sockets.UdpClient
+        Dim MonPort As System.Net.Sockets.UdpClient
         Dim ResultData() As Byte = New Byte() {}
 
-        Dim IP_Dest As Net.IPAddress
+        Dim IP_Dest As System.Net.IPAddress
 
         MonPort = New UdpClient()
 

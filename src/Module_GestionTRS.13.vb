@@ -259,6 +259,24 @@ L1:
         EnregistreLesLogPrg("ERREUR", "Erreur suivante dans le module CreationFicArretNR avec la machine " & LsMachine(NoMachine).CodeMachine & " : " & Err.Description)
     End Sub
 
+    ''' <summary>
+    ''' Opens Table_OFRecap into Tb on the base connection. Cpt01 receives the highest CptInfo, Cpt02 the index of the
+    ''' last row; each machine's CptDynTbOFRecap points at its last row still open (DateHFinOF Null), or -1.
+    ''' </summary>
+    Public Function MAJTbOFRecapRoutineIniTab(ByRef Tb As GestionTableAccess, ByRef Cpt01 As Integer, ByRef Cpt02 As Integer) As Boolean
+        Tb.NomTable = "Table_OFRecap"
+        If Not OuvertureTableOuRequeteAccess2016(CnAccess, Tb, "") Then Return False
+        Cpt01 = TestVideL(Tb.Table.Compute("Max(CptInfo)", ""))
+        Cpt02 = Tb.Table.Rows.Count - 1
+        For NoMac As Integer = 1 To NbMachine
+            LsMachine(NoMac).CptDynTbOFRecap = -1
+            For NoLigne As Integer = 0 To Cpt02
+                If UCase(Tb.Table.Rows(NoLigne)("CodeMachine")) = UCase(LsMachine(NoMac).CodeMachine) And IsDBNull(Tb.Table.Rows(NoLigne)("DateHFinOF")) Then LsMachine(NoMac).CptDynTbOFRecap = NoLigne
+            Next
+        Next
+        Return True
+    End Function
+
     'déplacé dans le module , pour manip de la table recap
 
     Public Function MAJTbOFRecapRoutine(BvNoMac As Integer, BvActAReal As String, BvClotureON As Boolean) As Boolean

@@ -242,6 +242,8 @@ Partial Module Module_GestionTRS
                 Next
 
                 ' Si la dernière date est inférieure à 180 jours à partir d'aujourd'hui, on ajoute 1 an
+                ' An empty calendar (new base) starts today.
+                If PubNbDispoMac = 0 Then CDateEnc = Now.Date.AddDays(-1)
                 If DateDiff(DateInterval.Day, Now, CDateEnc, FirstDayOfWeek.Sunday, FirstWeekOfYear.Jan1) < 180 Then
 
                     CDateDernierJourPlann = DateAdd(DateInterval.Year, 1, CDateEnc)

@@ -415,20 +415,5 @@ GestionErr:
 
     End Sub
 
-    ''' <summary>
-    ''' True only when Chemin resolves inside Dossier. Any path error gives False.
-    ''' </summary>
-    Private Function CheminDansDossier(ByVal Dossier As String, ByVal Chemin As String) As Boolean
-        Try
-            Dim DossierComplet As String = Path.GetFullPath(Dossier)
-            ' The trailing separator stops "C:\A" from matching "C:\AB\x".
-            If Not DossierComplet.EndsWith(Path.DirectorySeparatorChar.ToString()) Then
-                DossierComplet = DossierComplet & Path.DirectorySeparatorChar
-            End If
-            Return Path.GetFullPath(Chemin).StartsWith(DossierComplet, StringComparison.OrdinalIgnoreCase)
-        Catch
-            Return False
-        End Try
-    End Function
 
 End Module

@@ -233,7 +233,7 @@ Partial Module Module_GestionTRS
             Next
         End If
         If NvelleMac = True Then
-            NbMachine += 1
+            NbMachine += 1S
             ' LsMachine grows by one slot per new machine, so its upper bound always equals
             ' NbMachine.
             ReDim Preserve LsMachine(NbMachine)
@@ -517,5 +517,79 @@ PointErr:
         Return TxtTriCrypte
 
     End Function
+
+    Private LsVerMessCpt(0) As PubStVerMessCpt
+
+    ''' <summary>
+    ''' Sensor licence gate, as VerifieLsMachine is for boxes: a sensor (machine code of a #CPT01# message) not seen yet
+    ''' takes a sensor licence while one is free. Only the messages of a sensor holding a licence are taken; a refused
+    ''' sensor is logged once.
+    ''' </summary>
+    Public Function VerifSiMessCpt24PrisEnCpte(ByVal TexteRecu As String) As Boolean
+        Dim CodeMacCpt As String = Split(TexteRecu, "#")(0)
+        For I As Integer = 1 To PubParamLicEtVersTRS.NbLicCaptVu
+            If UCase(LsVerMessCpt(I).CodeMacCpt) = UCase(CodeMacCpt) Then Return LsVerMessCpt(I).PrendreON
+        Next
+        PubParamLicEtVersTRS.NbLicCaptVu += 1
+        ReDim Preserve LsVerMessCpt(PubParamLicEtVersTRS.NbLicCaptVu)
+        LsVerMessCpt(PubParamLicEtVersTRS.NbLicCaptVu).CodeMacCpt = CodeMacCpt
+        If PubParamLicEtVersTRS.NbLicCaptUtil < PubParamLicEtVersTRS.NbLicCaptDispo Then
+            PubParamLicEtVersTRS.NbLicCaptUtil += 1
+            LsVerMessCpt(PubParamLicEtVersTRS.NbLicCaptVu).PrendreON = True
+        Else
+            EnregistreLesLogPrg("INFO", "Le message suivant " & TexteRecu & " n'est pas pris en compte, nombre de licence(s) capteur dépassé")
+        End If
+        Return LsVerMessCpt(PubParamLicEtVersTRS.NbLicCaptVu).PrendreON
+    End Function
+
+    ''' <summary>
+    ''' Name of the licence file, looked for in the application data folder, then in the system folder.
+    ''' </summary>
+    Public Function FedLivIcl() As String
+        Return "LicenceGestionTRS.Lic"
+    End Function
+
+    ''' <summary>
+    ''' Arithmetic shift of a character code by Decalage.
+    ''' </summary>
+    Public Function FonctionDecalageArithmetique(ByVal Valeur As Byte, ByVal Decalage As Integer) As Long
+        Return CLng(Valeur) + Decalage
+    End Function
+
+    ''' <summary>
+    ''' Licence text encoding: not available in this build. It raises an error, which the callers' handlers turn into
+    ''' demo mode (reading) or a logged error (writing).
+    ''' </summary>
+    Public Function CryptDecTexte(ByVal Texte As String, ByVal Cle As String, ByVal Decrypter As Boolean) As String
+        Throw New NotSupportedException("Codage de licence non disponible")
+    End Function
+
+    ''' <summary>
+    ''' Encoding of a licence file line: not available in this build, it raises an error (see CryptDecTexte).
+    ''' </summary>
+    Public Function FicLsLn(ByVal Texte As String) As String
+        Throw New NotSupportedException("Codage de licence non disponible")
+    End Function
+
+    ''' <summary>
+    ''' Records the licence declared with DEF (customer, launch number, counts) under ParamTRS\Licence and logs it.
+    ''' </summary>
+    Public Sub AsENbLc(ByVal NomEntreprise As String, ByVal NoLancement As String, ByVal NbBoitier As Integer, ByVal NbCapteur As Integer)
+        Dim Clef As String = PubNomClefParamTRS & "\Licence"
+        Registry.SetValue(Clef, "NomEntreprise", NomEntreprise)
+        Registry.SetValue(Clef, "NoLancement", NoLancement)
+        Registry.SetValue(Clef, "NbBoitier", NbBoitier)
+        Registry.SetValue(Clef, "NbCapteur", NbCapteur)
+        EnregistreLesLogPrg("LICENCE", "Licence définie pour " & NomEntreprise & " n° " & NoLancement & " : " & NbBoitier & " boîtier(s), " & NbCapteur & " capteur(s)")
+    End Sub
+
+    ''' <summary>
+    ''' Logs the licence declared with DEF, if any, before the licence file is checked.
+    ''' </summary>
+    Public Sub AsLNbLc()
+        Dim Clef As String = PubNomClefParamTRS & "\Licence"
+        Dim NomEntreprise As String = TestVide2(Registry.GetValue(Clef, "NomEntreprise", ""))
+        If NomEntreprise <> "" Then EnregistreLesLogPrg("LICENCE", "Licence déclarée pour " & NomEntreprise & " n° " & TestVide2(Registry.GetValue(Clef, "NoLancement", "")) & " : " & TestVide2(Registry.GetValue(Clef, "NbBoitier", "")) & " boîtier(s), " & TestVide2(Registry.GetValue(Clef, "NbCapteur", "")) & " capteur(s)")
+    End Sub
 
 End Module

@@ -15,6 +15,14 @@ Imports System.Data.SqlClient
 
 Partial Module Module_GestionTRS
 
+	''' <summary>
+	''' One element of a tablet file: its name and its text.
+	''' </summary>
+	Public Structure TypeElementXML
+		Public NomElement As String
+		Public Element As String
+	End Structure
+
 	Private BvCreatDirMachinesOK As Boolean
 
 	''' <summary>

@@ -2,6 +2,28 @@ Imports System.Xml
 
 Partial Module Module_GestionTRS
 
+    ''' <summary>
+    ''' One condition term of a tablet line: its type ("Long" or "String"), its operator and the two values compared.
+    ''' </summary>
+    Public Structure StGereCondition
+        Public TypeDonnee As String
+        Public Condition As String
+        Public DonneeATesterLong As Long
+        Public DonneeConditionLong As Long
+        Public DonneeATesterString As String
+        Public DonneeConditionString As String
+    End Structure
+
+    ''' <summary>
+    ''' The value found for one operand of a condition.
+    ''' </summary>
+    Public Structure StValeurCondition
+        Public TrouveON As Boolean
+        Public ValeurLong As Long
+        Public ValeurSingle As Single
+        Public ValeurString As String
+    End Structure
+
     Public Function ConnexionGPouERPLitParamModHTML(CheminEtNomFichier As String) As ModFicHTML
         Dim LecteurHTMLAt As System.IO.StreamReader
         Dim ModDocHTML1 As String

@@ -4,6 +4,31 @@ Option Explicit On
 Partial Module Module_GestionTRS
 
     ''' <summary>
+    ''' One Table_PointageTRS row as the machine state code reads it.
+    ''' </summary>
+    Public Structure PointageTRS
+        Public CompteurInfo As Long
+        Public CodeOperation As String
+        Public CodeMachine As String
+        Public CompteurMachineFin As Integer
+        Public CodeTRS As String
+        Public CodeTRSClient As String
+        Public TravailEnCourON As Boolean
+        Public TravailNRPrisEnCompte As Boolean
+        Public CodeTypeOF As String
+        Public NoOF As Integer
+        Public NoOP As Integer
+        Public CptPceConfFin As Integer
+        Public CptPceNonConfFin As Integer
+        Public ReglageEnCour As Boolean
+        Public NbSecondeMachineDef As Short
+        Public NbSecondeMachineSpecif As Integer
+        Public NbPieceDemarrageSpecif As Integer
+        Public NbPieceEnMemeTps As Byte
+        Public NoLancement As Integer
+    End Structure
+
+    ''' <summary>
     ''' This dispatches one machine or database event on TypeAction. It returns True once the action
     ''' has been handled, and False when the database cannot be opened or a day split fails. The
     ''' database, connection-level and recap actions are handled first. The remaining actions close

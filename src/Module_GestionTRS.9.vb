@@ -526,4 +526,38 @@ ErrorHandler:
 
     End Sub
 
+    ''' <summary>
+    ''' Keeps the order left when a TRS code linked to another order takes over the machine, in LsMachine and in the
+    ''' registry key ParamTRS\CodeMachine\NoOFAvtNoOFLieCTrs that OuvreLesTableTRS reads back.
+    ''' </summary>
+    Public Sub NoOFLieTRSEnregistreNoOFAvant(ByVal NoMachine As Integer, ByVal CodeTypeOF As String, ByVal NoOF As Integer, ByVal NoLancement As Integer, ByVal NoOP As Integer)
+        LsMachine(NoMachine).CdTpOFAvtChgtLieCTrs = CodeTypeOF
+        LsMachine(NoMachine).NoOFAvtChgtLieCTrs = NoOF
+        LsMachine(NoMachine).NoLancAvtChgtLieCTrs = NoLancement
+        LsMachine(NoMachine).NoOPAvtChgtLieCTrs = NoOP
+        LsMachine(NoMachine).CptDynRecChgtLieCTrs = LsMachine(NoMachine).CptDynTbOFRecap
+        NoOFLieTRSEcritRegistre(NoMachine)
+    End Sub
+
+    ''' <summary>
+    ''' Clears the order kept by NoOFLieTRSEnregistreNoOFAvant.
+    ''' </summary>
+    Public Sub NoOFLieTRSRAZ(ByVal NoMachine As Integer)
+        LsMachine(NoMachine).CdTpOFAvtChgtLieCTrs = ""
+        LsMachine(NoMachine).NoOFAvtChgtLieCTrs = 0
+        LsMachine(NoMachine).NoLancAvtChgtLieCTrs = 0
+        LsMachine(NoMachine).NoOPAvtChgtLieCTrs = 0
+        LsMachine(NoMachine).CptDynRecChgtLieCTrs = -1
+        NoOFLieTRSEcritRegistre(NoMachine)
+    End Sub
+
+    Private Sub NoOFLieTRSEcritRegistre(ByVal NoMachine As Integer)
+        Dim Clef As String = PubNomClefParamTRS & "\" & LsMachine(NoMachine).CodeMachine & "\NoOFAvtNoOFLieCTrs"
+        My.Computer.Registry.SetValue(Clef, "CodeTypeOF", LsMachine(NoMachine).CdTpOFAvtChgtLieCTrs)
+        My.Computer.Registry.SetValue(Clef, "NoOF", CStr(LsMachine(NoMachine).NoOFAvtChgtLieCTrs))
+        My.Computer.Registry.SetValue(Clef, "NoLancement", CStr(LsMachine(NoMachine).NoLancAvtChgtLieCTrs))
+        My.Computer.Registry.SetValue(Clef, "NoOP", CStr(LsMachine(NoMachine).NoOPAvtChgtLieCTrs))
+        My.Computer.Registry.SetValue(Clef, "CptDynTbOFRecap", CStr(LsMachine(NoMachine).CptDynRecChgtLieCTrs))
+    End Sub
+
 End Module

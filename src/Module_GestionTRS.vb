@@ -14,6 +14,16 @@ Partial Module Module_GestionTRS
     Public PubCheminEtNomBaseDeDonneeTRS As String
     Public Const PubCheminEtNomBaseDeDonneeTRSClef As String = "CheminEnNomBDDTrs"
     Public PubConnexionBDD As OleDbConnection
+    ''' <summary>
+    ''' Open rows of Table_PointageTRS (DateHeureFin Null) on PubConnexionBDD, indexed by LsMachine().CptPointDynamique.
+    ''' </summary>
+    Public PubBDDTable As GestionTableAccess
+    ''' <summary>
+    ''' Table_SuiviCpt01, where sensor values are added.
+    ''' </summary>
+    Public PubBDDTableRecap As GestionTableAccess
+    Public PubProviderAccess As String
+    Public Const PubProviderAccessClef As String = "ProviderAccess"
     Public DossierEchangeInfoGPAFC As String
 
     Public Const DossierEchangeInfoGPAFCClef As String = "DossierEchangeGPSuiviTRS"
@@ -118,6 +128,64 @@ Partial Module Module_GestionTRS
     ''' </summary>
     Public NbMessageUDPEnvoi As Short
     Public LsMessageUDPEnvoi() As MessageUDPEnvoi
+
+    ''' <summary>
+    ''' Une ligne de la liste d'envoi UDP vers les boîtiers (LigneDispoON True = ligne libre).
+    ''' </summary>
+    Public Structure MessageUDPEnvoi
+        Public LigneDispoON As Boolean
+        Public AdresseIP As String
+        Public NoPortUdp As Short
+        Public NoRelais As Byte
+        Public NbEssaiEnvoi As Integer
+        Public NbEssaiEnvoiMax As Integer
+        Public CodeMachine As String
+        Public Action As String
+        Public Message As String
+    End Structure
+
+    ''' <summary>
+    ''' Un message reçu, affiché par le suivi des communications.
+    ''' </summary>
+    Public Structure PubMessUDPSuivi
+        Public Message As String
+        Public DateHeureMessageVu As Date
+        Public AdresseIP As String
+    End Structure
+
+    ''' <summary>
+    ''' Un modèle HTML (entête et fin de fichier) et, pour une page d'atelier, le fichier produit et ses machines.
+    ''' </summary>
+    Public Structure ModFicHTML
+        Public ExisteOn As Boolean
+        Public EnteteFic As String
+        Public FinFic As String
+        Public CheminEtNomFicHTML As String
+        Public NoTxtAffTab As Byte
+        Public NbMac As Byte
+        Public LsMac() As MacFicHTML
+    End Structure
+
+    Public Structure MacFicHTML
+        Public CodeMac As String
+    End Structure
+
+    ''' <summary>
+    ''' Données d'un OF et de son opération lues dans l'ERP (cache DonneeGPouERP).
+    ''' </summary>
+    Public Structure TypeDonneeGPouERP
+        Public DonneeOK As Boolean
+        Public CodeTypeOF As String
+        Public NoOF As Integer
+        Public NoOP As Integer
+        Public CodeArticle As String
+        Public Designation As String
+        Public CodeMachineGamme As String
+        Public NbPceEnMemeTps As Integer
+        Public NbSecArretTRS As Integer
+        Public QuantPrevOF As Long
+        Public TpsCyclePrevEnS As Single
+    End Structure
 
 
     Public Sub AjouteMessageUDPEnvoi(ByVal NoMachine As Short, ByVal ActionMessage As String) 'Ajoute un message UDP dans messagerie
@@ -594,6 +662,33 @@ PrGstErr:
 
         EnregistreLesLogPrg("ERREUR", "Module_GestionTRS.ConnexionGPOuERPCreatFic - Erreur suivante : " & Err.Description)
 
+    End Sub
+
+    Public Const PubAdresseVersionAppliClef As String = "AdresseVersionAppli"
+
+    ''' <summary>
+    ''' Looks up, in the background, the latest published version of NomAppli: the registry value AdresseVersionAppli
+    ''' under ParamTRS gives a file path or an http address of a text whose line "NomAppli=version" holds it.
+    ''' PubVAppRet receives the version, or "VersionAbsente" when there is no address or anything fails.
+    ''' </summary>
+    Public Sub VerifierVersionAppli(ByVal NomAppli As String)
+        Dim Recherche As New System.Threading.Thread(
+            Sub()
+                Dim Version As String = "VersionAbsente"
+                Try
+                    Dim Adresse As String = TestVide2(My.Computer.Registry.GetValue("HKEY_CURRENT_USER\Software\Veldania Info\ParamTRS", PubAdresseVersionAppliClef, ""))
+                    If Adresse <> "" Then
+                        Dim Texte As String = If(System.IO.File.Exists(Adresse), System.IO.File.ReadAllText(Adresse), New System.Net.WebClient().DownloadString(Adresse))
+                        For Each Ligne As String In Split(Replace(Texte, vbCr, ""), vbLf)
+                            If Ligne.StartsWith(NomAppli & "=") AndAlso Trim(Mid(Ligne, Len(NomAppli) + 2)) <> "" Then Version = Trim(Mid(Ligne, Len(NomAppli) + 2))
+                        Next
+                    End If
+                Catch
+                End Try
+                PubVAppRet = Version
+            End Sub)
+        Recherche.IsBackground = True
+        Recherche.Start()
     End Sub
 
 End Module
