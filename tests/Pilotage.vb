@@ -21,9 +21,40 @@ Public Class Pilotage
         Return {"Installation|OK", "Browse For Folder|dossier=" & Installation, "Merci d'entrer|texte=M01", "Form_ParametreParDefaut|clic=BtnEnrParametre;clic=BtnFermerFormulaire", "MessageBoxForm|OBLIGATOIRE|OK", "L'application doit maintenant redémarrer|OK"}
     End Function
 
+    Private Shared Modele As Pilotage
+
+    ''' <summary>
+    ''' Gives this run an installed program: a copy of the files of a real first install taken to revision 31 (made once
+    ''' per test run), and the registry lines that point at them, to pass to Demarrer or Executer with others.
+    ''' </summary>
+    Public Function Installee() As List(Of String)
+        If Modele Is Nothing Then
+            Modele = New Pilotage
+            Modele.Demarrer(Modele.ScriptInstallation().Concat({"Confirmez-vous|Oui", "délicate|Oui", "Mise à jour application TRS terminée|OK", "Form_MessageInfo|clic=BtnOK"}))
+            Assert.True(Modele.AttendreJournal("pret", 120), "installation")
+            Modele.Commande("Formulaire_SuiviTRS.QUITTERToolStripMenuItem_Click")
+            Modele.Attendre()
+        End If
+        For Each Dossier As String In Directory.GetDirectories(Modele.Installation, "*", SearchOption.AllDirectories)
+            Directory.CreateDirectory(Installation & Dossier.Substring(Modele.Installation.Length))
+        Next
+        For Each Fichier As String In Directory.GetFiles(Modele.Installation, "*", SearchOption.AllDirectories)
+            File.Copy(Fichier, Installation & Fichier.Substring(Modele.Installation.Length))
+        Next
+        Return New List(Of String) From {"CheminEnNomBDDTrs=" & Installation & "\Base TRS VELDANIA.Accdb", "DossierEchangeGPSuiviTRS=" & Installation & "\EchGP", "DossierEchangeTabletteTRS=" & Installation & "\EchTab"}
+    End Function
+
     ''' <summary>Runs the program until every process ends (at most DelaiMax seconds) and returns the journal of dialogs.</summary>
     Public Function Executer(Script As IEnumerable(Of String), Optional Registre As IEnumerable(Of String) = Nothing, Optional DelaiMax As Integer = 120) As String
+        Demarrer(Script, Registre)
+        Return Attendre(DelaiMax)
+    End Function
+
+    ''' <summary>Starts the program and returns at once.</summary>
+    Public Sub Demarrer(Script As IEnumerable(Of String), Optional Registre As IEnumerable(Of String) = Nothing)
         File.WriteAllLines(Path.Combine(Dossier, "script.txt"), Script)
+        File.Delete(Path.Combine(Dossier, "journal.txt"))
+        File.Delete(Path.Combine(Dossier, "pids.txt"))
         If Registre IsNot Nothing Then File.WriteAllLines(Path.Combine(Dossier, "registre.txt"), Registre)
         Dim Depart As New ProcessStartInfo("mono", """" & Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Pilote.exe") & """") With {.UseShellExecute = False}
         Depart.EnvironmentVariables("HOME") = Path.Combine(Dossier, "home")
@@ -31,8 +62,31 @@ Public Class Pilotage
         Depart.EnvironmentVariables("LANG") = "fr_FR.UTF-8"
         Depart.EnvironmentVariables("MONO_IOMAP") = "all"
         Process.Start(Depart)
-        Dim Fin As Date = Now.AddSeconds(DelaiMax)
         Thread.Sleep(2000)
+    End Sub
+
+    ''' <summary>Waits until the journal holds Texte (at most DelaiMax seconds); False if it never does.</summary>
+    Public Function AttendreJournal(Texte As String, Optional DelaiMax As Integer = 60) As Boolean
+        Dim Fin As Date = Now.AddSeconds(DelaiMax)
+        Do Until Lire("journal.txt").Contains(Texte)
+            If Now > Fin Then Return False
+            Thread.Sleep(250)
+        Loop
+        Return True
+    End Function
+
+    ''' <summary>Has the running program do Actions (Pilote's actions, on the main form) and waits until it has.</summary>
+    Public Sub Commande(Actions As String)
+        File.WriteAllText(Path.Combine(Dossier, "commande.txt"), Actions)
+        Dim Fin As Date = Now.AddSeconds(30)
+        Do While File.Exists(Path.Combine(Dossier, "commande.txt")) AndAlso Now < Fin
+            Thread.Sleep(100)
+        Loop
+    End Sub
+
+    ''' <summary>Waits until every process of the program ends (at most DelaiMax seconds, then kills them) and returns the journal.</summary>
+    Public Function Attendre(Optional DelaiMax As Integer = 120) As String
+        Dim Fin As Date = Now.AddSeconds(DelaiMax)
         Do While Now < Fin AndAlso Pids().Any(AddressOf Vivant)
             Thread.Sleep(500)
         Loop

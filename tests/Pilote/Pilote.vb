@@ -5,11 +5,13 @@ Imports Microsoft.Win32
 ''' Test driver: starts the program as its own start does (My.Application), and answers its dialogs from a script,
 ''' as a user would. Application.Restart starts the driver again with the same environment.
 ''' PILOTE_DOSSIER holds script.txt, one rule a line: "text|action" (action after the last |) answers the first open form whose type, title
-''' or message contains the text; "@seconds|action" acts once that many seconds after the start of each process.
+''' or message contains the text (a text starting with "1:" answers once); "@seconds|action" acts once that many seconds after the start of each process.
 ''' Actions, separated by ';': Oui, Non, OK, Annuler (dialog result); texte=... (input box); dossier=... (folder dialog);
 ''' clic=Control (click); champ=Control=value (control text); Form.Method (call a form's handler).
 ''' registre.txt ("Sub\Name=Value" lines under ParamTRS) is written before the first start, then deleted.
-''' Written: journal.txt (forms met and actions), pids.txt, registre-fin.txt (ParamTRS at each exit).
+''' commande.txt, written by a test while the program runs, holds actions done at once (on the main form), then deleted.
+''' Written: journal.txt (forms met, actions, "pret" once the program listens for UDP), pids.txt, registre-fin.txt
+''' (ParamTRS at each exit).
 ''' </summary>
 Module Pilote
     Private Const ClefParamTRS As String = "HKEY_CURRENT_USER\Software\Veldania Info\ParamTRS"
@@ -17,6 +19,7 @@ Module Pilote
     Private Regles As New List(Of String())
     Private Vus As New HashSet(Of Form)
     Private Debut As Date = Now
+    Private Pret As Boolean
 
     Sub Main(Args As String())
         Dossier = Environment.GetEnvironmentVariable("PILOTE_DOSSIER")
@@ -58,6 +61,17 @@ Module Pilote
     End Sub
 
     Private Sub Repondre(sender As Object, e As EventArgs)
+        If Not Pret AndAlso GESTION_TRS_VELDANIA_2016.Module_GestionTRS.ThreadDeReceptionOuvertON Then
+            Pret = True
+            Journal("pret")
+        End If
+        Dim Commande As String = Path.Combine(Dossier, "commande.txt")
+        If File.Exists(Commande) Then
+            Dim Actions As String = File.ReadAllText(Commande).Trim()
+            File.Delete(Commande)
+            Journal("commande|" & Actions)
+            Agir(Nothing, Actions)
+        End If
         For Each Regle As String() In Regles.ToArray()
             If Regle(0).StartsWith("@") AndAlso (Now - Debut).TotalSeconds >= Val(Regle(0).Substring(1)) Then
                 Regles.Remove(Regle)
@@ -69,7 +83,8 @@ Module Pilote
             If Not Fenetre.Visible OrElse Vus.Contains(Fenetre) Then Continue For
             Dim Message As Object = Fenetre.GetType().GetField("msgbox_text", BindingFlags.Instance Or BindingFlags.NonPublic)?.GetValue(Fenetre)
             Dim Description As String = Fenetre.GetType().Name & "|" & Fenetre.Text & "|" & If(Message, String.Join(" ", Fenetre.Controls.OfType(Of Label).Select(Function(Etiquette) Etiquette.Text)))
-            Dim Regle As String() = Regles.FirstOrDefault(Function(R) Not R(0).StartsWith("@") AndAlso Description.Contains(R(0)))
+            Dim Regle As String() = Regles.FirstOrDefault(Function(R) Not R(0).StartsWith("@") AndAlso Description.Contains(If(R(0).StartsWith("1:"), R(0).Substring(2), R(0))))
+            If Regle IsNot Nothing AndAlso Regle(0).StartsWith("1:") Then Regles.Remove(Regle)
             Vus.Add(Fenetre)
             Journal(Description & "|" & If(Regle Is Nothing, "-", Regle(1)))
             If Regle IsNot Nothing Then Agir(Fenetre, Regle(1))
@@ -97,12 +112,15 @@ Module Pilote
                 Dialogue.SelectedPath = Valeur
                 Fenetre.DialogResult = DialogResult.OK
             Case "clic"
-                CType(Fenetre.Controls.Find(Valeur, True)(0), Button).PerformClick()
+                Dim Bouton As Button = CType(Fenetre.Controls.Find(Valeur, True)(0), Button)
+                Fenetre.BeginInvoke(New MethodInvoker(AddressOf Bouton.PerformClick))
             Case "champ"
                 Fenetre.Controls.Find(Valeur.Split("="c)(0), True)(0).Text = Valeur.Substring(Valeur.IndexOf("="c) + 1)
             Case Else
                 Dim Cible As Form = Application.OpenForms.Cast(Of Form).First(Function(F) F.GetType().Name = Action.Split("."c)(0))
-                Cible.GetType().GetMethod(Action.Split("."c)(1), BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public).Invoke(Cible, New Object() {Cible, EventArgs.Empty})
+                Dim Methode As MethodInfo = Cible.GetType().GetMethod(Action.Split("."c)(1), BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public)
+                ' Posted, so that this timer goes on answering the dialogs the handler opens.
+                Cible.BeginInvoke(New MethodInvoker(Sub() Methode.Invoke(Cible, New Object() {Cible, EventArgs.Empty})))
         End Select
     End Sub
 End Module
