@@ -22,6 +22,8 @@ Public Class Pilotage
     End Function
 
     Private Shared Modele As Pilotage
+    ''' <summary>UDP port of the program in the tests (TRS_PORT_UDP, else 8901); a box played by a test listens on PortUDP - 100.</summary>
+    Public Shared ReadOnly PortUDP As Integer = If(Environment.GetEnvironmentVariable("TRS_PORT_UDP"), "8901")
 
     ''' <summary>
     ''' Gives this run an installed program: a copy of the files of a real first install taken to revision 31 (made once
@@ -41,7 +43,7 @@ Public Class Pilotage
         For Each Fichier As String In Directory.GetFiles(Modele.Installation, "*", SearchOption.AllDirectories)
             File.Copy(Fichier, Installation & Fichier.Substring(Modele.Installation.Length))
         Next
-        Return New List(Of String) From {"CheminEnNomBDDTrs=" & Installation & "\Base TRS VELDANIA.Accdb", "DossierEchangeGPSuiviTRS=" & Installation & "\EchGP", "DossierEchangeTabletteTRS=" & Installation & "\EchTab"}
+        Return New List(Of String) From {"CheminEnNomBDDTrs=" & Installation & "\Base TRS VELDANIA.Accdb", "DossierEchangeGPSuiviTRS=" & Installation & "\EchGP", "DossierEchangeTabletteTRS=" & Installation & "\EchTab", "NoDeSocketUDP=" & PortUDP}
     End Function
 
     ''' <summary>Runs the program until every process ends (at most DelaiMax seconds) and returns the journal of dialogs.</summary>
