@@ -32,7 +32,7 @@ Public Class Pilotage
     Public Function Installee() As List(Of String)
         If Modele Is Nothing Then
             Modele = New Pilotage
-            Modele.Demarrer(Modele.ScriptInstallation().Concat({"Confirmez-vous|Oui", "délicate|Oui", "Mise à jour application TRS terminée|OK", "Form_MessageInfo|clic=BtnOK"}))
+            Modele.Demarrer(Modele.ScriptInstallation().Concat({"Confirmez-vous|Oui", "délicate|Oui", "Mise à jour application TRS terminée|OK", "Form_MessageInfo|clic=BtnOK"}), {"NoDeSocketUDP=" & PortUDP})
             Assert.True(Modele.AttendreJournal("pret", 120), "installation")
             Modele.Commande("Formulaire_SuiviTRS.QUITTERToolStripMenuItem_Click")
             Modele.Attendre()
