@@ -29,6 +29,9 @@ Public Class Form_ParametreApplication
             ' The close comes after PubRedemAppliTRSON is set, so FormClosed and any caller
             ' already see the restart request.
             Me.Close()
+            ' ArretGestionTRS has stopped the timer that carries out restart requests: the restart
+            ' is made here, and the next start runs the compaction command.
+            Application.Restart()
             Exit Sub
         Else
             Exit Sub

@@ -67,10 +67,10 @@ Public Class Pilotage
         Thread.Sleep(2000)
     End Sub
 
-    ''' <summary>Waits until the journal holds Texte (at most DelaiMax seconds); False if it never does.</summary>
-    Public Function AttendreJournal(Texte As String, Optional DelaiMax As Integer = 60) As Boolean
+    ''' <summary>Waits until Fois lines of the journal hold Texte (at most DelaiMax seconds); False if they never do.</summary>
+    Public Function AttendreJournal(Texte As String, Optional DelaiMax As Integer = 60, Optional Fois As Integer = 1) As Boolean
         Dim Fin As Date = Now.AddSeconds(DelaiMax)
-        Do Until Lire("journal.txt").Contains(Texte)
+        Do Until Lire("journal.txt").Split({vbLf}, StringSplitOptions.None).Count(Function(Ligne) Ligne.Contains(Texte)) >= Fois
             If Now > Fin Then Return False
             Thread.Sleep(250)
         Loop
