@@ -546,6 +546,7 @@ GestionErr:
         NbPceApBloqPassDPROD.Text = Format(PubNbPceApBloqPassDPROD, "0")
         CaseACPrdreHCourSiArret.Checked = PubPrdreHCourSiArret
         MacSuiviONTbCdMac.Checked = PubParamLicEtVersTRS.MacSuiviONTbCdMac
+        ProviderAccess.Text = PubProviderAccess
 
         Exit Sub
 

@@ -7,7 +7,9 @@ Imports Microsoft.Win32
 ''' PILOTE_DOSSIER holds script.txt, one rule a line: "text|action" (action after the last |) answers the first open form whose type, title
 ''' or message contains the text (a text starting with "1:" answers once); "@seconds|action" acts once that many seconds after the start of each process.
 ''' Actions, separated by ';': Oui, Non, OK, Annuler (dialog result); texte=... (input box); dossier=... (folder dialog);
-''' clic=Control (click); champ=Control=value (control text); Form.Method (call a form's handler).
+''' clic=Control (click); champ=Control=value (control text, or True/False for a check box); lire=Control (text or checked state to the journal);
+''' Form.Method (call a form's handler; a Validating handler's Cancel goes to the journal); "FormType:" before an
+''' action aims it at that open form.
 ''' registre.txt ("Sub\Name=Value" lines under ParamTRS) is written before the first start, then deleted.
 ''' commande.txt, written by a test while the program runs, holds actions done at once (on the main form), then deleted.
 ''' Written: journal.txt (forms met, actions, "pret" once the program listens for UDP), pids.txt, registre-fin.txt
@@ -98,6 +100,11 @@ Module Pilote
     End Sub
 
     Private Sub AgirUne(Fenetre As Form, Action As String)
+        Dim Cible As String = Action.Split(":"c)(0)
+        If Action.Contains(":") AndAlso Not Cible.Contains("=") AndAlso Not Cible.Contains(".") Then
+            Fenetre = Application.OpenForms.Cast(Of Form).First(Function(F) F.GetType().Name = Cible)
+            Action = Action.Substring(Cible.Length + 1)
+        End If
         Dim Valeur As String = Action.Substring(Action.IndexOf("="c) + 1)
         Select Case Action.Split("="c)(0)
             Case "Oui" : Fenetre.DialogResult = DialogResult.Yes
@@ -115,12 +122,26 @@ Module Pilote
                 Dim Bouton As Button = CType(Fenetre.Controls.Find(Valeur, True)(0), Button)
                 Fenetre.BeginInvoke(New MethodInvoker(AddressOf Bouton.PerformClick))
             Case "champ"
-                Fenetre.Controls.Find(Valeur.Split("="c)(0), True)(0).Text = Valeur.Substring(Valeur.IndexOf("="c) + 1)
+                Dim Champ As Control = Fenetre.Controls.Find(Valeur.Split("="c)(0), True)(0)
+                If TypeOf Champ Is CheckBox Then
+                    CType(Champ, CheckBox).Checked = CBool(Valeur.Substring(Valeur.IndexOf("="c) + 1))
+                Else
+                    Champ.Text = Valeur.Substring(Valeur.IndexOf("="c) + 1)
+                End If
+            Case "lire"
+                Dim Controle As Control = Fenetre.Controls.Find(Valeur, True)(0)
+                Journal("lire|" & Valeur & "|" & If(TypeOf Controle Is CheckBox, CStr(CType(Controle, CheckBox).Checked), Controle.Text))
             Case Else
-                Dim Cible As Form = Application.OpenForms.Cast(Of Form).First(Function(F) F.GetType().Name = Action.Split("."c)(0))
-                Dim Methode As MethodInfo = Cible.GetType().GetMethod(Action.Split("."c)(1), BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public)
+                Dim Formulaire As Form = Application.OpenForms.Cast(Of Form).First(Function(F) F.GetType().Name = Action.Split("."c)(0))
+                Dim Methode As MethodInfo = Formulaire.GetType().GetMethod(Action.Split("."c)(1), BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public)
+                ' EventArgs, or CancelEventArgs for a Validating handler, whose answer is written to the journal.
+                Dim Arguments As EventArgs = CType(Activator.CreateInstance(Methode.GetParameters()(1).ParameterType), EventArgs)
                 ' Posted, so that this timer goes on answering the dialogs the handler opens.
-                Cible.BeginInvoke(New MethodInvoker(Sub() Methode.Invoke(Cible, New Object() {Cible, EventArgs.Empty})))
+                Formulaire.BeginInvoke(New MethodInvoker(
+                    Sub()
+                        Methode.Invoke(Formulaire, New Object() {Formulaire, Arguments})
+                        If TypeOf Arguments Is System.ComponentModel.CancelEventArgs Then Journal(Action & "|Cancel=" & CType(Arguments, System.ComponentModel.CancelEventArgs).Cancel)
+                    End Sub))
         End Select
     End Sub
 End Module
