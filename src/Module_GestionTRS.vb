@@ -537,7 +537,7 @@ ErrorHandler:
 
         If BvSansVers = True Then
 
-            PrPlVcDC = Split(PrRtnChmAcc, "\")
+            PrPlVcDC = Split(PrRtnChmAcc, IO.Path.DirectorySeparatorChar)
 
             PrRcVers = PrPlVcDC(UBound(PrPlVcDC))
 

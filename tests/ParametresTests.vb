@@ -68,4 +68,58 @@ Public Class ParametresTests
         Assert.Equal(3, Journal.Split({vbLf}, StringSplitOptions.None).Count(Function(Ligne) Ligne.Contains("Valeur incorrecte")))
         Assert.Contains("lire|HeureArret01|7", Journal)
     End Sub
+
+    <Fact>
+    Public Sub HorairesParDefaut_EnregistresPuisRelusAuDemarrageSuivant()
+        Dim Essai As New Pilotage
+        Dim Registre As List(Of String) = Essai.Installee()
+        Essai.Demarrer(Demarrage, Registre)
+        Assert.True(Essai.AttendreJournal("pret"))
+        Essai.Commande("Formulaire_SuiviTRS.ElementMenuParamApplication_Click")
+        Essai.Commande("Form_ParametreApplication.BtnParamParDef_Click")
+        Assert.True(Essai.AttendreJournal("Form_ParametreParDefaut"))
+        Essai.Commande("Form_ParametreParDefaut:champ=HeureFinEquipe02SA=22:15:00;Form_ParametreParDefaut:clic=BtnEnrParametre")
+        Essai.Commande("Formulaire_SuiviTRS.QUITTERToolStripMenuItem_Click")
+        Essai.Attendre()
+        Assert.Contains("HeureFinEquipe02SA=22:15:00", Essai.Lire("registre-fin.txt"))
+
+        Essai.Demarrer(Demarrage)
+        Assert.True(Essai.AttendreJournal("pret"))
+        Essai.Commande("Formulaire_SuiviTRS.ElementMenuParamApplication_Click")
+        Essai.Commande("Form_ParametreApplication.BtnParamParDef_Click")
+        Assert.True(Essai.AttendreJournal("Form_ParametreParDefaut"))
+        Essai.Commande("Form_ParametreParDefaut:lire=HeureFinEquipe02SA;Form_ParametreParDefaut:lire=HeureFinEquipe02VE")
+        Essai.Commande("Formulaire_SuiviTRS.QUITTERToolStripMenuItem_Click")
+        Dim Journal As String = Essai.Attendre()
+        Assert.Contains("lire|HeureFinEquipe02SA|22:15:00", Journal)
+        Assert.Contains("lire|HeureFinEquipe02VE|00:00:00", Journal)
+    End Sub
+
+    <Fact>
+    Public Sub VerificationDeVersion_AvecEtSansAdresse()
+        Dim Essai As New Pilotage
+        Dim Registre As List(Of String) = Essai.Installee()
+        Dim Versions As String = Path.Combine(Essai.Dossier, "versions.txt")
+        File.WriteAllText(Versions, "Autre_Appli=1" & vbCrLf & "Gestion_TRS_16=26-01-05 09:00 - BDD : 32" & vbCrLf)
+        Registre.Add("AdresseVersionAppli=" & Versions)
+        Dim APropos As String() = {"Form_APropos|lire=Version;lire=TextBoxSuiviApp;Annuler"}
+        Essai.Demarrer(Demarrage.Concat(APropos), Registre)
+        Assert.True(Essai.AttendreJournal("pret"))
+        Essai.Commande("Formulaire_SuiviTRS.ElementMenuAPropos_Click")
+        Assert.True(Essai.AttendreJournal("lire|TextBoxSuiviApp"))
+        Essai.Commande("Formulaire_SuiviTRS.QUITTERToolStripMenuItem_Click")
+        Dim Journal As String = Essai.Attendre()
+        Assert.Contains("lire|Version|Version 25-02-24 11:05 - BDD : 31", Journal)
+        Assert.Contains("Version actuelle : 26-01-05 09:00 - BDD : 32", Journal)
+        Assert.Contains("Application démarrée le " & Format(Now, "dddd dd/MM/yyyy"), Journal)
+
+        Essai.Demarrer(Demarrage.Concat(APropos), {"AdresseVersionAppli="})
+        Assert.True(Essai.AttendreJournal("pret"))
+        Essai.Commande("Formulaire_SuiviTRS.ElementMenuAPropos_Click")
+        Assert.True(Essai.AttendreJournal("lire|TextBoxSuiviApp"))
+        Essai.Commande("Formulaire_SuiviTRS.QUITTERToolStripMenuItem_Click")
+        Journal = Essai.Attendre()
+        Assert.Contains("Form_APropos", Journal)
+        Assert.DoesNotContain("Version actuelle", Journal)
+    End Sub
 End Class
