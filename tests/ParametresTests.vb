@@ -122,4 +122,27 @@ Public Class ParametresTests
         Assert.Contains("Form_APropos", Journal)
         Assert.DoesNotContain("Version actuelle", Journal)
     End Sub
+
+    <Fact>
+    Public Sub SansLicenceValide_ModeDemo()
+        Dim Essai As New Pilotage
+        Dim Registre As List(Of String) = Essai.Installee()
+        ' A licence file that the check does not accept changes nothing.
+        Dim Licence As String = Path.Combine(Essai.Dossier, "home", ".config", "Veldania Info", "GESTION TRS VELDANIA 2016", "LicenceGestionTRS.Lic")
+        Directory.CreateDirectory(Path.GetDirectoryName(Licence))
+        File.WriteAllLines(Licence, {"0123456789012345678901234567890123456789", "000000000000000000000000000000000000000099", "000000000000000000000000000000000000000099"})
+        Essai.Demarrer({"Form_MessageInfo|lire=LabelMessage"}, Registre)
+        Assert.True(Essai.AttendreJournal("pret", 60))
+        Dim SuiviLic As String = Path.Combine(Essai.Installation, "EchTab", "SuiviLic.Log")
+        Dim Fin As Date = Now.AddSeconds(60)
+        Do Until File.Exists(SuiviLic) OrElse Now > Fin
+            Threading.Thread.Sleep(500)
+        Loop
+        Essai.Commande("Formulaire_SuiviTRS.QUITTERToolStripMenuItem_Click")
+        Dim Journal As String = Essai.Attendre()
+        Assert.Contains("Version de démo", Journal)
+        Assert.Contains("Suivi d'un seul boîtier", Journal)
+        Assert.Contains("NoLicence=VERSION DE DEMO", File.ReadAllText(SuiviLic))
+        Assert.Contains("NbLicBoitDispo=1", File.ReadAllText(SuiviLic))
+    End Sub
 End Class
