@@ -110,7 +110,7 @@ Partial Module Module_GestionTRS
                 PubBDDTableRecap.Enr("ValCapt01") = Val(CptDebutVal(2))
                 Call BDDAccessAjouteEnregistrement(PubBDDTableRecap, False)
                 EnregistreMessageUDPDansBDD = False
-                Exit Function
+                GoTo FinEnregistre
 
             Case "OuvertureConnexionBDD" '-----------------------------------------------------------------------------------
                 EnregistreMessageUDPDansBDD = True
