@@ -541,7 +541,7 @@ ErrGravity:
             Dim MyFile1 As StreamWriter
             MyFile1 = New StreamWriter(NomFicLog, True)
 
-            TexteAEcrire = VB.Format(Now, "dd/MM/yyyy HH:mm:ss") & "|" & AdresseIP & "|" & TexteRecu
+            TexteAEcrire = VB.Format(Now, "dd/MM/yyyy HH:mm:ss") & "|" & AdresseIP & "|" & Message
 
             MyFile1.WriteLine(TexteAEcrire)
 
@@ -573,7 +573,7 @@ ErrGravity:
         Dim MyFile As StreamWriter
         MyFile = New StreamWriter(NomFicLog, True)
 
-        TexteAEcrire = VB.Format(Now, "dd/MM/yyyy HH:mm:ss") & "|" & TexteRecu
+        TexteAEcrire = VB.Format(Now, "dd/MM/yyyy HH:mm:ss") & "|" & Message
 
         MyFile.WriteLine(TexteAEcrire)
 
