@@ -327,7 +327,7 @@ Partial Module Module_GestionTRS
 
     ''' <summary>
     ''' Reads the licence file and sets the demo flag and the licensed box and sensor counts. Every
-    ''' failure path ends in demo mode with one box.
+    ''' failure path ends in demo mode with one box and one sensor.
     ''' </summary>
     Public Sub VerifieNoLicenceGestionTRS()
         Dim LsTxt() As String
@@ -367,11 +367,12 @@ Partial Module Module_GestionTRS
         End If
 
         PubStNoLcTRS = RenvNoLcTRS() 'Renvoie No Licence propre au PC on paramétrise ici la classe PuBStCstNoLcTRSPC
-        ' No licence file means demo mode, limited to one box.
+        ' No licence file means demo mode, limited to one box and one sensor.
         If My.Computer.FileSystem.FileExists(NomFicCpltSys) = False Then
             PubParamLicEtVersTRS.NoLicenceTRS = "VERSION DE DEMO"
             PubParamLicEtVersTRS.DemoON = True
             PubParamLicEtVersTRS.NbLicBoitDispo = 1
+            PubParamLicEtVersTRS.NbLicCaptDispo = 1
 
             Call EnregistreLesLogPrg("LICENCE", "IL N'Y A PAS DE LICENCE POUR LE SYSTEME " & PubStNoLcTRS.NoLWin)
 
@@ -429,6 +430,7 @@ PointErr:
         PubParamLicEtVersTRS.NoLicenceTRS = "VERSION DE DEMO"
         PubParamLicEtVersTRS.DemoON = True
         PubParamLicEtVersTRS.NbLicBoitDispo = 1
+        PubParamLicEtVersTRS.NbLicCaptDispo = 1
     End Sub
 
 
