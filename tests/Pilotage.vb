@@ -63,6 +63,9 @@ Public Class Pilotage
         Depart.EnvironmentVariables("PILOTE_DOSSIER") = Dossier
         Depart.EnvironmentVariables("LANG") = "fr_FR.UTF-8"
         Depart.EnvironmentVariables("MONO_IOMAP") = "all"
+        ' Mono's inotify watcher keeps an inotify instance each time the program re-enables its folder watcher (every tick):
+        ' past the user's limit (128) the tick fails and the program restarts. The managed (polling) watcher has no limit.
+        Depart.EnvironmentVariables("MONO_MANAGED_WATCHER") = "1"
         Process.Start(Depart)
         Thread.Sleep(2000)
     End Sub
