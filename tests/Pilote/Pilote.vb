@@ -7,7 +7,8 @@ Imports Microsoft.Win32
 ''' PILOTE_DOSSIER holds script.txt, one rule a line: "text|action" (action after the last |) answers the first open form whose type, title
 ''' or message contains the text (a text starting with "1:" answers once); "@seconds|action" acts once that many seconds after the start of each process.
 ''' Actions, separated by ';': Oui, Non, OK, Annuler (dialog result); texte=... (input box); dossier=... (folder dialog);
-''' clic=Control (click); champ=Control=value (control text); Form.Method (call a form's handler).
+''' clic=Control (click); champ=Control=value (control text); lire=Form.Grid (journals the grid's rows, cells joined by
+''' ",", rows by ";"); Form.Method (call a form's handler).
 ''' registre.txt ("Sub\Name=Value" lines under ParamTRS) is written before the first start, then deleted.
 ''' commande.txt, written by a test while the program runs, holds actions done at once (on the main form), then deleted.
 ''' Written: journal.txt (forms met, actions, "pret" once the program listens for UDP), pids.txt, registre-fin.txt
@@ -116,6 +117,9 @@ Module Pilote
                 Fenetre.BeginInvoke(New MethodInvoker(AddressOf Bouton.PerformClick))
             Case "champ"
                 Fenetre.Controls.Find(Valeur.Split("="c)(0), True)(0).Text = Valeur.Substring(Valeur.IndexOf("="c) + 1)
+            Case "lire"
+                Dim Grille As DataGridView = CType(Application.OpenForms(Valeur.Split("."c)(0)).Controls.Find(Valeur.Split("."c)(1), True)(0), DataGridView)
+                Journal("lire|" & String.Join(";", Grille.Rows.Cast(Of DataGridViewRow).Select(Function(Ligne) String.Join(",", Ligne.Cells.Cast(Of DataGridViewCell).Select(Function(Cellule) Cellule.Value)))))
             Case Else
                 Dim Cible As Form = Application.OpenForms.Cast(Of Form).First(Function(F) F.GetType().Name = Action.Split("."c)(0))
                 Dim Methode As MethodInfo = Cible.GetType().GetMethod(Action.Split("."c)(1), BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public)

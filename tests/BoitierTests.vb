@@ -1,0 +1,195 @@
+Imports System.Data
+Imports System.Net
+Imports System.Net.Sockets
+Imports System.Text
+
+''' <summary>
+''' Machine boxes: the test plays the box (as stubs/Boitier does) with a UdpClient listening on Pilotage.PortUDP - 100,
+''' the port given in its count messages, against the program started with the demo licence.
+''' </summary>
+Public Class BoitierTests
+    Implements IDisposable
+
+    Private ReadOnly Essai As New Pilotage
+    Private ReadOnly Boitier As New UdpClient(Pilotage.PortUDP - 100)
+    ''' <summary>Count message fields after the counter: the box's port, relay 3, and the unread last field.</summary>
+    Private ReadOnly Suite As String = "|" & (Pilotage.PortUDP - 100) & "|3|0"
+    Private ReadOnly Fichier As String = Path.Combine(Essai.Installation, "Base TRS VELDANIA.Accdb")
+    Private Const PointageM01 As String = "SELECT CodeTRS, DateHeureFin IS NULL, CptPceConfDeb, CptPceConfFin, NbPceConf, CptPceNonConfFin, NbPceNonConf, CodeAjout, CodeMAJ FROM Table_PointageTRS WHERE CodeMachine = 'M01' ORDER BY CompteurInfo"
+
+    Private Sub Demarrer(ParamArray Script As String())
+        Essai.Demarrer({"Form_MessageInfo|clic=BtnOK"}.Concat(Script), Essai.Installee())
+        Assert.True(Essai.AttendreJournal("pret"))
+    End Sub
+
+    Private Sub Envoyer(Texte As String)
+        Dim Donnees As Byte() = Encoding.ASCII.GetBytes(Texte)
+        Boitier.Send(Donnees, Donnees.Length, "127.0.0.1", Pilotage.PortUDP)
+    End Sub
+
+    ''' <summary>Rows of the base, each as its values joined by "|" (Null as "").</summary>
+    Private Function Lignes(Sql As String) As String()
+        Return Requete(Fichier, Sql).Rows.Cast(Of DataRow).Select(Function(Ligne) String.Join("|", Ligne.ItemArray.Select(Function(Valeur) Convert.ToString(Valeur, Globalization.CultureInfo.InvariantCulture)))).ToArray()
+    End Function
+
+    ''' <summary>Waits until the query gives Attendu (at most 30 s) and returns what it gives then.</summary>
+    Private Function AttendreLignes(Sql As String, ParamArray Attendu As String()) As String()
+        Dim Fin As Date = Now.AddSeconds(30)
+        Do
+            Dim Resultat As String() = Lignes(Sql)
+            If Resultat.SequenceEqual(Attendu) OrElse Now > Fin Then Return Resultat
+            Threading.Thread.Sleep(250)
+        Loop
+    End Function
+
+    ''' <summary>Today's log Nom (SuiviAppTRS, SuiviJour) under the install's LOGS\yy\MM.</summary>
+    Private Function Log(Nom As String) As String
+        Dim Chemin As String = Path.Combine(Essai.Installation, "LOGS", Format(Now, "yy"), Format(Now, "MM"), Nom & Format(Now, If(Nom = "SuiviJour", "yyyyMMdd", "yyMM")) & ".Log")
+        Return If(File.Exists(Chemin), File.ReadAllText(Chemin), "")
+    End Function
+
+    Private Function AttendreLog(Nom As String, Texte As String) As Boolean
+        Dim Fin As Date = Now.AddSeconds(30)
+        Do Until Log(Nom).Contains(Texte)
+            If Now > Fin Then Return False
+            Threading.Thread.Sleep(250)
+        Loop
+        Return True
+    End Function
+
+    <Fact>
+    Public Sub Comptage_OuvreLaLigneDPRODPuisLaMetAJour()
+        Demarrer()
+        Envoyer("M01#CptPceConf#60#50|125" & Suite)
+        Assert.Equal({"DPROD|1|0|125|125|0|0|AjEnr|1"}, AttendreLignes(PointageM01, "DPROD|1|0|125|125|0|0|AjEnr|1"))
+        ' The open row is written again at most every 10 s.
+        Threading.Thread.Sleep(11000)
+        Envoyer("M01#CptPceConf#60#50|130" & Suite)
+        Envoyer("M01#CptPceNonConf#60#50|2" & Suite)
+        Assert.Equal({"DPROD|1|0|130|130|2|2|AjEnr|1"}, AttendreLignes(PointageM01, "DPROD|1|0|130|130|2|2|AjEnr|1"))
+    End Sub
+
+    <Fact>
+    Public Sub FinDeProduction_FermeDPRODOuvreUnArretEtBloqueLeBoitier()
+        Demarrer()
+        Envoyer("M01#CptPceConf#2#50|125" & Suite)
+        ' After 2 s without message: DPROD closed, ARRETNR opened and, with the default shift hours, turned into ARRET.
+        Dim Attendu As String() = {"DPROD|0|0|125|125|0|0|AjEnr|FnPr", "ARRETNR|0|125|125|0|0|0|FnPr|ArAr", "ARRET|1|125|125|0|0|0|AjEnr|1"}
+        Assert.Equal(Attendu, AttendreLignes(PointageM01, Attendu))
+        ' Blocking: "1" three times to the box's port.
+        Boitier.Client.ReceiveTimeout = 5000
+        Dim Emetteur As New IPEndPoint(IPAddress.Any, 0)
+        For Fois As Integer = 1 To 3
+            Assert.Equal("1", Encoding.ASCII.GetString(Boitier.Receive(Emetteur)))
+        Next
+        Boitier.Client.ReceiveTimeout = 2000
+        Assert.Throws(Of SocketException)(Function() Boitier.Receive(Emetteur))
+    End Sub
+
+    <Fact>
+    Public Sub RedemarrageDuBoitier_FermeLaLigneEtRepartDeZero()
+        Demarrer()
+        Envoyer("M01#CptPceConf#60#50|125" & Suite)
+        Assert.Single(AttendreLignes(PointageM01, "DPROD|1|0|125|125|0|0|AjEnr|1"))
+        ' A lower counter: the row is closed, and the next count opens a row counted from 0 (10 s after the last write).
+        Envoyer("M01#CptPceConf#60#50|3" & Suite)
+        Assert.Equal({"DPROD|0|0|125|125|0|0|AjEnr|RdCtr"}, AttendreLignes(PointageM01, "DPROD|0|0|125|125|0|0|AjEnr|RdCtr"))
+        Envoyer("M01#CptPceConf#60#50|4" & Suite)
+        Dim Attendu As String() = {"DPROD|0|0|125|125|0|0|AjEnr|RdCtr", "DPROD|1|0|4|4|0|0|AjEnr|1"}
+        Assert.Equal(Attendu, AttendreLignes(PointageM01, Attendu))
+        Assert.Contains("RedemCarte", Log("SuiviAppTRS"))
+    End Sub
+
+    <Fact>
+    Public Sub SecondBoitier_PasPrisEnDemo_NoteUneFois()
+        Demarrer()
+        Envoyer("M01#CptPceConf#60#50|125" & Suite)
+        Envoyer("M02#CptPceConf#60#50|40" & Suite)
+        Envoyer("M02#CptPceConf#60#50|41" & Suite)
+        Assert.Single(AttendreLignes(PointageM01, "DPROD|1|0|125|125|0|0|AjEnr|1"))
+        Assert.True(AttendreLog("SuiviAppTRS", "M02#CptPceConf#60#50|40"))
+        Threading.Thread.Sleep(3000)
+        Assert.Single(Log("SuiviAppTRS").Split({vbLf}, StringSplitOptions.None).Where(Function(Ligne) Ligne.Contains("M02") AndAlso Ligne.Contains("n'est pas pris en compte")))
+        Assert.Empty(Lignes("SELECT * FROM Table_PointageTRS WHERE CodeMachine = 'M02'"))
+    End Sub
+
+    <Fact>
+    Public Sub Capteur_AjouteUneValeurPuisLeComptageContinue()
+        Demarrer()
+        Envoyer("M01#CPT01#1234")
+        ' Demo: one sensor, the first seen.
+        Envoyer("M02#CPT01#5")
+        Assert.Equal({"M01|1234"}, AttendreLignes("SELECT CodeMachine, ValCapt01 FROM Table_SuiviCpt01", "M01|1234"))
+        Envoyer("M01#CptPceConf#60#50|125" & Suite)
+        Assert.Equal({"DPROD|1|0|125|125|0|0|AjEnr|1"}, AttendreLignes(PointageM01, "DPROD|1|0|125|125|0|0|AjEnr|1"))
+        Assert.Equal({"M01|1234"}, Lignes("SELECT CodeMachine, ValCapt01 FROM Table_SuiviCpt01"))
+    End Sub
+
+    <Fact>
+    Public Sub CodeBarre_EcritUnFichierChgtOF()
+        Demarrer()
+        ' 1234005: order 1234, operation 5; F is its mod-43 check character.
+        Envoyer("M01#LecCB#1234005F#x")
+        Dim Fin As Date = Now.AddSeconds(30)
+        Dim Fichiers As String() = {}
+        Do While Fichiers.Length = 0 AndAlso Now < Fin
+            Threading.Thread.Sleep(250)
+            Fichiers = Directory.GetFiles(Path.Combine(Essai.Installation, "EchGP"), "ChgtOF*", SearchOption.AllDirectories)
+        Loop
+        Assert.Contains("CodeMachine=M01" & vbCrLf & "CodeTypeOF=REEL" & vbCrLf & "NoOF=1234" & vbCrLf & "NoOP=5" & vbCrLf, File.ReadAllText(Assert.Single(Fichiers)))
+    End Sub
+
+    <Fact>
+    Public Sub Filtre_MessagesRefusesNotesSansRienEnregistrer()
+        Demarrer()
+        ' A "-", a space, a length envelope that does not match, no known tag.
+        Dim Refuses As String() = {"M-01#CptPceConf#60#50|125" & Suite, "M01 #CptPceConf#60#50|125" & Suite, "L9_M01#CptPceConf#60#50|125" & Suite, "M01#BT01|125" & Suite}
+        For Each Texte As String In Refuses
+            Envoyer(Texte)
+        Next
+        For Each Texte As String In Refuses
+            Assert.True(AttendreLog("SuiviJour", "Message suivant ignoré : " & Texte), Texte)
+        Next
+        Threading.Thread.Sleep(2000)
+        Assert.Empty(Lignes("SELECT * FROM Table_PointageTRS"))
+    End Sub
+
+    <Fact>
+    Public Sub SuiviCommunications_ListeLesMessagesFiltres()
+        Demarrer("Suivi communications|champ=FiltreMessage=M01#")
+        Essai.Commande("Formulaire_SuiviTRS.ElementMenuSuiviCom_Click")
+        Assert.True(Essai.AttendreJournal("Form_SuiviComFiltre|"))
+        Envoyer("M02#CptPceConf#60#50|40" & Suite)
+        Envoyer("M01#CptPceConf#60#50|125" & Suite)
+        Threading.Thread.Sleep(1000)
+        Essai.Commande("lire=Form_SuiviComFiltre.ListeDenierMessage")
+        Assert.True(Essai.AttendreJournal("lire|"))
+        Dim Liste As String = Essai.Lire("journal.txt").Split({"lire|"}, StringSplitOptions.None)(1).Split({vbLf}, StringSplitOptions.None)(0)
+        Assert.StartsWith("M01#CptPceConf#60#50|125" & Suite & "," & Format(Now, "dd/MM/yyyy"), Liste)
+        Assert.Contains(",127.0.0.1", Liste)
+        Assert.DoesNotContain("M02", Liste)
+    End Sub
+
+    <Fact>
+    Public Sub OutilsSysteme_AllumeEtEteintEnvoient1Puis6()
+        ' The buttons send to port 8801, fixed in the code.
+        Using Ecoute As New UdpClient(8801)
+            Demarrer("Merci d'entrer l'adresse IP|texte=127.0.0.1")
+            Essai.Commande("Formulaire_SuiviTRS.ElementMenuOutilSysteme_Click")
+            Essai.Commande("Form_OutilSysteme.BtnAllume_Click")
+            Ecoute.Client.ReceiveTimeout = 10000
+            Dim Emetteur As New IPEndPoint(IPAddress.Any, 0)
+            Assert.Equal("1", Encoding.ASCII.GetString(Ecoute.Receive(Emetteur)))
+            Essai.Commande("Form_OutilSysteme.BtnEteint_Click")
+            Assert.Equal("6", Encoding.ASCII.GetString(Ecoute.Receive(Emetteur)))
+        End Using
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Essai.Commande("Formulaire_SuiviTRS.QUITTERToolStripMenuItem_Click")
+        Dim Journal As String = Essai.Attendre(30)
+        Boitier.Close()
+        ' No restart (a second start would journal "pret" again).
+        Assert.Single(Journal.Split({vbLf}, StringSplitOptions.None).Where(Function(Ligne) Ligne.EndsWith("|pret")))
+    End Sub
+End Class
