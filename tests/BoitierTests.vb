@@ -116,12 +116,14 @@ Public Class BoitierTests
     <Fact>
     Public Sub Capteur_AjouteUneValeurPuisLeComptageContinue()
         Demarrer()
+        Envoyer("M01#CptPceConf#60#50|125" & Suite)
+        Assert.Single(AttendreLignes(PointageM01, "DPROD|1|0|125|125|0|0|AjEnr|1"))
         Envoyer("M01#CPT01#1234")
         ' Demo: one sensor, the first seen.
         Envoyer("M02#CPT01#5")
         Assert.Equal({"M01|1234"}, AttendreLignes("SELECT CodeMachine, ValCapt01 FROM Table_SuiviCpt01", "M01|1234"))
-        Envoyer("M01#CptPceConf#60#50|125" & Suite)
-        Assert.Equal({"DPROD|1|0|125|125|0|0|AjEnr|1"}, AttendreLignes(PointageM01, "DPROD|1|0|125|125|0|0|AjEnr|1"))
+        Envoyer("M01#CptPceConf#60#50|130" & Suite)
+        Assert.Equal({"DPROD|1|0|130|130|0|0|AjEnr|1"}, AttendreLignes(PointageM01, "DPROD|1|0|130|130|0|0|AjEnr|1"))
         Assert.Equal({"M01|1234"}, Lignes("SELECT CodeMachine, ValCapt01 FROM Table_SuiviCpt01"))
     End Sub
 
