@@ -187,6 +187,30 @@ Public Class BoitierTests
         End Using
     End Sub
 
+    ''' <summary>
+    ''' The day split: the program starts 20 s before midnight, or before the hour of HeureArret01, on a clock set by libfaketime.
+    ''' The open row is closed one second before and continued from that time.
+    ''' </summary>
+    <Theory>
+    <InlineData(0)>
+    <InlineData(6)>
+    Public Sub ScissionDuJour_FermeLesLignesOuvertesEtLesContinue(Heure As Integer)
+        Dim Coupure As Date = Today.AddDays(If(Heure = 0, 1, 0)).AddHours(Heure)
+        Dim Registre As List(Of String) = Essai.Installee()
+        Registre.Add("HeureArret01=" & Heure)
+        Environment.SetEnvironmentVariable("LD_PRELOAD", "/usr/lib/x86_64-linux-gnu/faketime/libfaketimeMT.so.1")
+        Environment.SetEnvironmentVariable("FAKETIME", Format(Coupure.AddSeconds(-20), "@yyyy-MM-dd HH:mm:ss"))
+        Essai.Demarrer({"Form_MessageInfo|clic=BtnOK"}, Registre)
+        Environment.SetEnvironmentVariable("LD_PRELOAD", Nothing)
+        Environment.SetEnvironmentVariable("FAKETIME", Nothing)
+        Assert.True(Essai.AttendreJournal("pret"))
+        Envoyer("M01#CptPceConf#600#50|125" & Suite)
+        ' The start shown is the continuation's; the first row's depends on the start-up time.
+        Dim Heures As String = "SELECT CodeTRS, CASE CodeAjout WHEN 'ScJr' THEN datetime(round((DateHeureDebut - 25569) * 86400), 'unixepoch') END, datetime(round((DateHeureFin - 25569) * 86400), 'unixepoch'), CodeAjout, CodeMAJ FROM Table_PointageTRS ORDER BY CompteurInfo"
+        Dim Attendu As String() = {"DPROD||" & Format(Coupure.AddSeconds(-1), "yyyy-MM-dd HH:mm:ss") & "|AjEnr|ScJr", "DPROD|" & Format(Coupure, "yyyy-MM-dd HH:mm:ss") & "||ScJr|1"}
+        Assert.Equal(Attendu, AttendreLignes(Heures, Attendu))
+    End Sub
+
     Public Sub Dispose() Implements IDisposable.Dispose
         Essai.Commande("Formulaire_SuiviTRS.QUITTERToolStripMenuItem_Click")
         Dim Journal As String = Essai.Attendre(30)
