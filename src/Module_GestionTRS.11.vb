@@ -242,7 +242,7 @@ Partial Module Module_GestionTRS
         If CptPceEnPassage Then
             '07/08/2024
             SuiviAppliVELDANIARoutine22("EnrSuiviNiv10", "EnregistreMessageUDPDansFileAttente.VerifSiMessCpt24PrisEnCpte TexteRecu:" & TexteRecu)
-            ' A counter message already taken into account is dropped here.
+            ' A sensor that holds no sensor licence (demo: any but the first seen) is dropped here.
             If Not VerifSiMessCpt24PrisEnCpte(TexteRecu) Then
                 Return
             End If
