@@ -243,9 +243,10 @@ Partial Module Module_GestionTRS
             Case "FinARRETNR"
 
                 ' Ending a stop with no marker file does nothing. The deletion is permanent and
-                ' skips the recycle bin.
+                ' skips the recycle bin. File.Delete, as FileSystem.DeleteFile with a UI option
+                ' does not take "\" as a separator off Windows.
                 If My.Computer.FileSystem.FileExists(CheminEtNomFich) = True Then
-                    My.Computer.FileSystem.DeleteFile(CheminEtNomFich, Microsoft.VisualBasic.FileIO.UIOption.OnlyErrorDialogs, Microsoft.VisualBasic.FileIO.RecycleOption.DeletePermanently)
+                    System.IO.File.Delete(CheminEtNomFich)
                 End If
 
             ' Any other action is ignored.
