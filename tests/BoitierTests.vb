@@ -84,6 +84,13 @@ Public Class BoitierTests
         Next
         Boitier.Client.ReceiveTimeout = 2000
         Assert.Throws(Of SocketException)(Function() Boitier.Receive(Emetteur))
+        ' The tablets' stop marker lasts until the production starts again.
+        Dim Marqueur As String = Path.Combine(Essai.Installation, "EchTab", "Machines", "M01", "ArretNR.Txt")
+        Assert.True(File.Exists(Marqueur))
+        Envoyer("M01#CptPceConf#60#50|130" & Suite)
+        Attendu = {Attendu(0), Attendu(1), "ARRET|0|125|125|0|0|0|AjEnr|ErPr", "DPROD|1|125|130|5|0|0|AjEnr|1"}
+        Assert.Equal(Attendu, AttendreLignes(PointageM01, Attendu))
+        Assert.False(File.Exists(Marqueur))
     End Sub
 
     <Fact>
