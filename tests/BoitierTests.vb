@@ -62,8 +62,7 @@ Public Class BoitierTests
         Demarrer()
         Envoyer("M01#CptPceConf#60#50|125" & Suite)
         Assert.Equal({"DPROD|1|0|125|125|0|0|AjEnr|1"}, AttendreLignes(PointageM01, "DPROD|1|0|125|125|0|0|AjEnr|1"))
-        ' The open row is written again at most every 10 s.
-        Threading.Thread.Sleep(11000)
+        ' The open row is written again 10 s after its last write.
         Envoyer("M01#CptPceConf#60#50|130" & Suite)
         Envoyer("M01#CptPceNonConf#60#50|2" & Suite)
         Assert.Equal({"DPROD|1|0|130|130|2|2|AjEnr|1"}, AttendreLignes(PointageM01, "DPROD|1|0|130|130|2|2|AjEnr|1"))
