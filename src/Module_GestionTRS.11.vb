@@ -242,7 +242,7 @@ Partial Module Module_GestionTRS
         If CptPceEnPassage Then
             '07/08/2024
             SuiviAppliVELDANIARoutine22("EnrSuiviNiv10", "EnregistreMessageUDPDansFileAttente.VerifSiMessCpt24PrisEnCpte TexteRecu:" & TexteRecu)
-            ' A counter message already taken into account is dropped here.
+            ' A sensor that holds no sensor licence (demo: any but the first seen) is dropped here.
             If Not VerifSiMessCpt24PrisEnCpte(TexteRecu) Then
                 Return
             End If
@@ -541,7 +541,7 @@ ErrGravity:
             Dim MyFile1 As StreamWriter
             MyFile1 = New StreamWriter(NomFicLog, True)
 
-            TexteAEcrire = VB.Format(Now, "dd/MM/yyyy HH:mm:ss") & "|" & AdresseIP & "|" & TexteRecu
+            TexteAEcrire = VB.Format(Now, "dd/MM/yyyy HH:mm:ss") & "|" & AdresseIP & "|" & Message
 
             MyFile1.WriteLine(TexteAEcrire)
 
@@ -573,7 +573,7 @@ ErrGravity:
         Dim MyFile As StreamWriter
         MyFile = New StreamWriter(NomFicLog, True)
 
-        TexteAEcrire = VB.Format(Now, "dd/MM/yyyy HH:mm:ss") & "|" & TexteRecu
+        TexteAEcrire = VB.Format(Now, "dd/MM/yyyy HH:mm:ss") & "|" & Message
 
         MyFile.WriteLine(TexteAEcrire)
 

@@ -7,9 +7,9 @@ Imports Microsoft.Win32
 ''' PILOTE_DOSSIER holds script.txt, one rule a line: "text|action" (action after the last |) answers the first open form whose type, title
 ''' or message contains the text (a text starting with "1:" answers once); "@seconds|action" acts once that many seconds after the start of each process.
 ''' Actions, separated by ';': Oui, Non, OK, Annuler (dialog result); texte=... (input box); dossier=... (folder dialog);
-''' clic=Control (click); champ=Control=value (control text, or True/False for a check box); lire=Control (text or checked state to the journal);
-''' Form.Method (call a form's handler; a Validating handler's Cancel goes to the journal); "FormType:" before an
-''' action aims it at that open form.
+''' clic=Control (click); champ=Control=value (control text, or True/False for a check box); lire=Control (text, checked
+''' state, or a grid's rows, cells joined by ",", rows by ";", to the journal); Form.Method (call a form's handler; a
+''' Validating handler's Cancel goes to the journal); "FormType:" before an action aims it at that open form.
 ''' registre.txt ("Sub\Name=Value" lines under ParamTRS) is written before the first start, then deleted.
 ''' commande.txt, written by a test while the program runs, holds actions done at once (on the main form), then deleted.
 ''' Written: journal.txt (forms met, actions, "pret" once the program listens for UDP), pids.txt, registre-fin.txt
@@ -130,7 +130,11 @@ Module Pilote
                 End If
             Case "lire"
                 Dim Controle As Control = Fenetre.Controls.Find(Valeur, True)(0)
-                Journal("lire|" & Valeur & "|" & If(TypeOf Controle Is CheckBox, CStr(CType(Controle, CheckBox).Checked), Controle.Text))
+                If TypeOf Controle Is DataGridView Then
+                    Journal("lire|" & Valeur & "|" & String.Join(";", CType(Controle, DataGridView).Rows.Cast(Of DataGridViewRow).Select(Function(Ligne) String.Join(",", Ligne.Cells.Cast(Of DataGridViewCell).Select(Function(Cellule) Cellule.Value)))))
+                Else
+                    Journal("lire|" & Valeur & "|" & If(TypeOf Controle Is CheckBox, CStr(CType(Controle, CheckBox).Checked), Controle.Text))
+                End If
             Case Else
                 Dim Formulaire As Form = Application.OpenForms.Cast(Of Form).First(Function(F) F.GetType().Name = Action.Split("."c)(0))
                 Dim Methode As MethodInfo = Formulaire.GetType().GetMethod(Action.Split("."c)(1), BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public)
