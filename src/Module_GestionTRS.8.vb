@@ -552,11 +552,8 @@ Partial Module Module_GestionTRS
                 EnregistreMessageUDPDansBDD = True
                 GoTo FinEnregistre
 
-            ' On success neither call here jumps to FinEnregistre, and Visual Basic cases do not
-            ' fall through. Execution therefore continues into the machine section below with
-            ' NoMachine. If that machine has an open row,
-            ' EnregistreMessageUDPDansBDDScindeTempsSiEnrHeureFin runs for it before True is
-            ' returned. With NoMachine left at 0, this relies on LsMachine(0) existing.
+            ' The split covers every machine's open row; the action ends here, as the machine
+            ' section below is for one machine and NoMachine is 0.
             Case "ScindeJournee" '--------------------------------------------------------------------------------------------
                 If ByValShortParam = 0 Then
                     If EnregistreMessageUDPDansBDDScindeJournee(PubBDDTable, PubConnexionBDD, 0) = False Then
@@ -569,6 +566,8 @@ Partial Module Module_GestionTRS
                         GoTo FinEnregistre
                     End If
                 End If
+                EnregistreMessageUDPDansBDD = True
+                GoTo FinEnregistre
 
             Case "RecalculeIndex" '--------------------------------------------------------------------------------------------
                 PubCptPointDynamiqueMax = BDDAccessRafraichirLesIndex(PubBDDTable)

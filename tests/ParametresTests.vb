@@ -31,7 +31,7 @@ Public Class ParametresTests
     Public Sub ParametresApplication_EnregistresPuisRelusAuDemarrageSuivant()
         Dim Essai As New Pilotage
         Dim Registre As List(Of String) = Essai.Installee()
-        Dim Valeurs As String() = {"HeureArret01=5", "HeureArret02=14", "LigneCdeCompactage=sqlite3 base VACUUM", "CaseACocherCompactageMardi=True", "ProviderAccess=Microsoft.Jet.OLEDB.4.0"}
+        Dim Valeurs As String() = {"HeureArret01=5", "HeureArret02=14", "LigneCdeCompactage=sqlite3 base VACUUM", "CaseACocherPreRensCodeArret=True", "ProviderAccess=Microsoft.Jet.OLEDB.4.0"}
         Essai.Demarrer(Demarrage.Concat({"Paramètres enregistrés|OK"}), Registre)
         Assert.True(Essai.AttendreJournal("pret"))
         Essai.Commande("Formulaire_SuiviTRS.ElementMenuParamApplication_Click")
