@@ -87,7 +87,7 @@ Public Module Module_Commun
     ''' </summary>
     Public Function RenvoiDossierPourUnCheminFichierComplet(ByVal CheminComplet As String, ByRef NomFichier As String, ByRef Extension As String) As String
         If String.IsNullOrEmpty(CheminComplet) Then Return ""
-        Dim PosSep As Integer = InStrRev(CheminComplet, "\")
+        Dim PosSep As Integer = Math.Max(InStrRev(CheminComplet, "\"), InStrRev(CheminComplet, "/"))
         NomFichier = Mid(CheminComplet, PosSep + 1)
         Dim PosPoint As Integer = InStrRev(NomFichier, ".")
         Extension = If(PosPoint > 0, Mid(NomFichier, PosPoint + 1), "")
