@@ -240,8 +240,9 @@ Partial Module Module_GestionTRS
             NoMachine = NbMachine
             Call EnregistreLesLogPrg("NvelMac", "Fonction VerifieLsMachine , Ajout de la machine " & CodeMachine)
             LsMachine(NoMachine).CodeMachine = CodeMachine
-            ' A new machine starts at -1 dynamic points.
+            ' A new machine starts with no open row and no OF recap row (-1).
             LsMachine(NoMachine).CptPointDynamique = -1
+            LsMachine(NoMachine).CptDynTbOFRecap = -1
             ' This call runs before the licence test below, because MacSuiviON is read from the
             ' slot afterwards. On a freshly added slot it is False unless this call sets it.
             EnregistreMessageUDPDansBDD(NoMachine, "MiseAjourDonneeMacEtPlan", False, 0, Date.MinValue, Date.MinValue)
