@@ -43,7 +43,9 @@ Public Class Pilotage
         For Each Fichier As String In Directory.GetFiles(Modele.Installation, "*", SearchOption.AllDirectories)
             File.Copy(Fichier, Installation & Fichier.Substring(Modele.Installation.Length))
         Next
-        Return New List(Of String) From {"CheminEnNomBDDTrs=" & Installation & "\Base TRS VELDANIA.Accdb", "DossierEchangeGPSuiviTRS=" & Installation & "\EchGP", "DossierEchangeTabletteTRS=" & Installation & "\EchTab", "NoDeSocketUDP=" & PortUDP}
+        ' The exchange folder with the system's separator: MONO_IOMAP does not reach the watcher, which under Mono can't watch
+        ' a path written with "\" (no event, and one inotify instance lost at each start).
+        Return New List(Of String) From {"CheminEnNomBDDTrs=" & Installation & "\Base TRS VELDANIA.Accdb", "DossierEchangeGPSuiviTRS=" & Path.Combine(Installation, "EchGP"), "DossierEchangeTabletteTRS=" & Installation & "\EchTab", "NoDeSocketUDP=" & PortUDP}
     End Function
 
     ''' <summary>Runs the program until every process ends (at most DelaiMax seconds) and returns the journal of dialogs.</summary>
