@@ -664,6 +664,15 @@ PrGstErr:
 
     End Sub
 
+    ''' <summary>
+    ''' A file written into the GPAO exchange folder is processed at once; the tick goes on polling the folder.
+    ''' </summary>
+    Private Sub ObservateurFichierEchangeGPAO_Changed(ByVal sender As Object, ByVal e As System.IO.FileSystemEventArgs) Handles ObservateurFichierEchangeGPAO.Changed
+
+        TraiteFichierEchangeGPAOTRS(False)
+
+    End Sub
+
     Public Const PubAdresseVersionAppliClef As String = "AdresseVersionAppli"
 
     ''' <summary>
