@@ -203,7 +203,7 @@ Partial Module Module_GestionTRS
                                         Select Case TbDeTb(3)
                                             Case "NoTxtAffTab"
                                                 CptAtt = Val(Lecteur.Value)
-                                                LsAtHTML(NbAtHTML).NoTxtAffTab = CptAtt
+                                                LsAtHTML(CptAtHTML).NoTxtAffTab = CptAtt
                                             Case "FicMod"
                                                 If Right$(DossierEchangeTabletteTRS, 1) = "\" Then
                                                     ChaineFicHTML = DossierEchangeTabletteTRS & Dimen(Lecteur.Value, True, True)
