@@ -297,12 +297,12 @@ Partial Module Module_GestionTRS
                                         End If
                                 End Select
                             Case "ParAdp"
-                                Select Case TbDeTb(1)
+                                Select Case TbDeTb(2)
                                     Case "NbADP"
                                         .NbADP = Lecteur.Value
                                         ReDim .LsADP(.NbADP)
                                     Case "ParAdp01", "ParAdp02", "ParAdp03", "ParAdp04", "ParAdp05", "ParAdp06", "ParAdp07", "ParAdp08", "ParAdp09", "ParAdp10"
-                                        If UCase(TbDeTb(2)) = UCase("TxtOFOP") Then .LsADP(CInt(Right$(TbDeTb(2), 2))).TxtOFOP = Dimen(Lecteur.Value, True, True)
+                                        If UCase(TbDeTb(3)) = UCase("TxtOFOP") Then .LsADP(CInt(Right$(TbDeTb(2), 2))).TxtOFOP = Dimen(Lecteur.Value, True, True)
                                 End Select
                         End Select
                     Case Xml.XmlNodeType.EndElement 'Display end of Element
