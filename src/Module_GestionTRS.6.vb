@@ -20,7 +20,6 @@ Partial Module Module_GestionTRS
     Public Structure StValeurCondition
         Public TrouveON As Boolean
         Public ValeurLong As Long
-        Public ValeurSingle As Single
         Public ValeurString As String
     End Structure
 
@@ -224,7 +223,7 @@ Partial Module Module_GestionTRS
                     ' Found only when the order data is valid and the planned cycle time is
                     ' positive. A zero time counts as no value.
                     If RecupDonneeOF.DonneeOK = True And RecupDonneeOF.TpsCyclePrevEnS > 0 Then
-                        ConnexionGPOuERPTestConditionValeur.ValeurSingle = RecupDonneeOF.TpsCyclePrevEnS
+                        ConnexionGPOuERPTestConditionValeur.ValeurLong = RecupDonneeOF.TpsCyclePrevEnS
                         ConnexionGPOuERPTestConditionValeur.TrouveON = True
                     Else
                         ConnexionGPOuERPTestConditionValeur.TrouveON = False
