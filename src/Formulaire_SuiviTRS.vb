@@ -1512,7 +1512,8 @@ GestionErreur:
                 On Error GoTo GestionErreur
             End If
 
-            ObservateurFichierEchangeGPAO.Path = DossierEchangeInfoGPAFC
+            ' The watcher does not take "\" as a separator off Windows (the file API here does).
+            ObservateurFichierEchangeGPAO.Path = DossierEchangeInfoGPAFC.Replace("\", IO.Path.DirectorySeparatorChar)
             ObservateurFichierEchangeGPAO.IncludeSubdirectories = False  'On ne regarde que le dossier source et ps les sous dossiers
             ObservateurFichierEchangeGPAO.Filter = "*.TXT"
             ObservateurFichierEchangeGPAO.NotifyFilter = NotifyFilters.FileName Or NotifyFilters.DirectoryName Or NotifyFilters.Attributes Or NotifyFilters.Size Or NotifyFilters.LastWrite Or NotifyFilters.LastAccess Or NotifyFilters.CreationTime

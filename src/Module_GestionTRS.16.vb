@@ -509,9 +509,8 @@ Partial Module Module_GestionTRS
 
                                                         '=== Fichier associé présent à effacer
                                                         If CheminDansDossier(DossierEchangeTabletteTRS, NomFicAssoc) AndAlso My.Computer.FileSystem.FileExists(NomFicAssoc) Then
-                                                            My.Computer.FileSystem.DeleteFile(NomFicAssoc,
-                                                                                              Microsoft.VisualBasic.FileIO.UIOption.OnlyErrorDialogs,
-                                                                                              Microsoft.VisualBasic.FileIO.RecycleOption.DeletePermanently)
+                                                            ' File.Delete, as FileSystem.DeleteFile with a UI option does not take "\" as a separator off Windows.
+                                                            System.IO.File.Delete(NomFicAssoc)
                                                         End If
 
                                                     End If
@@ -545,9 +544,8 @@ Partial Module Module_GestionTRS
 
                                                         '=== Fichier associé présent à effacer
                                                         If CheminDansDossier(DossierEchangeTabletteTRS, NomFicAssoc) AndAlso My.Computer.FileSystem.FileExists(NomFicAssoc) Then
-                                                            My.Computer.FileSystem.DeleteFile(NomFicAssoc,
-                                                                                              Microsoft.VisualBasic.FileIO.UIOption.OnlyErrorDialogs,
-                                                                                              Microsoft.VisualBasic.FileIO.RecycleOption.DeletePermanently)
+                                                            ' File.Delete, as FileSystem.DeleteFile with a UI option does not take "\" as a separator off Windows.
+                                                            System.IO.File.Delete(NomFicAssoc)
                                                         End If
 
                                                     End If

@@ -78,8 +78,13 @@ Public Class EchangeTests
     Public Sub ANCTRS_PrendEnCompteLArretDeLaMachine()
         Dim Essai As Pilotage = Lancer()
         Using Boite As UdpClient = Boitier(Essai)
-            Deposer(Essai, "ANCTRS01.TXT", "CODEMACHINE=M01")
+            ' The file named by NOMFICASUP, inside the tablet folder, is deleted.
+            Dim ASupprimer As String = Chemin(Essai, "EchTab", "Machines", "M01", "Vu.Txt")
+            Directory.CreateDirectory(Path.GetDirectoryName(ASupprimer))
+            File.WriteAllText(ASupprimer, "")
+            Deposer(Essai, "ANCTRS01.TXT", "CODEMACHINE=M01", "NOMFICASUP=Machines\M01\Vu.Txt")
             Assert.True(Attendre(Function() File.Exists(Archive(Essai, "ANCTRS01.TXT", "M01"))))
+            Assert.False(File.Exists(ASupprimer))
             Assert.Equal({"DPROD|True|TNrP"}, Lignes(Essai, "SELECT CodeTRS, TravailNRPrisEnCompte, CodeMAJ FROM Table_PointageTRS WHERE CodeMachine = 'M01'"))
             Assert.Contains("DPROD|65280|1|", File.ReadAllText(Chemin(Essai, "EchTab", "Machines", "M01.Txt")))
         End Using

@@ -45,7 +45,7 @@ Public Class Pilotage
         Next
         ' The exchange folder with the system's separator: MONO_IOMAP does not reach the watcher, which under Mono can't watch
         ' a path written with "\" (no event, and one inotify instance lost at each start).
-        Return New List(Of String) From {"CheminEnNomBDDTrs=" & Installation & "\Base TRS VELDANIA.Accdb", "DossierEchangeGPSuiviTRS=" & Path.Combine(Installation, "EchGP"), "DossierEchangeTabletteTRS=" & Installation & "\EchTab", "NoDeSocketUDP=" & PortUDP}
+        Return New List(Of String) From {"CheminEnNomBDDTrs=" & Installation & "\Base TRS VELDANIA.Accdb", "DossierEchangeGPSuiviTRS=" & Installation & "\EchGP", "DossierEchangeTabletteTRS=" & Installation & "\EchTab", "NoDeSocketUDP=" & PortUDP}
     End Function
 
     ''' <summary>Runs the program until every process ends (at most DelaiMax seconds) and returns the journal of dialogs.</summary>
@@ -65,9 +65,6 @@ Public Class Pilotage
         Depart.EnvironmentVariables("PILOTE_DOSSIER") = Dossier
         Depart.EnvironmentVariables("LANG") = "fr_FR.UTF-8"
         Depart.EnvironmentVariables("MONO_IOMAP") = "all"
-        ' Mono's inotify watcher keeps an inotify instance each time the program re-enables its folder watcher (every tick):
-        ' past the user's limit (128) the tick fails and the program restarts. The managed (polling) watcher has no limit.
-        Depart.EnvironmentVariables("MONO_MANAGED_WATCHER") = "1"
         Process.Start(Depart)
         Thread.Sleep(2000)
     End Sub
