@@ -12,8 +12,7 @@ Public Class BaseTests
 
         Essai.Demarrer(Demarrage.Concat({"Confirmez-vous|Oui", "délicate|Oui", "Mise à jour application TRS terminée|OK"}), Registre)
         Assert.True(Essai.AttendreJournal("pret"))
-        Essai.Commande("Formulaire_SuiviTRS.QUITTERToolStripMenuItem_Click")
-        Dim Journal As String = Essai.Attendre()
+        Dim Journal As String = Essai.Quitter()
         Assert.Single(Journal.Split({vbLf}, StringSplitOptions.None).Where(Function(Ligne) Ligne.Contains("Confirmez-vous")))
         Assert.Contains("Version 31", Journal)
         Dim Revisions As DataTable = Requete(Fichier, "SELECT NoRevision FROM Table_RevisionBaseDeDonnee ORDER BY NoRevision")
@@ -22,8 +21,7 @@ Public Class BaseTests
         ' The next start finds revision 31 and asks nothing.
         Essai.Demarrer(Demarrage)
         Assert.True(Essai.AttendreJournal("pret"))
-        Essai.Commande("Formulaire_SuiviTRS.QUITTERToolStripMenuItem_Click")
-        Assert.DoesNotContain("Confirmez-vous", Essai.Attendre())
+        Assert.DoesNotContain("Confirmez-vous", Essai.Quitter())
     End Sub
 
     <Fact>

@@ -218,8 +218,7 @@ Public Class BoitierTests
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        Essai.Commande("Formulaire_SuiviTRS.QUITTERToolStripMenuItem_Click")
-        Dim Journal As String = Essai.Attendre(30)
+        Dim Journal As String = Essai.Quitter(30)
         Boitier.Close()
         ' No restart (a second start would journal "pret" again).
         Assert.Single(Journal.Split({vbLf}, StringSplitOptions.None).Where(Function(Ligne) Ligne.EndsWith("|pret")))

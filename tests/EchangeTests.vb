@@ -233,8 +233,7 @@ Public Class EchangeTests
 
     ''' <summary>Quits the program and checks that it never restarted.</summary>
     Private Shared Sub Quitter(Essai As Pilotage)
-        Essai.Commande("Formulaire_SuiviTRS.QUITTERToolStripMenuItem_Click")
-        Assert.Single(Essai.Attendre().Split({vbLf}, StringSplitOptions.None).Where(Function(Ligne) Ligne.Contains("|Formulaire_SuiviTRS|")))
+        Assert.Single(Essai.Quitter().Split({vbLf}, StringSplitOptions.None).Where(Function(Ligne) Ligne.Contains("|Formulaire_SuiviTRS|")))
     End Sub
 
     Private Shared Function Chemin(Essai As Pilotage, ParamArray Parties As String()) As String

@@ -19,8 +19,7 @@ Public Class ParametresTests
         Essai.Commande("Form_ParametreApplication.BoutonCompacter_Click")
         ' The program restarts, runs the command before opening the base, then goes on.
         Assert.True(Essai.AttendreJournal("pret", 90, 2))
-        Essai.Commande("Formulaire_SuiviTRS.QUITTERToolStripMenuItem_Click")
-        Essai.Attendre()
+        Essai.Quitter()
         Assert.True(New FileInfo(Fichier).Length < Taille / 4)
         Dim Registre2 As String = Essai.Lire("registre-fin.txt")
         Assert.Contains("CompactageDemandeON=0", Registre2)
@@ -37,15 +36,13 @@ Public Class ParametresTests
         Essai.Commande("Formulaire_SuiviTRS.ElementMenuParamApplication_Click")
         Essai.Commande(String.Join(";", Valeurs.Select(Function(Valeur) "Form_ParametreApplication:champ=" & Valeur)) & ";Form_ParametreApplication:clic=EnregistrerLesParametre")
         Assert.True(Essai.AttendreJournal("Paramètres enregistrés"))
-        Essai.Commande("Formulaire_SuiviTRS.QUITTERToolStripMenuItem_Click")
-        Essai.Attendre()
+        Essai.Quitter()
 
         Essai.Demarrer(Demarrage)
         Assert.True(Essai.AttendreJournal("pret"))
         Essai.Commande("Formulaire_SuiviTRS.ElementMenuParamApplication_Click")
         Essai.Commande(String.Join(";", Valeurs.Select(Function(Valeur) "Form_ParametreApplication:lire=" & Valeur.Split("="c)(0))))
-        Essai.Commande("Formulaire_SuiviTRS.QUITTERToolStripMenuItem_Click")
-        Dim Journal As String = Essai.Attendre()
+        Dim Journal As String = Essai.Quitter()
         For Each Valeur As String In Valeurs
             Assert.Contains("lire|" & Valeur.Replace("=", "|"), Journal)
         Next
@@ -63,8 +60,7 @@ Public Class ParametresTests
             Assert.True(Essai.AttendreJournal("HeureArret" & Cas(1) & "_Validating|Cancel=" & Cas(2)), Cas(0))
         Next
         Essai.Commande("Form_ParametreApplication:lire=HeureArret01")
-        Essai.Commande("Formulaire_SuiviTRS.QUITTERToolStripMenuItem_Click")
-        Dim Journal As String = Essai.Attendre()
+        Dim Journal As String = Essai.Quitter()
         Assert.Equal(3, Journal.Split({vbLf}, StringSplitOptions.None).Count(Function(Ligne) Ligne.Contains("Valeur incorrecte")))
         Assert.Contains("lire|HeureArret01|7", Journal)
     End Sub
@@ -79,8 +75,7 @@ Public Class ParametresTests
         Essai.Commande("Form_ParametreApplication.BtnParamParDef_Click")
         Assert.True(Essai.AttendreJournal("Form_ParametreParDefaut"))
         Essai.Commande("Form_ParametreParDefaut:champ=HeureFinEquipe02SA=22:15:00;Form_ParametreParDefaut:clic=BtnEnrParametre")
-        Essai.Commande("Formulaire_SuiviTRS.QUITTERToolStripMenuItem_Click")
-        Essai.Attendre()
+        Essai.Quitter()
         Assert.Contains("HeureFinEquipe02SA=22:15:00", Essai.Lire("registre-fin.txt"))
 
         Essai.Demarrer(Demarrage)
@@ -89,8 +84,7 @@ Public Class ParametresTests
         Essai.Commande("Form_ParametreApplication.BtnParamParDef_Click")
         Assert.True(Essai.AttendreJournal("Form_ParametreParDefaut"))
         Essai.Commande("Form_ParametreParDefaut:lire=HeureFinEquipe02SA;Form_ParametreParDefaut:lire=HeureFinEquipe02VE")
-        Essai.Commande("Formulaire_SuiviTRS.QUITTERToolStripMenuItem_Click")
-        Dim Journal As String = Essai.Attendre()
+        Dim Journal As String = Essai.Quitter()
         Assert.Contains("lire|HeureFinEquipe02SA|22:15:00", Journal)
         Assert.Contains("lire|HeureFinEquipe02VE|00:00:00", Journal)
     End Sub
@@ -102,23 +96,20 @@ Public Class ParametresTests
         Dim Versions As String = Path.Combine(Essai.Dossier, "versions.txt")
         File.WriteAllText(Versions, "Autre_Appli=1" & vbCrLf & "Gestion_TRS_16=26-01-05 09:00 - BDD : 32" & vbCrLf)
         Registre.Add("AdresseVersionAppli=" & Versions)
-        Dim APropos As String() = {"Form_APropos|lire=Version;lire=TextBoxSuiviApp;Annuler"}
-        Essai.Demarrer(Demarrage.Concat(APropos), Registre)
-        Assert.True(Essai.AttendreJournal("pret"))
-        Essai.Commande("Formulaire_SuiviTRS.ElementMenuAPropos_Click")
-        Assert.True(Essai.AttendreJournal("lire|TextBoxSuiviApp"))
-        Essai.Commande("Formulaire_SuiviTRS.QUITTERToolStripMenuItem_Click")
-        Dim Journal As String = Essai.Attendre()
+        ' Starts the program, opens A propos and quits; returns the journal.
+        Dim APropos = Function(Reglages As IEnumerable(Of String)) As String
+                          Essai.Demarrer(Demarrage.Concat({"Form_APropos|lire=Version;lire=TextBoxSuiviApp;Annuler"}), Reglages)
+                          Assert.True(Essai.AttendreJournal("pret"))
+                          Essai.Commande("Formulaire_SuiviTRS.ElementMenuAPropos_Click")
+                          Assert.True(Essai.AttendreJournal("lire|TextBoxSuiviApp"))
+                          Return Essai.Quitter()
+                      End Function
+        Dim Journal As String = APropos(Registre)
         Assert.Contains("lire|Version|Version 25-02-24 11:05 - BDD : 31", Journal)
         Assert.Contains("Version actuelle : 26-01-05 09:00 - BDD : 32", Journal)
         Assert.Contains("Application démarrée le " & Format(Now, "dddd dd/MM/yyyy"), Journal)
 
-        Essai.Demarrer(Demarrage.Concat(APropos), {"AdresseVersionAppli="})
-        Assert.True(Essai.AttendreJournal("pret"))
-        Essai.Commande("Formulaire_SuiviTRS.ElementMenuAPropos_Click")
-        Assert.True(Essai.AttendreJournal("lire|TextBoxSuiviApp"))
-        Essai.Commande("Formulaire_SuiviTRS.QUITTERToolStripMenuItem_Click")
-        Journal = Essai.Attendre()
+        Journal = APropos({"AdresseVersionAppli="})
         Assert.Contains("Form_APropos", Journal)
         Assert.DoesNotContain("Version actuelle", Journal)
     End Sub
@@ -138,8 +129,7 @@ Public Class ParametresTests
         Do Until File.Exists(SuiviLic) OrElse Now > Fin
             Threading.Thread.Sleep(500)
         Loop
-        Essai.Commande("Formulaire_SuiviTRS.QUITTERToolStripMenuItem_Click")
-        Dim Journal As String = Essai.Attendre()
+        Dim Journal As String = Essai.Quitter()
         Assert.Contains("Version de démo", Journal)
         Assert.Contains("Suivi d'un seul boîtier", Journal)
         Assert.Contains("NoLicence=VERSION DE DEMO", File.ReadAllText(SuiviLic))

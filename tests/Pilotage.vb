@@ -34,8 +34,7 @@ Public Class Pilotage
             Modele = New Pilotage
             Modele.Demarrer(Modele.ScriptInstallation().Concat({"Confirmez-vous|Oui", "délicate|Oui", "Mise à jour application TRS terminée|OK", "Form_MessageInfo|clic=BtnOK"}), {"NoDeSocketUDP=" & PortUDP})
             Assert.True(Modele.AttendreJournal("pret", 120), "installation")
-            Modele.Commande("Formulaire_SuiviTRS.QUITTERToolStripMenuItem_Click")
-            Modele.Attendre()
+            Modele.Quitter()
         End If
         For Each Dossier As String In Directory.GetDirectories(Modele.Installation, "*", SearchOption.AllDirectories)
             Directory.CreateDirectory(Installation & Dossier.Substring(Modele.Installation.Length))
@@ -87,6 +86,12 @@ Public Class Pilotage
             Thread.Sleep(100)
         Loop
     End Sub
+
+    ''' <summary>Quits the running program from its tray menu, then waits as Attendre does.</summary>
+    Public Function Quitter(Optional DelaiMax As Integer = 120) As String
+        Commande("Formulaire_SuiviTRS.QUITTERToolStripMenuItem_Click")
+        Return Attendre(DelaiMax)
+    End Function
 
     ''' <summary>Waits until every process of the program ends (at most DelaiMax seconds, then kills them) and returns the journal.</summary>
     Public Function Attendre(Optional DelaiMax As Integer = 120) As String
