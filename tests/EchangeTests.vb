@@ -59,6 +59,8 @@ Public Class EchangeTests
         Deposer(Essai, "CHGTOF01.TXT", "CODEMACHINE=M02", "CODETYPEOF=OF", "NOOF=12345", "NOOP=10")
         ' Without a box M02 stops at once.
         Assert.True(Attendre(Function() Lignes(Essai, "SELECT CodeTRS FROM Table_PointageTRS WHERE CodeMachine = 'M02' AND DateHeureFin IS NULL").Contains("ARRET")))
+        ' Its tablet shows the code's designation from the installed code list, accents kept (in HTML, ê is &#234;).
+        Assert.True(Attendre(Function() File.ReadAllText(Chemin(Essai, "EchTab", "Machines", "M02.Txt")).Contains("ARRET" & vbCrLf & " : Arr&#234;t normal")))
         Deposer(Essai, "CHCTRS01.TXT", "CODEMACHINE=M02", "CODETRS=PANNE")
         Deposer(Essai, "CHCTRS02.TXT", "CODEMACHINE=M02")
         Assert.True(Attendre(Function() File.Exists(Archive(Essai, "CHCTRS01.TXT", "M02"))))

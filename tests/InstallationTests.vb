@@ -11,6 +11,8 @@ Public Class InstallationTests
             Assert.True(File.Exists(Path.Combine(Essai.Installation, Fichier.Replace("\", Path.DirectorySeparatorChar))), Fichier)
         Next
         Assert.True(Directory.Exists(Path.Combine(Essai.Installation, "EchGP")))
+        ' The code list is written in the system's code page and read back by Load as ISO-8859-1.
+        Assert.Contains("ARRET|Arrêt normal|", File.ReadAllText(Path.Combine(Essai.Installation, "EchTab", "lsCodeTRS.Txt"), Text.Encoding.GetEncoding("iso-8859-1")))
         Assert.Contains("<Mac1>M01</Mac1>", File.ReadAllText(Path.Combine(Essai.Installation, "EchTab", "ParamLiaisonGP.Xml")))
         Assert.Contains("Form_ParametreParDefaut", Journal)
         ' The restarted program finds the installed base and asks for its upgrade.

@@ -62,7 +62,7 @@ Public Class Pilotage
         Dim Depart As New ProcessStartInfo("mono", """" & Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Pilote.exe") & """") With {.UseShellExecute = False}
         Depart.EnvironmentVariables("HOME") = Path.Combine(Dossier, "home")
         Depart.EnvironmentVariables("PILOTE_DOSSIER") = Dossier
-        Depart.EnvironmentVariables("LANG") = "fr_FR.UTF-8"
+        Depart.EnvironmentVariables("LANG") = "fr_FR.ISO-8859-1"
         Depart.EnvironmentVariables("MONO_IOMAP") = "all"
         Process.Start(Depart)
         Thread.Sleep(2000)
