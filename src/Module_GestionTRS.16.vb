@@ -84,7 +84,7 @@ Partial Module Module_GestionTRS
 
                 'Modification le 12/11/2020
                 For Each foundFile As String In My.Computer.FileSystem.GetFiles(DossierEchangeInfoGPAFC,
-                                                                            Microsoft.VisualBasic.FileIO.SearchOption.SearchTopLevelOnly, "*.TXT")
+                                                                            Microsoft.VisualBasic.FileIO.SearchOption.SearchTopLevelOnly).Where(Function(Fic) UCase(Right(Fic, 4)) = ".TXT")
                     CodeMachineGammeLu = ""
                     CodeTRSReglageFichCodeTRSStr = ""
                     CodeTypeOFLu = ""

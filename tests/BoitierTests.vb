@@ -134,17 +134,20 @@ Public Class BoitierTests
     End Sub
 
     <Fact>
-    Public Sub CodeBarre_EcritUnFichierChgtOF()
+    Public Sub CodeBarre_EcritUnFichierChgtOFQuiPoseLOF()
         Demarrer()
         ' 1234005: order 1234, operation 5; F is its mod-43 check character.
         Envoyer("M01#LecCB#1234005F#x")
+        ' The ChgtOF<date><n>.Txt written is processed as a CHGTOF file: M01 takes the order, the file is archived under M01.
+        Dim Archives As String = Path.Combine(Essai.Installation, "EchGP", "Archives", Format(Now, "yy"), Format(Now, "MM"), "M01")
         Dim Fin As Date = Now.AddSeconds(30)
-        Dim Fichiers As String() = {}
-        Do While Fichiers.Length = 0 AndAlso Now < Fin
+        Do Until (Directory.Exists(Archives) AndAlso Directory.GetFiles(Archives, "ChgtOF*").Any()) OrElse Now > Fin
             Threading.Thread.Sleep(250)
-            Fichiers = Directory.GetFiles(Path.Combine(Essai.Installation, "EchGP"), "ChgtOF*", SearchOption.AllDirectories)
         Loop
-        Assert.Contains("CodeMachine=M01" & vbCrLf & "CodeTypeOF=REEL" & vbCrLf & "NoOF=1234" & vbCrLf & "NoOP=5" & vbCrLf, File.ReadAllText(Assert.Single(Fichiers)))
+        Dim Archive As String = Assert.Single(Directory.GetFiles(Path.Combine(Essai.Installation, "EchGP"), "ChgtOF*", SearchOption.AllDirectories))
+        Assert.Equal(Archives, Path.GetDirectoryName(Archive))
+        Assert.Equal({"REEL|1234|5"}, Lignes("SELECT CodeTypeOF, NoOF, NoOP FROM Table_PointageTRS WHERE CodeMachine = 'M01' AND DateHeureFin IS NULL"))
+        Assert.Contains("CodeMachine=M01" & vbCrLf & "CodeTypeOF=REEL" & vbCrLf & "NoOF=1234" & vbCrLf & "NoOP=5" & vbCrLf, File.ReadAllText(Archive))
     End Sub
 
     <Fact>

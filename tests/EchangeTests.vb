@@ -39,8 +39,9 @@ Public Class EchangeTests
         Dim Essai As Pilotage = Lancer()
         Deposer(Essai, "CHGTOF01.TXT", "CODEMACHINE=M02", "CODETYPEOF=OF", "NOOF=12345", "NOOP=10")
         Assert.True(Attendre(Function() File.Exists(Archive(Essai, "CHGTOF01.TXT", "M02"))))
-        Deposer(Essai, "CHGTOF02.TXT", "CODEMACHINE=M03", "CODETYPEOF=OF", "NOOF=555", "NOOP=20", "CODETRSREGLAGE=REGL")
-        Assert.True(Attendre(Function() File.Exists(Archive(Essai, "CHGTOF02.TXT", "M03"))))
+        ' The name's case does not matter, as on Windows.
+        Deposer(Essai, "chgtof02.txt", "CODEMACHINE=M03", "CODETYPEOF=OF", "NOOF=555", "NOOP=20", "CODETRSREGLAGE=REGL")
+        Assert.True(Attendre(Function() File.Exists(Archive(Essai, "chgtof02.txt", "M03"))))
         ' Unknown machines are created; the first row of each carries the order, in production or in setup; each
         ' order has its open recap.
         Assert.Equal("DPROD|OF|12345|10", Lignes(Essai, "SELECT CodeTRS, CodeTypeOF, NoOF, NoOP FROM Table_PointageTRS WHERE CodeMachine = 'M02' ORDER BY CompteurInfo").First())
