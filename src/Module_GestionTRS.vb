@@ -292,6 +292,7 @@ ErrorHandler:
         ' The timer and the watcher are stopped first. This way no new tick or file event can
         ' start while the receive thread and the database are being closed.
         Formulaire_SuiviTRS.Minuterie.Enabled = False
+        Formulaire_SuiviTRS.IconeNotification.Visible = False
 
         ' The watcher is only disabled when an exchange folder is configured.
         If Not String.IsNullOrEmpty(DossierEchangeInfoGPAFC) Then
