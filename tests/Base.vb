@@ -14,17 +14,16 @@ Public Module Base
         End Using
     End Function
 
-    Public Sub Executer(Fichier As String, Sql As String)
+    ''' <summary>Runs Sql, its "?" taking Valeurs in order (dates as Date.ToOADate()).</summary>
+    Public Sub Executer(Fichier As String, Sql As String, ParamArray Valeurs As Object())
         Using Connexion As New SqliteConnection("Data Source=" & Fichier)
             Connexion.Open()
             Using Commande As New SqliteCommand(Sql, Connexion)
+                For Each Valeur As Object In Valeurs
+                    Commande.Parameters.Add(New SqliteParameter With {.Value = Valeur})
+                Next
                 Commande.ExecuteNonQuery()
             End Using
         End Using
     End Sub
-
-    ''' <summary>The OLE Automation number of a date, as the base stores it.</summary>
-    Public Function DateBase(Jour As Date) As String
-        Return Jour.ToOADate().ToString(Globalization.CultureInfo.InvariantCulture)
-    End Function
 End Module

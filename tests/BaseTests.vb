@@ -35,8 +35,8 @@ Public Class BaseTests
                              ({"M02", "ARRET", Jour1.AddHours(9), 0.5}), ({"M02", "DPROD", Jour2.AddHours(9), 1.0}), ({"M02", "REGL", Jour2.AddHours(10), 1.0})}
             Numero += 1
             Dim Debut As Date = Periode(2)
-            Executer(Fichier, "INSERT INTO Table_PointageTRS (CompteurInfo, CodeOperation, CodeMachine, CodeTRS, CodeTRSClient, CompteurMachineDebut, CompteurMachine, DateHeureDebut, DateHeureFin, TpsEnHeureT, PeriodeJourT, DateHeureCreat, NoLancement, NoOP) VALUES (" &
-                     Numero & ", 'INJ', '" & Periode(0) & "', '" & Periode(1) & "', '" & Periode(1) & "', 0, 0, " & DateBase(Debut) & ", " & DateBase(Debut.AddHours(Periode(3))) & ", " & CStr(Periode(3)).Replace(",", ".") & ", '" & Format(Debut, "yyyy-MM-dd") & "', " & DateBase(Debut) & ", 0, 0)")
+            Executer(Fichier, "INSERT INTO Table_PointageTRS (CompteurInfo, CodeOperation, CodeMachine, CodeTRS, CodeTRSClient, CompteurMachineDebut, CompteurMachine, DateHeureDebut, DateHeureFin, TpsEnHeureT, PeriodeJourT, DateHeureCreat, NoLancement, NoOP) VALUES (?, 'INJ', ?, ?, ?, 0, 0, ?, ?, ?, ?, ?, 0, 0)",
+                     Numero, Periode(0), Periode(1), Periode(1), Debut.ToOADate(), Debut.AddHours(Periode(3)).ToOADate(), CDbl(Periode(3)), Format(Debut, "yyyy-MM-dd"), Debut.ToOADate())
         Next
         Dim MotDePasse As String = "TRS" & Format(Now, "yyMMdd")
         Essai.Demarrer(Demarrage.Concat({"1:Merci de donner le mot de passe|texte=TRS000000", "Mot de passe incorrect|OK", "Merci de donner le mot de passe|texte=" & MotDePasse, "Opération terminée|OK"}), Registre)

@@ -207,7 +207,9 @@ Public Class BoitierTests
         Dim Coupure As Date = Today.AddDays(If(Heure = 0, 1, 0)).AddHours(Heure)
         Dim Registre As List(Of String) = Essai.Installee()
         Registre.Add("HeureArret01=" & Heure)
-        Environment.SetEnvironmentVariable("LD_PRELOAD", "/usr/lib/x86_64-linux-gnu/faketime/libfaketimeMT.so.1")
+        ' libfaketime of this machine's architecture: in the multiarch folder of the C library this process runs on.
+        Dim Multiarch As String = Path.GetDirectoryName(File.ReadAllLines("/proc/self/maps").First(Function(Ligne) Ligne.EndsWith("/libc.so.6")).Split(" "c).Last())
+        Environment.SetEnvironmentVariable("LD_PRELOAD", Path.Combine(Multiarch, "faketime", "libfaketimeMT.so.1"))
         Environment.SetEnvironmentVariable("FAKETIME", Format(Coupure.AddSeconds(-20), "@yyyy-MM-dd HH:mm:ss"))
         Essai.Demarrer({"Form_MessageInfo|clic=BtnOK"}, Registre)
         Environment.SetEnvironmentVariable("LD_PRELOAD", Nothing)

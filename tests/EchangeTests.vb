@@ -100,8 +100,8 @@ Public Class EchangeTests
         Using Boite As UdpClient = Boitier(Essai, 8)
             ' M01 knows no shift hours, so its stop would turn at once to a normal stop (ARRET); read again, one shift
             ' of the whole day keeps it an unexplained stop.
-            Dim Heures As String = String.Join(", ", Enumerable.Repeat("'00:00:00'", 7).Concat(Enumerable.Repeat("'23:59:59'", 7)).Concat(Enumerable.Repeat("'00:00:00'", 14)))
-            Base.Executer(Chemin(Essai, "Base TRS VELDANIA.Accdb"), "INSERT INTO Table_PointageTRSCodeMachine VALUES (1, 'M01', " & Heures & ", NULL, 0, 0)")
+            Dim Heures As String() = Enumerable.Repeat("00:00:00", 7).Concat(Enumerable.Repeat("23:59:59", 7)).Concat(Enumerable.Repeat("00:00:00", 14)).ToArray()
+            Base.Executer(Chemin(Essai, "Base TRS VELDANIA.Accdb"), "INSERT INTO Table_PointageTRSCodeMachine VALUES (1, 'M01', " & String.Join(", ", Heures.Select(Function(Heure) "?")) & ", NULL, 0, 0)", Heures)
             Deposer(Essai, "MAJBDD01.TXT", "")
             Assert.True(Attendre(Function() File.Exists(Archive(Essai, "MAJBDD01.TXT"))))
             Assert.True(Attendre(Function() Lignes(Essai, "SELECT CodeTRS FROM Table_PointageTRS WHERE DateHeureFin IS NULL").Contains("ARRETNR")))
@@ -114,8 +114,8 @@ Public Class EchangeTests
     <Fact>
     Public Sub DDRECJ_RefaitLeRecapDesDates()
         Dim Jour As Date = Today.AddDays(-3)
-        Dim Essai As Pilotage = Lancer(Sub(E) Base.Executer(Chemin(E, "Base TRS VELDANIA.Accdb"), "INSERT INTO Table_PointageTRS (CompteurInfo, CodeOperation, CodeMachine, CodeTRS, CodeTRSClient, CompteurMachineDebut, CompteurMachine, DateHeureDebut, DateHeureFin, TpsEnHeureT, PeriodeJourT, DateHeureCreat, NoLancement, NoOP) VALUES (1, 'INJ', 'M01', 'DPROD', 'DPROD', 0, 0, " &
-                                                                     DateBase(Jour.AddHours(8)) & ", " & DateBase(Jour.AddHours(10)) & ", 2, '" & Format(Jour, "yyyy-MM-dd") & "', " & DateBase(Jour) & ", 0, 0)"))
+        Dim Essai As Pilotage = Lancer(Sub(E) Base.Executer(Chemin(E, "Base TRS VELDANIA.Accdb"), "INSERT INTO Table_PointageTRS (CompteurInfo, CodeOperation, CodeMachine, CodeTRS, CodeTRSClient, CompteurMachineDebut, CompteurMachine, DateHeureDebut, DateHeureFin, TpsEnHeureT, PeriodeJourT, DateHeureCreat, NoLancement, NoOP) VALUES (1, 'INJ', 'M01', 'DPROD', 'DPROD', 0, 0, ?, ?, 2, ?, ?, 0, 0)",
+                                                                     Jour.AddHours(8).ToOADate(), Jour.AddHours(10).ToOADate(), Format(Jour, "yyyy-MM-dd"), Jour.ToOADate()))
         Deposer(Essai, "DDRECJ01.TXT", "DATEDEB=" & Format(Jour, "dd/MM/yyyy"), "DATEFIN=" & Format(Jour, "dd/MM/yyyy"))
         Assert.True(Attendre(Function() File.Exists(Archive(Essai, "DDRECJ01.TXT"))))
         Assert.Equal({"M01|" & Format(Jour, "yyyy-MM-dd") & "|2|2"}, Lignes(Essai, "SELECT CodeMachine, PeriodeJourT, TpsJour, TpsTRSTravail FROM Table_PointageTRSRecap"))

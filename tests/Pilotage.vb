@@ -42,8 +42,8 @@ Public Class Pilotage
         For Each Fichier As String In Directory.GetFiles(Modele.Installation, "*", SearchOption.AllDirectories)
             File.Copy(Fichier, Installation & Fichier.Substring(Modele.Installation.Length))
         Next
-        ' The exchange folder with the system's separator: MONO_IOMAP does not reach the watcher, which under Mono can't watch
-        ' a path written with "\" (no event, and one inotify instance lost at each start).
+        ' Paths written with "\", as the install writes them; the program gives its watcher the exchange folder with the system's
+        ' separator, which MONO_IOMAP does not reach.
         Return New List(Of String) From {"CheminEnNomBDDTrs=" & Installation & "\Base TRS VELDANIA.Accdb", "DossierEchangeGPSuiviTRS=" & Installation & "\EchGP", "DossierEchangeTabletteTRS=" & Installation & "\EchTab", "NoDeSocketUDP=" & PortUDP}
     End Function
 
