@@ -49,12 +49,7 @@ Public Class BoitierTests
     End Function
 
     Private Function AttendreLog(Nom As String, Texte As String) As Boolean
-        Dim Fin As Date = Now.AddSeconds(30)
-        Do Until Log(Nom).Contains(Texte)
-            If Now > Fin Then Return False
-            Threading.Thread.Sleep(250)
-        Loop
-        Return True
+        Return Attendre(Function() Log(Nom).Contains(Texte), 30)
     End Function
 
     <Fact>
@@ -140,10 +135,7 @@ Public Class BoitierTests
         Envoyer("M01#LecCB#1234005F#x")
         ' The ChgtOF<date><n>.Txt written is processed as a CHGTOF file: M01 takes the order, the file is archived under M01.
         Dim Archives As String = Path.Combine(Essai.Installation, "EchGP", "Archives", Format(Now, "yy"), Format(Now, "MM"), "M01")
-        Dim Fin As Date = Now.AddSeconds(30)
-        Do Until (Directory.Exists(Archives) AndAlso Directory.GetFiles(Archives, "ChgtOF*").Any()) OrElse Now > Fin
-            Threading.Thread.Sleep(250)
-        Loop
+        Assert.True(Attendre(Function() Directory.Exists(Archives) AndAlso Directory.GetFiles(Archives, "ChgtOF*").Any(), 30))
         Dim Archive As String = Assert.Single(Directory.GetFiles(Path.Combine(Essai.Installation, "EchGP"), "ChgtOF*", SearchOption.AllDirectories))
         Assert.Equal(Archives, Path.GetDirectoryName(Archive))
         Assert.Equal({"REEL|1234|5"}, Lignes("SELECT CodeTypeOF, NoOF, NoOP FROM Table_PointageTRS WHERE CodeMachine = 'M01' AND DateHeureFin IS NULL"))

@@ -252,15 +252,6 @@ Public Class EchangeTests
         Return Path.Combine(Chemin(Essai, "EchGP", "Archives", Format(Now, "yy"), Format(Now, "MM"), Machine), Nom)
     End Function
 
-    Private Shared Function Attendre(Condition As Func(Of Boolean), Optional Secondes As Double = 20) As Boolean
-        Dim Fin As Date = Now.AddSeconds(Secondes)
-        Do Until Condition()
-            If Now > Fin Then Return False
-            Thread.Sleep(100)
-        Loop
-        Return True
-    End Function
-
     Private Shared Function Lignes(Essai As Pilotage, Sql As String) As String()
         Return Requete(Chemin(Essai, "Base TRS VELDANIA.Accdb"), Sql).Rows.Cast(Of DataRow).Select(Function(Ligne) String.Join("|", Ligne.ItemArray.Select(Function(Valeur) Convert.ToString(Valeur, Globalization.CultureInfo.InvariantCulture)))).ToArray()
     End Function

@@ -122,3 +122,15 @@ Public Class Pilotage
         End Try
     End Function
 End Class
+
+Public Module Attente
+    ''' <summary>Waits until Condition holds (at most Secondes); False if it never does.</summary>
+    Public Function Attendre(Condition As Func(Of Boolean), Optional Secondes As Double = 20) As Boolean
+        Dim Fin As Date = Now.AddSeconds(Secondes)
+        Do Until Condition()
+            If Now > Fin Then Return False
+            Thread.Sleep(100)
+        Loop
+        Return True
+    End Function
+End Module
