@@ -142,7 +142,7 @@ Partial Module Module_GestionTRS
 
         'Ajoute 25 code TRS
         Dim NomColonneNouv As String
-        ' Non-empty columns are added in column order after the four main codes.
+        ' A non-empty column CodeTRSnn goes to slot nn + 4; the slot of an empty column stays empty.
         For IndiceColCodeTRS As Integer = 1 To 25
 
             'renseigne le nom de la colonne nouvelle
@@ -150,8 +150,8 @@ Partial Module Module_GestionTRS
 
             'si la valeur du code TRS de la colonne n'est pas vide
             If Not String.IsNullOrEmpty(TestVide2(TableTRSCodeTRS.Enr(NomColonneNouv))) Then
-                'augmente de 1 l'indice du tableau des code TRS
-                IndiceColHS += 1
+                'l'indice du tableau des code TRS suit le numéro de la colonne
+                IndiceColHS = IndiceColCodeTRS + 4
                 'rajoute le code TRS à la fin du tableau temporaire
                 TabColHS(IndiceColHS) = TableTRSCodeTRS.Enr(NomColonneNouv)
             End If

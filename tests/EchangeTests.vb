@@ -114,11 +114,20 @@ Public Class EchangeTests
     <Fact>
     Public Sub DDRECJ_RefaitLeRecapDesDates()
         Dim Jour As Date = Today.AddDays(-3)
-        Dim Essai As Pilotage = Lancer(Sub(E) Base.Executer(Chemin(E, "Base TRS VELDANIA.Accdb"), "INSERT INTO Table_PointageTRS (CompteurInfo, CodeOperation, CodeMachine, CodeTRS, CodeTRSClient, CompteurMachineDebut, CompteurMachine, DateHeureDebut, DateHeureFin, TpsEnHeureT, PeriodeJourT, DateHeureCreat, NoLancement, NoOP) VALUES (1, 'INJ', 'M01', 'DPROD', 'DPROD', 0, 0, ?, ?, 2, ?, ?, 0, 0)",
-                                                                     Jour.AddHours(8).ToOADate(), Jour.AddHours(10).ToOADate(), Format(Jour, "yyyy-MM-dd"), Jour.ToOADate()))
+        ' The code table holds PANNE in its second column, its first one empty; CASSE is a new code.
+        Dim Essai As Pilotage = Lancer(Sub(E)
+                                           Dim Fichier As String = Chemin(E, "Base TRS VELDANIA.Accdb")
+                                           Base.Executer(Fichier, "UPDATE Table_PointageTRSCodeTRS SET CodeTRS02 = 'PANNE'")
+                                           For Each Ligne As Object() In {({1, "DPROD", 8, 2}), ({2, "PANNE", 10, 1}), ({3, "CASSE", 11, 0.5})}
+                                               Base.Executer(Fichier, "INSERT INTO Table_PointageTRS (CompteurInfo, CodeOperation, CodeMachine, CodeTRS, CodeTRSClient, CompteurMachineDebut, CompteurMachine, DateHeureDebut, DateHeureFin, TpsEnHeureT, PeriodeJourT, DateHeureCreat, NoLancement, NoOP) VALUES (?, 'INJ', 'M01', ?, ?, 0, 0, ?, ?, ?, ?, ?, 0, 0)",
+                                                             Ligne(0), Ligne(1), Ligne(1), Jour.AddHours(Ligne(2)).ToOADate(), Jour.AddHours(Ligne(2) + Ligne(3)).ToOADate(), Ligne(3), Format(Jour, "yyyy-MM-dd"), Jour.ToOADate())
+                                           Next
+                                       End Sub)
         Deposer(Essai, "DDRECJ01.TXT", "DATEDEB=" & Format(Jour, "dd/MM/yyyy"), "DATEFIN=" & Format(Jour, "dd/MM/yyyy"))
         Assert.True(Attendre(Function() File.Exists(Archive(Essai, "DDRECJ01.TXT"))))
-        Assert.Equal({"M01|" & Format(Jour, "yyyy-MM-dd") & "|2|2"}, Lignes(Essai, "SELECT CodeMachine, PeriodeJourT, TpsJour, TpsTRSTravail FROM Table_PointageTRSRecap"))
+        ' Each code keeps its column: CASSE takes the empty first one; the times go to the fields of the same number.
+        Assert.Equal({"CASSE|PANNE"}, Lignes(Essai, "SELECT CodeTRS01, CodeTRS02 FROM Table_PointageTRSCodeTRS"))
+        Assert.Equal({"M01|" & Format(Jour, "yyyy-MM-dd") & "|3.5|2|0.5|1"}, Lignes(Essai, "SELECT CodeMachine, PeriodeJourT, TpsJour, TpsTRSTravail, TpsTRS01, TpsTRS02 FROM Table_PointageTRSRecap"))
         Quitter(Essai)
     End Sub
 
