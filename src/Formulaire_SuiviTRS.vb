@@ -228,9 +228,9 @@ GestionErreur:
 
             If Not String.IsNullOrEmpty(LigneCommandeCompactage) Then
                 EnregistreLesLogPrg("COMPACTAGE", "Lancement de la commande suivante : " & LigneCommandeCompactage)
-                ' Shell returns without waiting for the command to end. The 10-second pause is the
-                ' only wait before the database is used.
-                Shell(LigneCommandeCompactage)
+                ' Shell waits for the command to end, so the database is not used while it is
+                ' compacted; the 10-second pause follows.
+                Shell(LigneCommandeCompactage, AppWinStyle.MinimizedFocus, True)
                 PauseEnSeconde(10)
                 DateHeureDernierCompactage = Now
                 ' The date is stored as dd/MM/yyyy HH:mm:ss and read back at start-up with CDate,
