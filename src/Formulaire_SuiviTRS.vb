@@ -1523,6 +1523,8 @@ GestionErreur:
 
 GestionErreur:
             VarMsgErr = Err.Description
+            ' Clears the error, so that the next failure is caught here again.
+            On Error GoTo -1
             VarNbErr = VarNbErr + 1
             PauseEnSeconde(1)
 
