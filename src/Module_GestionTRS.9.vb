@@ -504,9 +504,10 @@ ErrorHandler:
 
         'gere le cas ou fermeture d'application puis pas de ligne de pointage suivant --> ferme la table temporaire
         If NoMachine = 0 AndAlso DemarrageApplicationON = False Then
-            TableMachine.Table.Dispose()
+            If TableMachine.Table IsNot Nothing Then TableMachine.Table.Dispose()
             TableMachine = Nothing
             InitTableOnOff = False
+            Exit Sub
         End If
 
         If InitTableOnOff = False Then
