@@ -1450,6 +1450,8 @@ PubErr:
             ' Stored as an unsigned byte, so the number of pieces made at once ranges from 0 to
             ' 255.
             BDDAccessAjouteColonneDansTable(NvTable, ADMCatalogueBDD, ADOX.DataTypeEnum.adUnsignedTinyInt, 0, "NbPieceEnMemeTps", "Nb pces même tps", "Nombre de pièces en même temps (empreintes)", TbTypeValParDefaut)
+            ' Switched off at once, as in upgrade 12, so the columns of the later upgrades get no Default.
+            TbTypeValParDefaut.Int16ParDefautON = False
 
             NvTable = Nothing
 

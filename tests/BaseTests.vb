@@ -17,6 +17,8 @@ Public Class BaseTests
         Assert.Contains("Version 31", Journal)
         Dim Revisions As DataTable = Requete(Fichier, "SELECT NoRevision FROM Table_RevisionBaseDeDonnee ORDER BY NoRevision")
         Assert.Equal(Enumerable.Range(1, 31), Revisions.Rows.Cast(Of DataRow).Select(Function(Ligne) CInt(Ligne(0))))
+        ' Upgrade 15's default of 1 is its column's alone, not the later upgrades' (CodeAjout, CodeMAJ, CodeTRSAvtArret...).
+        Assert.Equal({"NbPieceEnMemeTps"}, Requete(Fichier, "SELECT name FROM pragma_table_info('Table_PointageTRS') WHERE dflt_value = '1'").Rows.Cast(Of DataRow).Select(Function(Ligne) CStr(Ligne(0))))
 
         ' The next start finds revision 31 and asks nothing.
         Essai.Demarrer(Demarrage)
@@ -31,11 +33,12 @@ Public Class BaseTests
         Dim Fichier As String = Path.Combine(Essai.Installation, "Base TRS VELDANIA.Accdb")
         Dim Jour1 As Date = Today.AddDays(-3), Jour2 As Date = Today.AddDays(-2)
         Dim Numero As Integer = 0
+        ' Rows as the program writes them, with the machine's idle delay (60 s): M01, restored in DPROD, does not end its production during the test.
         For Each Periode In {({"M01", "DPROD", Jour1.AddHours(8), 2.0}), ({"M01", "ARRET", Jour1.AddHours(10), 1.0}), ({"M01", "DPROD", Jour2.AddHours(8), 3.0}),
                              ({"M02", "ARRET", Jour1.AddHours(9), 0.5}), ({"M02", "DPROD", Jour2.AddHours(9), 1.0}), ({"M02", "REGL", Jour2.AddHours(10), 1.0})}
             Numero += 1
             Dim Debut As Date = Periode(2)
-            Executer(Fichier, "INSERT INTO Table_PointageTRS (CompteurInfo, CodeOperation, CodeMachine, CodeTRS, CodeTRSClient, CompteurMachineDebut, CompteurMachine, DateHeureDebut, DateHeureFin, TpsEnHeureT, PeriodeJourT, DateHeureCreat, NoLancement, NoOP) VALUES (?, 'INJ', ?, ?, ?, 0, 0, ?, ?, ?, ?, ?, 0, 0)",
+            Executer(Fichier, "INSERT INTO Table_PointageTRS (CompteurInfo, CodeOperation, CodeMachine, CodeTRS, CodeTRSClient, CompteurMachineDebut, CompteurMachine, DateHeureDebut, DateHeureFin, TpsEnHeureT, PeriodeJourT, DateHeureCreat, NoLancement, NoOP, NbSecMacDef) VALUES (?, 'INJ', ?, ?, ?, 0, 0, ?, ?, ?, ?, ?, 0, 0, 60)",
                      Numero, Periode(0), Periode(1), Periode(1), Debut.ToOADate(), Debut.AddHours(Periode(3)).ToOADate(), CDbl(Periode(3)), Format(Debut, "yyyy-MM-dd"), Debut.ToOADate())
         Next
         Dim MotDePasse As String = "TRS" & Format(Now, "yyMMdd")

@@ -56,11 +56,11 @@ Public Class BoitierTests
     Public Sub Comptage_OuvreLaLigneDPRODPuisLaMetAJour()
         Demarrer()
         Envoyer("M01#CptPceConf#60#50|125" & Suite)
-        Assert.Equal({"DPROD|1|0|125|125|0|0|AjEnr|1"}, AttendreLignes(PointageM01, "DPROD|1|0|125|125|0|0|AjEnr|1"))
+        Assert.Equal({"DPROD|1|0|125|125|0|0|AjEnr|"}, AttendreLignes(PointageM01, "DPROD|1|0|125|125|0|0|AjEnr|"))
         ' The open row is written again 10 s after its last write.
         Envoyer("M01#CptPceConf#60#50|130" & Suite)
         Envoyer("M01#CptPceNonConf#60#50|2" & Suite)
-        Assert.Equal({"DPROD|1|0|130|130|2|2|AjEnr|1"}, AttendreLignes(PointageM01, "DPROD|1|0|130|130|2|2|AjEnr|1"))
+        Assert.Equal({"DPROD|1|0|130|130|2|2|AjEnr|"}, AttendreLignes(PointageM01, "DPROD|1|0|130|130|2|2|AjEnr|"))
     End Sub
 
     <Fact>
@@ -68,7 +68,7 @@ Public Class BoitierTests
         Demarrer()
         Envoyer("M01#CptPceConf#2#50|125" & Suite)
         ' After 2 s without message: DPROD closed, ARRETNR opened and, with the default shift hours, turned into ARRET.
-        Dim Attendu As String() = {"DPROD|0|0|125|125|0|0|AjEnr|FnPr", "ARRETNR|0|125|125|0|0|0|FnPr|ArAr", "ARRET|1|125|125|0|0|0|AjEnr|1"}
+        Dim Attendu As String() = {"DPROD|0|0|125|125|0|0|AjEnr|FnPr", "ARRETNR|0|125|125|0|0|0|FnPr|ArAr", "ARRET|1|125|125|0|0|0|AjEnr|"}
         Assert.Equal(Attendu, AttendreLignes(PointageM01, Attendu))
         ' Blocking: "1" three times to the box's port.
         Boitier.Client.ReceiveTimeout = 5000
@@ -82,7 +82,7 @@ Public Class BoitierTests
         Dim Marqueur As String = Path.Combine(Essai.Installation, "EchTab", "Machines", "M01", "ArretNR.Txt")
         Assert.True(File.Exists(Marqueur))
         Envoyer("M01#CptPceConf#60#50|130" & Suite)
-        Attendu = {Attendu(0), Attendu(1), "ARRET|0|125|125|0|0|0|AjEnr|ErPr", "DPROD|1|125|130|5|0|0|AjEnr|1"}
+        Attendu = {Attendu(0), Attendu(1), "ARRET|0|125|125|0|0|0|AjEnr|ErPr", "DPROD|1|125|130|5|0|0|AjEnr|"}
         Assert.Equal(Attendu, AttendreLignes(PointageM01, Attendu))
         Assert.False(File.Exists(Marqueur))
     End Sub
@@ -91,12 +91,12 @@ Public Class BoitierTests
     Public Sub RedemarrageDuBoitier_FermeLaLigneEtRepartDeZero()
         Demarrer()
         Envoyer("M01#CptPceConf#60#50|125" & Suite)
-        Assert.Single(AttendreLignes(PointageM01, "DPROD|1|0|125|125|0|0|AjEnr|1"))
+        Assert.Single(AttendreLignes(PointageM01, "DPROD|1|0|125|125|0|0|AjEnr|"))
         ' A lower counter: the row is closed, and the next count opens a row counted from 0 (10 s after the last write).
         Envoyer("M01#CptPceConf#60#50|3" & Suite)
         Assert.Equal({"DPROD|0|0|125|125|0|0|AjEnr|RdCtr"}, AttendreLignes(PointageM01, "DPROD|0|0|125|125|0|0|AjEnr|RdCtr"))
         Envoyer("M01#CptPceConf#60#50|4" & Suite)
-        Dim Attendu As String() = {"DPROD|0|0|125|125|0|0|AjEnr|RdCtr", "DPROD|1|0|4|4|0|0|AjEnr|1"}
+        Dim Attendu As String() = {"DPROD|0|0|125|125|0|0|AjEnr|RdCtr", "DPROD|1|0|4|4|0|0|AjEnr|"}
         Assert.Equal(Attendu, AttendreLignes(PointageM01, Attendu))
         Assert.Contains("RedemCarte", Log("SuiviAppTRS"))
     End Sub
@@ -107,7 +107,7 @@ Public Class BoitierTests
         Envoyer("M01#CptPceConf#60#50|125" & Suite)
         Envoyer("M02#CptPceConf#60#50|40" & Suite)
         Envoyer("M02#CptPceConf#60#50|41" & Suite)
-        Assert.Single(AttendreLignes(PointageM01, "DPROD|1|0|125|125|0|0|AjEnr|1"))
+        Assert.Single(AttendreLignes(PointageM01, "DPROD|1|0|125|125|0|0|AjEnr|"))
         Assert.True(AttendreLog("SuiviAppTRS", "M02#CptPceConf#60#50|40"))
         Threading.Thread.Sleep(3000)
         Assert.Single(Log("SuiviAppTRS").Split({vbLf}, StringSplitOptions.None).Where(Function(Ligne) Ligne.Contains("M02") AndAlso Ligne.Contains("n'est pas pris en compte")))
@@ -118,13 +118,13 @@ Public Class BoitierTests
     Public Sub Capteur_AjouteUneValeurPuisLeComptageContinue()
         Demarrer()
         Envoyer("M01#CptPceConf#60#50|125" & Suite)
-        Assert.Single(AttendreLignes(PointageM01, "DPROD|1|0|125|125|0|0|AjEnr|1"))
+        Assert.Single(AttendreLignes(PointageM01, "DPROD|1|0|125|125|0|0|AjEnr|"))
         Envoyer("M01#CPT01#1234")
         ' Demo: one sensor, the first seen.
         Envoyer("M02#CPT01#5")
         Assert.Equal({"M01|1234"}, AttendreLignes("SELECT CodeMachine, ValCapt01 FROM Table_SuiviCpt01", "M01|1234"))
         Envoyer("M01#CptPceConf#60#50|130" & Suite)
-        Assert.Equal({"DPROD|1|0|130|130|0|0|AjEnr|1"}, AttendreLignes(PointageM01, "DPROD|1|0|130|130|0|0|AjEnr|1"))
+        Assert.Equal({"DPROD|1|0|130|130|0|0|AjEnr|"}, AttendreLignes(PointageM01, "DPROD|1|0|130|130|0|0|AjEnr|"))
         Assert.Equal({"M01|1234"}, Lignes("SELECT CodeMachine, ValCapt01 FROM Table_SuiviCpt01"))
     End Sub
 
@@ -210,7 +210,7 @@ Public Class BoitierTests
         Envoyer("M01#CptPceConf#600#50|125" & Suite)
         ' The start shown is the continuation's; the first row's depends on the start-up time.
         Dim Heures As String = "SELECT CodeTRS, CASE CodeAjout WHEN 'ScJr' THEN datetime(round((DateHeureDebut - 25569) * 86400), 'unixepoch') END, datetime(round((DateHeureFin - 25569) * 86400), 'unixepoch'), CodeAjout, CodeMAJ FROM Table_PointageTRS ORDER BY CompteurInfo"
-        Dim Attendu As String() = {"DPROD||" & Format(Coupure.AddSeconds(-1), "yyyy-MM-dd HH:mm:ss") & "|AjEnr|ScJr", "DPROD|" & Format(Coupure, "yyyy-MM-dd HH:mm:ss") & "||ScJr|1"}
+        Dim Attendu As String() = {"DPROD||" & Format(Coupure.AddSeconds(-1), "yyyy-MM-dd HH:mm:ss") & "|AjEnr|ScJr", "DPROD|" & Format(Coupure, "yyyy-MM-dd HH:mm:ss") & "||ScJr|"}
         Assert.Equal(Attendu, AttendreLignes(Heures, Attendu))
     End Sub
 
