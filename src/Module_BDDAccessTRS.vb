@@ -1046,10 +1046,10 @@ PubErr:
         If VersionEnCour < 9 Then
 
             ' No is the default button here. Application.Exit asks the open forms to close and
-            ' then returns; the statements below still run during this call.
+            ' then returns, so False is returned at once: upgrade 9 and the later ones are not applied.
             If MsgBox("Cette mise à jour (création des tables récap) est délicate, confirmez-vous avoir fait une sauvegarde?", vbDefaultButton2 + MsgBoxStyle.YesNo + vbQuestion) = vbNo Then
                 Application.Exit()
-
+                Return False
             End If
             ADMCatalogueBDD = New ADOX.Catalog()
 

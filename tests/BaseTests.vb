@@ -24,6 +24,12 @@ Public Class BaseTests
         Essai.Demarrer(Demarrage)
         Assert.True(Essai.AttendreJournal("pret"))
         Assert.DoesNotContain("Confirmez-vous", Essai.Quitter())
+
+        ' No to the backup question of upgrade 9: upgrades 1 to 8 stay, nothing from 9 on is applied, the program stops.
+        File.WriteAllBytes(Fichier, GESTION_TRS_VELDANIA_2016.My.Resources.Base_TRS_VELDANIA)
+        Essai.Executer(Demarrage.Concat({"Confirmez-vous|Oui", "délicate|Non", "Problème avec la structure|OK"}))
+        Assert.Equal(8, CInt(Requete(Fichier, "SELECT Max(NoRevision) FROM Table_RevisionBaseDeDonnee").Rows(0)(0)))
+        Assert.Empty(Requete(Fichier, "SELECT name FROM sqlite_master WHERE name = 'Table_PointageTRSRecap'").Rows)
     End Sub
 
     <Fact>
