@@ -206,8 +206,7 @@ PubErr:
         For I As Int16 = 1 To NbMachine
             LsMachine(I).CptPointDynamique = -1
         Next
-        ' IdStruc is Int16, so a row count past the Int16 range of 32767 raises an overflow.
-        For IdStruc As Int16 = 0 To TableAvecNouvelEnr.Table.Rows.Count - 1
+        For IdStruc As Integer = 0 To TableAvecNouvelEnr.Table.Rows.Count - 1
             TableAvecNouvelEnr.Enr = TableAvecNouvelEnr.Table.Rows(IdStruc)
             If PubComInterceptionErrON Then On Error GoTo 0
             For IdLsMac As Int16 = 1 To NbMachine
