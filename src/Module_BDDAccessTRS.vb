@@ -270,6 +270,7 @@ PubErr:
             ' creates that table.
             NoVersionBddAccess = 0
         Else
+            ConnexionBDDAccess.Close()
             '   Ouverture de la DB
             If OuvreBaseDeDonneeAccess(CheminEtNomBaseDeDonneeAccess, "AdminExemple", "<PASSWORD>", CheminEtNomBaseDeDonneeSystem, ConnexionBDDAccess, False, "") = False Then
                 MsgBox("Impossible d'ouvrir la base de données", vbCritical, "ERREUR")
@@ -1246,6 +1247,7 @@ PubErr:
             ' Rows that existed before NoLancement was added hold Null; they are set to 0 here.
             CommandeExecute.ExecuteNonQuery()
 
+            ConnexionBDDAccess.Close()
             ConnexionBDDAccess = Nothing
 
 
@@ -1314,6 +1316,7 @@ PubErr:
 
             CommandeExecute.ExecuteNonQuery()
 
+            ConnexionBDDAccess.Close()
             ConnexionBDDAccess = Nothing
 
             '   Ouverture de la connexion ADO OBLIGATOIRE POUR UTILIZER ADOX
@@ -1356,6 +1359,10 @@ PubErr:
             ' once. Any existing duplicate CompteurInfo/NoLngCptInfo pair makes this step raise an
             ' error.
             NvTablePointageTRS.Indexes.Append(TbIndex)
+
+            '   Dernière étape fermer la connexion
+            ADMConnexionBDD.Close()
+            ADMConnexionBDD = Nothing
 
 
             '   Mise à jour de la table des révision avec la dernière mise à jour
@@ -1479,6 +1486,7 @@ PubErr:
             ' same value the Default gives new rows.
             CommandeExecute.ExecuteNonQuery()
 
+            ConnexionBDDAccess.Close()
             ConnexionBDDAccess = Nothing
 
             '   Mise à jour de la table des révision avec la dernière mise à jour
