@@ -34,8 +34,8 @@ Public Class Form_OutilSysteme
         If OuvreBaseDeDonneeAccess(PubCheminEtNomBaseDeDonneeTRS, "GestionnaireBDD", "MOT_DE_PASSE_BDD", MaBaseTemp, MaBddAccess, False, "") = False Then
             'Message d'erreur
             MsgBox("Impossible d'ouvrir la base de données" & PubCheminEtNomBaseDeDonneeTRS, MsgBoxStyle.Critical, "ERREUR")
-            ' Management has already been stopped at this point, and this exit does not restart
-            ' it.
+            ' Management has already been stopped at this point: the application restarts to resume it.
+            Application.Restart()
             Exit Sub
         End If
 

@@ -62,4 +62,22 @@ Public Class BaseTests
         Dim J1 As String = Format(Jour1, "yyyy-MM-dd"), J2 As String = Format(Jour2, "yyyy-MM-dd")
         Assert.Equal({"M01|" & J1 & "|3|2|1|0", "M01|" & J2 & "|3|3|0|0", "M02|" & J1 & "|0.5|0|0.5|0", "M02|" & J2 & "|2|1|0|1"}, Lignes)
     End Sub
+
+    <Fact>
+    Public Sub RecalculDesRecaps_BaseQuiNeSOuvrePas_LeProgrammeRedemarre()
+        Dim Essai As New Pilotage
+        Dim Registre As List(Of String) = Essai.Installee()
+        Dim Fichier As String = Path.Combine(Essai.Installation, "Base TRS VELDANIA.Accdb")
+        Essai.Demarrer(Demarrage.Concat({"Merci de donner le mot de passe|texte=TRS" & Format(Now, "yyMMdd")}), Registre)
+        Assert.True(Essai.AttendreJournal("pret"))
+        File.Move(Fichier, Fichier & ".bak")
+        Essai.Commande("Formulaire_SuiviTRS.ElementMenuOutilSysteme_Click")
+        Essai.Commande("Form_OutilSysteme.BoutonRecalPointRecap_Click")
+        Assert.True(Essai.AttendreJournal("Impossible d'ouvrir la base"))
+        File.Move(Fichier & ".bak", Fichier)
+        ' The recording, stopped for the job, starts again with the program.
+        Essai.Commande("MessageBoxForm:OK")
+        Assert.True(Essai.AttendreJournal("pret", 60, 2))
+        Essai.Quitter()
+    End Sub
 End Class
