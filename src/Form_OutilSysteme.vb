@@ -44,6 +44,7 @@ Public Class Form_OutilSysteme
         ' Both RECAP tables are emptied before the rebuild. PointageTRSRecapCreation gets the
         ' workgroup file path, not this connection.
         Call BDDAccessExecuteRequeteAction("DELETE Table_PointageTRSCodeTRS.CompteurInfo FROM Table_PointageTRSCodeTRS;", MaBddAccess)
+        MaBddAccess.Close()
 
         'Creer les nouvelles tables de recap
         If PointageTRSRecapCreation(MaBaseTemp) = False Then
