@@ -185,9 +185,11 @@ GestionErr:
 
         ValeurTxt = NomDossierEchangeInfoGPAFC.Text
         Registry.SetValue(PubNomClefParamTRS, "DossierEchangeGPSuiviTRS", ValeurTxt)
+        DossierEchangeInfoGPAFC = ValeurTxt
 
         ValeurTxt = NomDossierEchangeTabletteTRS.Text
         Registry.SetValue(PubNomClefParamTRS, "DossierEchangeTabletteTRS", ValeurTxt)
+        DossierEchangeTabletteTRS = ValeurTxt
 
         ValeurTxt = NoDeSocketUDPPar.Text
         ' Val of empty or non-numeric text is 0, so such input leaves the registry key and

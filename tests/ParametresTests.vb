@@ -30,12 +30,19 @@ Public Class ParametresTests
     Public Sub ParametresApplication_EnregistresPuisRelusAuDemarrageSuivant()
         Dim Essai As New Pilotage
         Dim Registre As List(Of String) = Essai.Installee()
-        Dim Valeurs As String() = {"HeureArret01=5", "HeureArret02=14", "LigneCdeCompactage=sqlite3 base VACUUM", "CaseACocherPreRensCodeArret=True", "ProviderAccess=Microsoft.Jet.OLEDB.4.0"}
+        ' The exchange folders as the folder dialog gives them here, with "/".
+        Dim Valeurs As String() = {"HeureArret01=5", "HeureArret02=14", "LigneCdeCompactage=sqlite3 base VACUUM", "CaseACocherPreRensCodeArret=True", "ProviderAccess=Microsoft.Jet.OLEDB.4.0",
+                                   "NomDossierEchangeInfoGPAFC=" & Path.Combine(Essai.Installation, "EchGP"), "NomDossierEchangeTabletteTRS=" & Path.Combine(Essai.Installation, "EchTab")}
         Essai.Demarrer(Demarrage.Concat({"Paramètres enregistrés|OK"}), Registre)
         Assert.True(Essai.AttendreJournal("pret"))
         Essai.Commande("Formulaire_SuiviTRS.ElementMenuParamApplication_Click")
         Essai.Commande(String.Join(";", Valeurs.Select(Function(Valeur) "Form_ParametreApplication:champ=" & Valeur)) & ";Form_ParametreApplication:clic=EnregistrerLesParametre")
         Assert.True(Essai.AttendreJournal("Paramètres enregistrés"))
+        ' Reopened and saved again, the form keeps what was saved.
+        Essai.Commande("Form_ParametreApplication:clic=BoutonFermerFormulaire")
+        Essai.Commande("Formulaire_SuiviTRS.ElementMenuParamApplication_Click")
+        Essai.Commande("Form_ParametreApplication:clic=EnregistrerLesParametre")
+        Assert.True(Essai.AttendreJournal("Paramètres enregistrés", 60, 2))
         Essai.Quitter()
 
         Essai.Demarrer(Demarrage)
