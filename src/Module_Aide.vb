@@ -327,6 +327,6 @@ Module Module_Aide
     ''' Gives a Windows Forms process, which has no console by default, a console window. The call
     ''' fails when a console is already attached.
     ''' </summary>
-    Public Declare Function AllocConsole Lib "kernel32" () As Long
+    Public Declare Function AllocConsole Lib "kernel32" () As Integer
 
 End Module
