@@ -18,6 +18,7 @@ Partial Module Module_GestionTRS
         Dim FicOK As Boolean
         Dim NomFicTemp As String
         Dim FicSuppr As String
+        Dim FicTemp As System.IO.StreamReader = Nothing
         Dim DateDebTravail As Date
         Dim DateFinTravail As Date
         Static NbPiecesEnMemeTpsMax As Short
@@ -114,7 +115,7 @@ Partial Module Module_GestionTRS
                             RenvoiDossierPourUnCheminFichierComplet(CheminComplet, CheminEtNomFichier, NomFicTemp)
                             FicOK = False
 
-                            Dim FicTemp As New System.IO.StreamReader(foundFile)
+                            FicTemp = New System.IO.StreamReader(foundFile)
                             Do
                                 ContenuFic = FicTemp.ReadLine()
 
@@ -671,6 +672,10 @@ Partial Module Module_GestionTRS
 TraiteFichierEchangeGPAOTRS_Error:
 
         EnregistreLesLogPrg("ERREUR", "Module_GestionTRS.TraiteFichierEchangeGPAOTRS - Erreur suivante : " & Err.Description)
+
+        If FicTemp IsNot Nothing Then FicTemp.Close()
+        Formulaire_SuiviTRS.Minuterie.Enabled = True
+        ObservateurFichierEchangeGPAO.EnableRaisingEvents = True
 
     End Sub
 

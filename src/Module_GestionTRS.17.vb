@@ -413,6 +413,10 @@ GestionErr:
         EnregistreLesLogPrg("ERREUR", "Module_GestionTRS.TraiteFichierEchangeGPAOTRS - Erreur suivante : " &
                             Err.Description)
 
+        If StreamDeLect IsNot Nothing Then StreamDeLect.Close()
+        Formulaire_SuiviTRS.Minuterie.Enabled = True
+        ObservateurFichierEchangeGPAO.EnableRaisingEvents = True
+
     End Sub
 
 

@@ -31,6 +31,13 @@ Public Class EchangeTests
         Assert.True(Attendre(Function() Not File.Exists(Chemin(Essai, "EchGP", "INCONNU2.TXT")), 2.5))
         ' An unknown prefix: the file is renamed .ERR, so that it is not read again.
         Assert.True(File.Exists(Chemin(Essai, "EchGP", "INCONNU2.ERR")))
+        ' A file that fails (a date that does not exist) stops no later pass: once it is taken away, the next file is processed.
+        Dim Log As String = Chemin(Essai, "LOGS", Format(Now, "yy"), Format(Now, "MM"), "SuiviAppTRS" & Format(Now, "yyMM") & ".Log")
+        Deposer(Essai, "DDRECJ01.TXT", "DATEDEB=31/02/2025")
+        Assert.True(Attendre(Function() File.Exists(Log) AndAlso File.ReadAllText(Log).Contains("TraiteFichierEchangeGPAOTRS - Erreur")))
+        File.Delete(Chemin(Essai, "EchGP", "DDRECJ01.TXT"))
+        Deposer(Essai, "INCONNU3.TXT", "CODEMACHINE=M01")
+        Assert.True(Attendre(Function() Not File.Exists(Chemin(Essai, "EchGP", "INCONNU3.TXT"))))
         Quitter(Essai)
     End Sub
 
