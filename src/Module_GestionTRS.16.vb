@@ -595,10 +595,12 @@ Partial Module Module_GestionTRS
 
                                             Dim FSReDefOFConfigLigne As StreamWriter
 
-                                            '=== Ecriture du fichier REDOOF
-                                            FSReDefOFConfigLigne = New StreamWriter(FichierReDefOFConfigLigneLoc, False)
-                                            FSReDefOFConfigLigne.WriteLine(FichierReDefOFConfigLigneStr)
-                                            FSReDefOFConfigLigne.Close()
+                                            '=== Ecriture du fichier REDOOF, s'il reste dans le dossier des tablettes
+                                            If CheminDansDossier(DossierEchangeTabletteTRS, FichierReDefOFConfigLigneLoc) Then
+                                                FSReDefOFConfigLigne = New StreamWriter(FichierReDefOFConfigLigneLoc, False)
+                                                FSReDefOFConfigLigne.WriteLine(FichierReDefOFConfigLigneStr)
+                                                FSReDefOFConfigLigne.Close()
+                                            End If
 
                                         End If
                                         FicOK = True
@@ -649,7 +651,8 @@ Partial Module Module_GestionTRS
                                 Format(Now(), "MM") & "\"
                         End If
 
-                        If Not String.IsNullOrEmpty(CodeMachineGammeLu) Then NomFicQualifNOK = NomFicQualifNOK & CodeMachineGammeLu & "\"
+                        '=== Sous-dossier de la machine seulement s'il reste dans le dossier du mois
+                        If Not String.IsNullOrEmpty(CodeMachineGammeLu) AndAlso CheminDansDossier(NomFicQualifNOK, NomFicQualifNOK & CodeMachineGammeLu & "\") Then NomFicQualifNOK = NomFicQualifNOK & CodeMachineGammeLu & "\"
                         FicSuppr = NomFicQualifNOK & CheminEtNomFichier
                         My.Computer.FileSystem.MoveFile(CheminComplet, FicSuppr, True)
                         FicOK = False

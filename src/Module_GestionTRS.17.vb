@@ -323,10 +323,12 @@ ProchainLigne:
                         LigneFichTxt2 = LigneFichTxt2 & "NbSecArretTRS|" & Format(MonResultat.NbSecArretTRS, "0") & vbCrLf
 
                         ' REDOOF.Txt is overwritten each time; the Machines\<code> folder must
-                        ' already exist.
-                        StreamDEcri = New StreamWriter(NomFichierRedressement, False)
-                        StreamDEcri.WriteLine(LigneFichTxt2)
-                        StreamDEcri.Close()
+                        ' already exist. A path that resolves outside the tablet folder is not written.
+                        If CheminDansDossier(DossierEchangeTabletteTRS, NomFichierRedressement) = True Then
+                            StreamDEcri = New StreamWriter(NomFichierRedressement, False)
+                            StreamDEcri.WriteLine(LigneFichTxt2)
+                            StreamDEcri.Close()
+                        End If
                     End If
 
                     DeplaceFichierON = True
