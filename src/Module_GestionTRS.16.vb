@@ -389,7 +389,7 @@ Partial Module Module_GestionTRS
 
                                                 LsMachine(MacEnCour).CptMacFinPrec = LsMachine(MacEnCour).CptMacFin
                                                 LsMachine(MacEnCour).CptConfFinPrec = LsMachine(MacEnCour).CptConfFin
-                                                LsMachine(MacEnCour).CptNCFinPrec = LsMachine(MacEnCour).CptNCFinPrec
+                                                LsMachine(MacEnCour).CptNCFinPrec = LsMachine(MacEnCour).CptNCFin
 
                                                 '=== Raz du nb de conformes et non conformes si OF Change
                                                 LsMachine(MacEnCour).NbPceConfCum = 0
@@ -479,7 +479,7 @@ Partial Module Module_GestionTRS
                                                             LsMachine(MacEnCour).NbPieceReglageDeSuite = 0
                                                             LsMachine(MacEnCour).CptMacFinPrec = LsMachine(MacEnCour).CptMacFin
                                                             LsMachine(MacEnCour).CptConfFinPrec = LsMachine(MacEnCour).CptConfFin
-                                                            LsMachine(MacEnCour).CptNCFinPrec = LsMachine(MacEnCour).CptNCFinPrec
+                                                            LsMachine(MacEnCour).CptNCFinPrec = LsMachine(MacEnCour).CptNCFin
                                                             LsMachine(MacEnCour).CodeTRSEnCour = CodeTRSReglage
                                                         End If
 
