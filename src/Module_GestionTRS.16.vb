@@ -458,7 +458,7 @@ Partial Module Module_GestionTRS
                                                 TestVariableIdentiqueON = False
 
                                                 If PubParamCodeTRSFinProd <> "" Then
-                                                    If InStr(UCase(PubParamCodeTRSFinProd), UCase(CodeTRSReglageFichCodeTRSStr)) > 0 Then TestVariableIdentiqueON = True
+                                                    If InStr("|" & UCase(PubParamCodeTRSFinProd) & "|", "|" & UCase(CodeTRSReglageFichCodeTRSStr) & "|") > 0 Then TestVariableIdentiqueON = True
                                                 End If
 
                                                 If Not TestVariableIdentiqueON Then

@@ -236,10 +236,9 @@ Partial Module Module_GestionTRS
 
                 CdarrFinProd = False
                 If PubParamCodeTRSFinProd <> "" Then
-                    ' InStr matches substrings, so a code found anywhere inside the parameter
-                    ' string counts as end of production, including a partial match such as "AR"
-                    ' inside "ARR".
-                    If InStr(UCase(PubParamCodeTRSFinProd), UCase(BvCodeTRS)) > 0 Then
+                    ' The parameter lists the end-of-production codes separated by "|"; the code
+                    ' must equal one of them ("AR" does not match "ARR").
+                    If InStr("|" & UCase(PubParamCodeTRSFinProd) & "|", "|" & UCase(BvCodeTRS) & "|") > 0 Then
                         CdarrFinProd = True
                     End If
                 End If
