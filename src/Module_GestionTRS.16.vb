@@ -102,6 +102,8 @@ Partial Module Module_GestionTRS
                     NbPceEnMemeTps = 0
                     NbSecArretTRSFicMach = 0
                     NoOPLu = 0
+                    DateDebTravail = Nothing
+                    DateFinTravail = Nothing
 
                     If ArchiveLesFichiersPresentON Then
                         '=== Récupère le chemin du fichier

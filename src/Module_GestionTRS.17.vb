@@ -105,6 +105,7 @@ Partial Module Module_GestionTRS
             ' Every parsed value is reset per file, so a key missing from one file cannot inherit
             ' the previous file's value.
             NoRepereOFTxt = "" : CodeTRSTxt = "" : NoRepereOPTxt = "" : CodeSousTraitTxt = 0
+            LaDateDebutTRS = Nothing : LaDateFinTRS = Nothing
             NomFichier = foundFile
 
             NomFichierCourt = "" : NoFichier = ""
