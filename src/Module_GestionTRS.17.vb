@@ -124,7 +124,7 @@ Partial Module Module_GestionTRS
             If ArchiveLesFichiersPresentON = True Then
                 RenvoiDossierPourUnCheminFichierComplet(NomFichier, NomFichierCourt, NoFichier)
                 DeplaceFichierON = True
-                GoTo InsertionSuivante
+                GoTo RenommerFichier
             Else
                 ' Empty and in-use files stay where they are and are retried on a later pass.
                 If My.Computer.FileSystem.GetFileInfo(foundFile).Length <= 0 Then GoTo InsertionSuivante
