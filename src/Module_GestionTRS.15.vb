@@ -345,6 +345,8 @@ Partial Module Module_GestionTRS
         Dim ByteReception() As Byte
         Dim StReception As String
         Dim BitReception As System.Collections.BitArray
+        ' This thread's own message: TexteRecu is rewritten by the next receive thread.
+        Dim TexteMessage As String = ""
 
         ' Receive blocks until one datagram arrives and writes the sender into PointIPDistant.
         ByteReception = ClientDeReceptionUDP.Receive(PointIPDistant)
@@ -358,6 +360,7 @@ Partial Module Module_GestionTRS
         'du tableau de BYTE ByteReception
 
         TexteRecu = New String(System.Text.Encoding.ASCII.GetChars(ByteReception))
+        TexteMessage = TexteRecu
 
         'ajout dans la file d'attente des messages message reçus
         '------------------------------------------------------------
@@ -382,12 +385,12 @@ Partial Module Module_GestionTRS
             ' IndAdr is a Byte, so the list holds at most 256 addresses. Every address gets the
             ' message on the same port it was received on.
             For IndAdr As Byte = 0 To UBound(LsAdresseIPClient)
-                EnvoiMessageUDP(LsAdresseIPClient(IndAdr), NoDeSocketUDP, TexteRecu)
+                EnvoiMessageUDP(LsAdresseIPClient(IndAdr), NoDeSocketUDP, TexteMessage)
 
             Next
 
         Else
-            EnvoiMessageUDP(AdresseIPRedirectionPub, NoDeSocketUDP, TexteRecu)
+            EnvoiMessageUDP(AdresseIPRedirectionPub, NoDeSocketUDP, TexteMessage)
         End If
 
         Exit Sub
@@ -405,7 +408,7 @@ ErrorHand:
         '----------------------
 
         If Not SortiePrgEnCourON Then
-            EnregistreLesLogPrg("ERREUR", "Erreur suivante dans le module Module_GestionTRS.ReceptionMessageUDP " & Err.Description & " avec le message " & TexteRecu)
+            EnregistreLesLogPrg("ERREUR", "Erreur suivante dans le module Module_GestionTRS.ReceptionMessageUDP " & Err.Description & " avec le message " & TexteMessage)
         End If
 
     End Sub

@@ -174,6 +174,30 @@ Public Class BoitierTests
     End Sub
 
     <Fact>
+    Public Sub Redirection_RelaieChaqueMessageTelQuIlEstArrive()
+        ' Two other PCs in the redirect list, played by sockets on 127.0.0.2 and 127.0.0.3 (more specific than the program's).
+        Dim Relais As UdpClient() = {New UdpClient, New UdpClient}
+        For Numero As Integer = 0 To 1
+            Relais(Numero).Client.SetSocketOption(SocketOptionLevel.Socket, SocketOptionName.ReuseAddress, True)
+            Relais(Numero).Client.Bind(New IPEndPoint(IPAddress.Parse("127.0.0." & (Numero + 2)), Pilotage.PortUDP))
+            Relais(Numero).Client.ReceiveTimeout = 10000
+        Next
+        Dim Registre As List(Of String) = Essai.Installee()
+        Registre.Add("AdresseIPRedirection=127.0.0.2;127.0.0.3")
+        Essai.Demarrer({"Form_MessageInfo|clic=BtnOK"}, Registre)
+        Assert.True(Essai.AttendreJournal("pret"))
+        Dim Envoyes As String() = Enumerable.Range(1, 20).Select(Function(Compteur) "M01#CptPceConf#60#50|" & Compteur & Suite).ToArray()
+        For Each Texte As String In Envoyes
+            Envoyer(Texte)
+        Next
+        Dim Emetteur As New IPEndPoint(IPAddress.Any, 0)
+        For Each Copie As UdpClient In Relais
+            Assert.Equal(Envoyes.OrderBy(Function(Texte) Texte), Envoyes.Select(Function(Texte) Encoding.ASCII.GetString(Copie.Receive(Emetteur))).OrderBy(Function(Texte) Texte))
+            Copie.Close()
+        Next
+    End Sub
+
+    <Fact>
     Public Sub OutilsSysteme_AllumeEtEteintEnvoient1Puis6()
         ' The buttons send to port 8801, fixed in the code.
         Using Ecoute As New UdpClient(8801)
