@@ -82,6 +82,8 @@ Partial Module Module_GestionTRS
 
         For IND1 = 0 To TableRecap.Table.Rows.Count - 1
             TableRecap.Enr = TableRecap.Table.Rows(IND1)
+            ' Rows without a code get no column in the crosstab below either.
+            If IsDBNull(TableRecap.Enr("CodeTRS")) Then Continue For
             TrouveOK = True
             ' The match ignores case, so a code already present in any case is not added again.
             ' The GROUP BY already returns each code once.

@@ -41,7 +41,8 @@ Public Class BaseTests
         Dim Numero As Integer = 0
         ' Rows as the program writes them, with the machine's idle delay (60 s): M01, restored in DPROD, does not end its production during the test.
         For Each Periode In {({"M01", "DPROD", Jour1.AddHours(8), 2.0}), ({"M01", "ARRET", Jour1.AddHours(10), 1.0}), ({"M01", "DPROD", Jour2.AddHours(8), 3.0}),
-                             ({"M02", "ARRET", Jour1.AddHours(9), 0.5}), ({"M02", "DPROD", Jour2.AddHours(9), 1.0}), ({"M02", "REGL", Jour2.AddHours(10), 1.0})}
+                             ({"M02", "ARRET", Jour1.AddHours(9), 0.5}), ({"M02", "DPROD", Jour2.AddHours(9), 1.0}), ({"M02", "REGL", Jour2.AddHours(10), 1.0}),
+                             ({"M02", DBNull.Value, Jour2.AddHours(11), 1.0})}
             Numero += 1
             Dim Debut As Date = Periode(2)
             Executer(Fichier, "INSERT INTO Table_PointageTRS (CompteurInfo, CodeOperation, CodeMachine, CodeTRS, CodeTRSClient, CompteurMachineDebut, CompteurMachine, DateHeureDebut, DateHeureFin, TpsEnHeureT, PeriodeJourT, DateHeureCreat, NoLancement, NoOP, NbSecMacDef) VALUES (?, 'INJ', ?, ?, ?, 0, 0, ?, ?, ?, ?, ?, 0, 0, 60)",
@@ -56,7 +57,8 @@ Public Class BaseTests
         Essai.Commande("Form_OutilSysteme.BoutonRecalPointRecap_Click")
         Assert.Contains("Opération terminée", Essai.Attendre())
 
-        ' Time of the day, of DPROD (Travail), ARRET (ArretNormal) and REGL; a code that has no time that day gives 0.
+        ' Time of the day, of DPROD (Travail), ARRET (ArretNormal) and REGL; a code that has no time that day gives 0; a row
+        ' without code counts nowhere.
         Dim Recap As DataTable = Requete(Fichier, "SELECT CodeMachine, PeriodeJourT, TpsJour, TpsTRSTravail, TpsTRSArretNormal, TpsTRSReglage FROM Table_PointageTRSRecap ORDER BY CodeMachine, DateJour")
         Dim Lignes As String() = Recap.Rows.Cast(Of DataRow).Select(Function(Ligne) String.Join("|", Ligne.ItemArray.Select(Function(Valeur) Convert.ToString(Valeur, Globalization.CultureInfo.InvariantCulture)))).ToArray()
         Dim J1 As String = Format(Jour1, "yyyy-MM-dd"), J2 As String = Format(Jour2, "yyyy-MM-dd")
