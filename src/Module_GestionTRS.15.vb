@@ -24,7 +24,8 @@ Partial Module Module_GestionTRS
 
         Dim CodeTRS(25) As String
         ' Slot 0 stays unused. Slots 1 to 4 hold the fixed codes in this order, which the Select
-        ' Case below depends on. Codes found in the data go from slot 5 up to the array bound 25.
+        ' Case below depends on. Codes found in the data go from slot 5 up to the array bound 25;
+        ' further codes are not kept.
         Dim Index As Byte
 
         Index = 0
@@ -71,6 +72,7 @@ Partial Module Module_GestionTRS
 
         If OuvertureTableOuRequeteAccess(TableRecap.NomTable, BaseTRSBDD, TableRecap.Table, TableRecap.Adaptateur, TableRecap.DataSetRetour, Sql) = False Then
             BoiteMessageVELDANIA("Impossible d'ouvrir la table " & TableRecap.NomTable, MsgBoxStyle.Critical, "ERREUR")
+            BaseTRSBDD.Close()
             PointageTRSRecapCreation = False
             Exit Function
         End If
@@ -93,7 +95,7 @@ Partial Module Module_GestionTRS
                     Exit For
                 End If
             Next
-            If TrouveOK = True Then
+            If TrouveOK = True And Index < UBound(CodeTRS) Then
                 Index = Index + 1
                 CodeTRS(Index) = TableRecap.Enr("CodeTRS")
             End If
@@ -113,6 +115,7 @@ Partial Module Module_GestionTRS
 
         If OuvertureTableOuRequeteAccess(TableRecap.NomTable, BaseTRSBDD, TableRecap.Table, TableRecap.Adaptateur, TableRecap.DataSetRetour, "") = False Then
             BoiteMessageVELDANIA("Impossible d'ouvrir la table " & TableRecap.NomTable, MsgBoxStyle.Critical, "ERREUR")
+            BaseTRSBDD.Close()
             PointageTRSRecapCreation = False
             Exit Function
         End If
@@ -166,6 +169,7 @@ Partial Module Module_GestionTRS
         'ouverture de la table
         If OuvertureTableOuRequeteAccess(TableRecap.NomTable, BaseTRSBDD, TableRecap.Table, TableRecap.Adaptateur, TableRecap.DataSetRetour, "") = False Then
             BoiteMessageVELDANIA("Impossible d'ouvrir la table " & TableRecap.NomTable, MsgBoxStyle.Critical, "ERREUR")
+            BaseTRSBDD.Close()
             PointageTRSRecapCreation = False
             Exit Function
         End If
@@ -186,6 +190,7 @@ Partial Module Module_GestionTRS
 
         If OuvertureTableOuRequeteAccess(TablePointageTRS.NomTable, BaseTRSBDD, TablePointageTRS.Table, TablePointageTRS.Adaptateur, TablePointageTRS.DataSetRetour, Sql) = False Then
             BoiteMessageVELDANIA("Impossible d'ouvrir la table " & TablePointageTRS.NomTable, MsgBoxStyle.Critical, "ERREUR")
+            BaseTRSBDD.Close()
             PointageTRSRecapCreation = False
             Exit Function
         End If
