@@ -265,7 +265,7 @@ Partial Module Module_GestionTRS
         ElseIf CasTRA Then
 
             ' A barcode message must have exactly four "#" sections. Section 0 is the machine code
-            ' and section 2 holds the digits plus the check character.
+            ' and section 2 holds the code plus the check character.
             TexteADecouper = Split(TexteRecu, "#")
             If UBound(TexteADecouper) <> 3 Then
                 Return
@@ -281,9 +281,10 @@ Partial Module Module_GestionTRS
             Dim i As Integer
 
             EnrTxt = Left(TexteADecouper(2), Len(TexteADecouper(2)) - 1)
+            ' An order code is all digits; a TRS code starts with "E".
             For i = 1 To Len(EnrTxt)
                 NoChar = Asc(Mid(EnrTxt, i, 1))
-                If Not (NoChar > 47 And NoChar < 58) Then
+                If Not (NoChar > 47 And NoChar < 58) And Left(EnrTxt, 1) <> "E" Then
                     TexteEstOK = False
                     Exit For
                 End If
@@ -295,10 +296,10 @@ Partial Module Module_GestionTRS
             End If
 
             '22/11/2023
-            Dim CodeTRSLu As Double = EnrTxt
+            Dim CodeTRSLu As String = EnrTxt
             Dim CodeTRSReglageLu As String = ""
             ' The last character of section 2 is a check character and must equal CalculCheckSum43
-            ' of the digits before it.
+            ' of the characters before it.
             If Microsoft.VisualBasic.Right(TexteADecouper(2), 1) <> CalculCheckSum43(CodeTRSLu) Then
                 EnregistreLesLogPrg("ERREUR", "Problème dans le module Module_GestionTRS.EnregistreMessageUDPDansFileAttente avec le message " & TexteRecu & ", il manque des sections!")
                 Return

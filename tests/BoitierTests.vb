@@ -140,6 +140,10 @@ Public Class BoitierTests
         Assert.Equal(Archives, Path.GetDirectoryName(Archive))
         Assert.Equal({"REEL|1234|5"}, Lignes("SELECT CodeTypeOF, NoOF, NoOP FROM Table_PointageTRS WHERE CodeMachine = 'M01' AND DateHeureFin IS NULL"))
         Assert.Contains("CodeMachine=M01" & vbCrLf & "CodeTypeOF=REEL" & vbCrLf & "NoOF=1234" & vbCrLf & "NoOP=5" & vbCrLf, File.ReadAllText(Archive))
+        ' A code section starting with E: a ChCTRS file for the TRS code read (ENTRET; 7 is its mod-43 check character).
+        Envoyer("M01#LecCB#ENTRET7#x")
+        Assert.True(Attendre(Function() Directory.GetFiles(Archives, "ChCTRS*").Any(), 30))
+        Assert.Contains("CodeMachine=M01" & vbCrLf & "CodeTRS=ENTRET" & vbCrLf, File.ReadAllText(Directory.GetFiles(Archives, "ChCTRS*").Single()))
     End Sub
 
     <Fact>
