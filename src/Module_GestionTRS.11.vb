@@ -479,9 +479,8 @@ Partial Module Module_GestionTRS
             If LsMachine(NoIndexMachine).CodeTRSEnCour = CodeTRSTravail Then ' PUB REN 22/02/2024
 
                 Temps = Now - LsMachine(NoIndexMachine).DateHeureDerniereCad
-                ' Only minutes, seconds and milliseconds of the gap are used, so hours and days
-                ' are dropped: a gap of 1 h 2 min 3.5 s gives (2*60+3)*1000+500 = 123500 ms.
-                LsMachine(NoIndexMachine).DernierTempsDeCycleEnMS = (Temps.Minutes * 60 + Temps.Seconds) * 1000 + Temps.Milliseconds
+                ' The whole gap: 1 h 2 min 3.5 s gives 3723500 ms.
+                LsMachine(NoIndexMachine).DernierTempsDeCycleEnMS = Temps.TotalMilliseconds
 
             End If
         End If
