@@ -616,6 +616,7 @@ ErrGravity:
         Return
 
 ErrGravity:
+        If MonPort IsNot Nothing Then MonPort.Close()
         EnregistreLesLogPrg("ERREUR", "Erreur suivante dans le module EnvoiMessageUDP : " & Err.Description)
     End Sub
 
