@@ -494,7 +494,7 @@ ErrorHandler:
         Dim PrCdSmInt As Integer
         Dim PrChMbvSr As String
 
-        PrChMbvSr = "0123456789ABCDEFGHIJKLMNOPQRSTUVWXYZ-. $ + "
+        PrChMbvSr = "0123456789ABCDEFGHIJKLMNOPQRSTUVWXYZ-. $/+%"
 
         For PrICL02 = 1 To Len(Codebar)
 
