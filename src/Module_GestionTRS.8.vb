@@ -109,7 +109,7 @@ Partial Module Module_GestionTRS
                 PubBDDTableRecap.Enr("DateHCreatEnr") = MessageUDP.DateHeureMessage
                 PubBDDTableRecap.Enr("ValCapt01") = Val(CptDebutVal(2))
                 Call BDDAccessAjouteEnregistrement(PubBDDTableRecap, False)
-                EnregistreMessageUDPDansBDD = False
+                EnregistreMessageUDPDansBDD = True
                 GoTo FinEnregistre
 
             Case "OuvertureConnexionBDD" '-----------------------------------------------------------------------------------
