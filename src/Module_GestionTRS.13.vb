@@ -82,6 +82,7 @@ Partial Module Module_GestionTRS
 
             If OuvertureTableOuRequeteAccess(TbTRSActu.NomTable, ConnexionBDD, TbTRSActu.Table, TbTRSActu.Adaptateur, TbTRSActu.DataSetRetour, ReqSql) = False Then
                 BoiteMessageVELDANIA("Impossible d'ouvrir la table " & TbTRSActu.NomTable, MsgBoxStyle.Critical, "ERREUR")
+                CnAccess.Close()
                 Return False
             End If
 
@@ -103,6 +104,7 @@ Partial Module Module_GestionTRS
 
         If OuvertureTableOuRequeteAccess(TbTRSActu.NomTable, ConnexionBDD, TbTRSActu.Table, TbTRSActu.Adaptateur, TbTRSActu.DataSetRetour, ReqSql) = False Then
             BoiteMessageVELDANIA("Impossible d'ouvrir la table " & TbTRSActu.NomTable, MsgBoxStyle.Critical, "ERREUR")
+            CnAccess.Close()
             Return False
         End If
 
@@ -118,6 +120,7 @@ Partial Module Module_GestionTRS
 
         If OuvertureTableOuRequeteAccess(TbSuiviCpt01.NomTable, ConnexionBDD, TbSuiviCpt01.Table, TbSuiviCpt01.Adaptateur, TbSuiviCpt01.DataSetRetour, ReqSql) = False Then
             BoiteMessageVELDANIA("Impossible d'ouvrir la table " & TbSuiviCpt01.NomTable, MsgBoxStyle.Critical, "ERREUR")
+            CnAccess.Close()
             Return False
         End If
 
