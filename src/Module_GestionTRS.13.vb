@@ -128,8 +128,8 @@ Partial Module Module_GestionTRS
         ' the cached objects, whatever the reload below does.
         BaseDeDonneeOuverteON = True
 
-        ' The reload opens a second connection into ConnexionBDD only, and CnAccess keeps the
-        ' first one. Both tables are reopened on the new connection, but the Max(CompteurInfo)
+        ' The reload opens a second connection, which takes the place of the first (closed) in
+        ' CnAccess. Both tables are reopened on the new connection, but the Max(CompteurInfo)
         ' query is not repeated.
         If RechargerConnexionON = True Then
 
@@ -150,6 +150,8 @@ Partial Module Module_GestionTRS
                 MsgBox("Impossible d'ouvrir la base de données" & PubCheminEtNomBaseDeDonneeTRS, MsgBoxStyle.Critical, "ERREUR")
                 Return False
             End If
+            CnAccess.Close()
+            CnAccess = ConnexionBDD
 
             '************ ouverture table de la BDD qui va recevoir les Temps d'arrêt Normaux
 
