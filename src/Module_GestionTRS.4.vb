@@ -213,7 +213,7 @@ Partial Module Module_GestionTRS
                             MyCommand = MyCommand & ParLiaisonGPERP.NomTableOuReq & "." & ParLiaisonGPERP.ChampQuantPrevOF.NomChamp & " AS QuantPrevOF"
                         End If
                     Else
-                        If ParLiaisonGPERP.ChampNbPieceGamOF.NomChamp = "QuantPrevOF" Then
+                        If ParLiaisonGPERP.ChampQuantPrevOF.NomChamp = "QuantPrevOF" Then
                             MyCommand = MyCommand & ", " & ParLiaisonGPERP.NomTableOuReq & "." & ParLiaisonGPERP.ChampQuantPrevOF.NomChamp
                         Else
                             MyCommand = MyCommand & ", " & ParLiaisonGPERP.NomTableOuReq & "." & ParLiaisonGPERP.ChampQuantPrevOF.NomChamp & " AS QuantPrevOF"
@@ -235,6 +235,18 @@ Partial Module Module_GestionTRS
                             MyCommand = MyCommand & ", " & ParLiaisonGPERP.NomTableOuReq & "." & ParLiaisonGPERP.ChampNbSecArretTRS.NomChamp & " AS NbSecArretTRS"
                         End If
                     End If
+                End If
+                'montage colonnes NoOP et TpsCycleEnS
+                ' The reading loop below reads both, so they are selected as the fields above are.
+                If ParLiaisonGPERP.ChampClefNoOP.ChampExisteON Then
+                    If Dimen(MyCommand, True, False) <> "SELECT" Then MyCommand = MyCommand & ", "
+                    MyCommand = MyCommand & ParLiaisonGPERP.NomTableOuReq & "." & ParLiaisonGPERP.ChampClefNoOP.NomChamp
+                    If ParLiaisonGPERP.ChampClefNoOP.NomChamp <> "NoOP" Then MyCommand = MyCommand & " AS NoOP"
+                End If
+                If ParLiaisonGPERP.TpsCyclePrevEnS.ChampExisteON Then
+                    If Dimen(MyCommand, True, False) <> "SELECT" Then MyCommand = MyCommand & ", "
+                    MyCommand = MyCommand & ParLiaisonGPERP.NomTableOuReq & "." & ParLiaisonGPERP.TpsCyclePrevEnS.NomChamp
+                    If ParLiaisonGPERP.TpsCyclePrevEnS.NomChamp <> "TpsCycleEnS" Then MyCommand = MyCommand & " AS TpsCycleEnS"
                 End If
 
 
@@ -392,8 +404,8 @@ Partial Module Module_GestionTRS
             End If
             TacheAdmin = Nothing
 
-            ' The connection is closed only on this path. The path without a connection string
-            ' never opened one.
+            ' An error closes it at ERR_Renamed. The path without a connection string never
+            ' opened one.
             MaConnexion.Close()
         End If
 
@@ -402,5 +414,6 @@ Partial Module Module_GestionTRS
 ERR_Renamed:
         ' The log text names the routine so the entry can be traced. The return value stays False.
         EnregistreLesLogPrg("ERREUR", "Module_GestionTRS.ConnexionGPOuERPInterrogeBDDThreadRoutine - Erreur suivante " & Err.Description)
+        MaConnexion.Close()
     End Function
 End Module
