@@ -298,6 +298,7 @@ Partial Module Module_GestionTRS
                                               ByVal BvNoOP As Integer) As TypeDonneeGPouERP
         Dim IpIndex As Integer
         Dim TrouveInd As Boolean = True 'il y a une info non dispo
+        Dim BDDInterrogeeON As Boolean
         Dim I As Integer
 
 Reboucle:
@@ -338,7 +339,6 @@ Reboucle:
                 For I = 1 To NbDonneeGPouERP
                     If DonneeGPouERP(I).CodeTypeOF = CodeTypeOF Then
                         If DonneeGPouERP(I).NoOF = NoOF Then
-                            TrouveInd = False
                             'on a trouvé le couple recherché
                             If BvNoOP = 0 Then
                                 IpIndex = I
@@ -359,15 +359,15 @@ Reboucle:
         End If
 
         If TrouveInd = True Then 'Il faut interroger la BDD
-            If ConnexionGPOuERPInterrogeBDDRoutine(CodeTypeOF, NoOF, BvNoOP) = True Then
-                ' Each True result from the database routine restarts the search from Reboucle; a
-                ' True result with no matching cache entry afterwards would repeat the query
-                ' without end.
+            If BDDInterrogeeON = False AndAlso ConnexionGPOuERPInterrogeBDDRoutine(CodeTypeOF, NoOF, BvNoOP) = True Then
+                ' A True result from the database routine restarts the search from Reboucle once;
+                ' the database is not queried again in this call.
+                BDDInterrogeeON = True
                 GoTo Reboucle
             End If
-            ' On False, an entry holding only the keys is appended, so later calls for the same
-            ' type, work order and operation find it in the cache instead of querying the database
-            ' again.
+            ' On False, or when the rows read hold no entry for this operation, an entry holding
+            ' only the keys is appended, so later calls for the same type, work order and
+            ' operation find it in the cache instead of querying the database again.
             NbDonneeGPouERP = NbDonneeGPouERP + 1
             ' The first entry uses ReDim without Preserve, so slot 0 is allocated but never
             ' filled; entries live at 1 to NbDonneeGPouERP.
