@@ -228,6 +228,30 @@ Public Class EchangeTests
         Assert.Contains("ART-1" & vbCrLf & " Support acier", Tablette)
         ' The planned cycle, 0.0125 h, shows under its condition ([TpsCyclePrevEnS] above 0).
         Assert.Contains("Cadence prévue : 45,0000", Tablette)
+        ' Without TexteSQLGamme the query is made from NomTableOuReq and the fields of the XML, here with the OP as a key.
+        Dim Liaison As String = Chemin(Essai, "EchTab", "ParamLiaisonGP.Xml")
+        File.WriteAllText(Liaison, Text.RegularExpressions.Regex.Replace(File.ReadAllText(Liaison), "<TexteSQLGamme>.*?</TexteSQLGamme>", "").Replace(">Table_GammeOF<", ">Table_Gamme<").Replace("</ClefPrimaire>", "<NoOP><Existe>Oui</Existe><Type>EntierLong</Type><NomChamp>NoOP</NomChamp></NoOP></ClefPrimaire>"))
+        Deposer(Essai, "MPARGP01.TXT", "")
+        Assert.True(Attendre(Function() File.Exists(Archive(Essai, "MPARGP01.TXT"))))
+        ' Table_Gamme is not in the ERP yet, so the query fails (with NBSECARRETTRS only the tablet write, which reads the XML
+        ' again, looks the order up); an export that holds it then replaces the file: the failed query closed the old one.
+        Deposer(Essai, "CHGTOF02.TXT", "CODEMACHINE=M03", "CODETYPEOF=OF", "NOOF=124", "NOOP=10", "NBSECARRETTRS=60")
+        Assert.True(Attendre(Function() File.Exists(Archive(Essai, "CHGTOF02.TXT", "M03"))))
+        Dim Export As String = Chemin(Essai, "erp.accdb")
+        File.Delete(Export)
+        For Each Sql As String In {"CREATE TABLE Table_Gamme (CodeTypeOF TEXT(5) COLLATE NOCASE, NoOF INTEGER, NoOP SMALLINT, CodeMachine TEXT(10) COLLATE NOCASE, CodeArticle TEXT(20) COLLATE NOCASE, Designation TEXT(50) COLLATE NOCASE, NbPiece INTEGER, TpsArretCal INTEGER, TpsCycleEnS INTEGER)",
+                                   "INSERT INTO Table_Gamme VALUES ('OF', 125, 10, 'M04', 'ART-2', 'Platine', 1, 300, 45)", "INSERT INTO Table_Gamme VALUES ('OF', 125, 20, 'M05', 'ART-2', 'Platine', 1, 300, 30)"}
+            Base.Executer(Export, Sql)
+        Next
+        Deposer(Essai, "CHGTOF03.TXT", "CODEMACHINE=M04", "CODETYPEOF=OF", "NOOF=125", "NOOP=10")
+        Assert.True(Attendre(Function() File.Exists(Archive(Essai, "CHGTOF03.TXT", "M04"))))
+        Tablette = File.ReadAllText(Chemin(Essai, "EchTab", "Machines", "M04.Txt"))
+        Assert.Contains("ART-2" & vbCrLf & " Platine", Tablette)
+        Assert.Contains("Cadence prévue : 45,0000", Tablette)
+        ' The next OP of the same OF is asked of the ERP, though the OF's OP 10 is known.
+        Deposer(Essai, "CHGTOF04.TXT", "CODEMACHINE=M05", "CODETYPEOF=OF", "NOOF=125", "NOOP=20")
+        Assert.True(Attendre(Function() File.Exists(Archive(Essai, "CHGTOF04.TXT", "M05"))))
+        Assert.Contains("Cadence prévue : 30,0000", File.ReadAllText(Chemin(Essai, "EchTab", "Machines", "M05.Txt")))
         Quitter(Essai)
     End Sub
 
