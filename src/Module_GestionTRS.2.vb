@@ -226,10 +226,9 @@ Partial Module Module_GestionTRS
                 '-----------------------------------
             Next
             '-----------------------------------
-            NoElementFicXml += 1
-			' The element count is not reset per display. Each file therefore also holds the
-			' TexteAff elements of the displays before it. Slots run to 100, and Version and
-			' CodeTRS take two of them.
+			' Version and CodeTRS are elements 1 and 2, so this display's text is element 3: each
+			' file holds the TexteAff of its own display only.
+			NoElementFicXml = 3
 			LsElementFicXml(NoElementFicXml).NomElement = "TexteAff"
 			LsElementFicXml(NoElementFicXml).Element = ChLigneTxtAff
             '-----------------------------------
@@ -340,6 +339,9 @@ Partial Module Module_GestionTRS
 ErrGest:
 		' Files already written for earlier displays in this call stay as they are.
 		EnregistreLesLogPrg("ERREUR", "Module_GestionTRS.ConnexionGPOuERPCreatTexteSuivi - Erreur suivante : " & Err.Description)
+		' A write that failed leaves no file open.
+		If StRndwrTxt IsNot Nothing Then StRndwrTxt.Close()
+		If StRndwrHTML IsNot Nothing Then StRndwrHTML.Close()
 	End Sub
 
 End Module

@@ -196,6 +196,8 @@ Public Class EchangeTests
             Assert.Contains("<TexteAff>" & vbCrLf & Texte & vbCrLf & "</TexteAff>", File.ReadAllText(Chemin(Essai, "EchTab", "Machines", "M01.Txt")))
             Assert.Contains("<body>" & Texte & vbCrLf & "</body>", File.ReadAllText(Chemin(Essai, "EchTab", "Machines", "M01.Htm")))
             Assert.Contains("Vue atelier M01", File.ReadAllText(Chemin(Essai, "EchTab", "Machines", "AT01", "M01.Txt")))
+            ' A display's file holds its own text only.
+            Assert.DoesNotContain("Produit, blocable", File.ReadAllText(Chemin(Essai, "EchTab", "Machines", "AT01", "M01.Txt")))
             ' The text of the ADP display the box declares is sent to it.
             Envoyer(Boite, "M01#BT01#0#0|ADP|0|1|0")
             Assert.True(Recu(Boite, "A11@Poste M01" & vbCrLf))
