@@ -638,6 +638,7 @@ Partial Module Module_GestionTRS
         StTable.DataSetRetour = Nothing
         If OuvertureTableOuRequeteAccess(StTable.NomTable, CnBDDTRS, StTable.Table, StTable.Adaptateur, StTable.DataSetRetour, "") = False Then
             BoiteMessageVELDANIA("Impossible d'ouvrir la table " & StTable.NomTable, MsgBoxStyle.Critical, "ERREUR")
+            CnBDDTRS.Close()
             Exit Function
         End If
 
@@ -677,6 +678,7 @@ Partial Module Module_GestionTRS
 GererErreur:
         CreatOuMAJTbCodeTRSRegr01 = False
         EnregistreLesLogPrg("ERREUR", "Module_GestionTRS.CreatOuMAJTbCodeTRSRegr01 - Erreur suivante " & Err.Description)
+        If CnBDDTRS IsNot Nothing Then CnBDDTRS.Close()
     End Function
 
     Function DefAZ() As String
