@@ -202,11 +202,12 @@ Public Class EchangeTests
             Envoyer(Boite, "M01#BT01#0#0|ADP|0|1|0")
             Assert.True(Recu(Boite, "A11@Poste M01" & vbCrLf))
             ' The 30 s cycle: each page shows its display text of its machines, in order, between the template's parts.
-            File.Delete(Chemin(Essai, "EchTab", "SuiviLic.Log"))
-            Assert.True(Attendre(Function() File.Exists(Page1) AndAlso File.ReadAllText(Page1).Contains("Vue atelier"), 35))
+            ' SuiviLic.Log is written after the pages, so once it shows M01 the cycle is done.
+            Dim Suivi As String = Chemin(Essai, "EchTab", "SuiviLic.Log")
+            File.Delete(Suivi) : File.Delete(Page1)
+            Assert.True(Attendre(Function() File.Exists(Suivi) AndAlso File.ReadAllText(Suivi).Contains("|M01       |"), 35))
             Assert.EndsWith("<body><div>Vue atelier M01" & vbCrLf & "</div><div>M99</div></body></html>", File.ReadAllText(Page1))
             Assert.Contains("<body><div>" & Texte & "</div></body>", File.ReadAllText(Page2))
-            Assert.Contains("|M01       |", File.ReadAllText(Chemin(Essai, "EchTab", "SuiviLic.Log")))
         End Using
         Quitter(Essai)
     End Sub
