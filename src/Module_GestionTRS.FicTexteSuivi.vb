@@ -38,9 +38,9 @@ Partial Module Module_GestionTRS
 		    On Error GoTo ErrGest
 		End If
 		'-----------------------------------
-		Dim TxtOFOP As String
+		Dim ChCodeTRS As String
 		'-----------------------------------
-		Dim KTPLT As PubStParCreatLngTxtAff = Nothing
+		Dim ParCreatLngTxtAff As PubStParCreatLngTxtAff = Nothing
 		'-----------------------------------
 		Dim BvTraitFicTxtOK As Boolean
 		'-----------------------------------
@@ -50,25 +50,24 @@ Partial Module Module_GestionTRS
 		Dim NoElementFicXml As Integer
 		'-----------------------------------
 		Dim ChContenuFicXml As String
-		Dim ChFicEnID As String
+		Dim ChFicHtm As String
 		Dim ChContenuFicHtml As String
 		'-----------------------------------
 		Dim Ki As Integer
-		Dim StChnu As String
+		Dim ChDossierAT As String
 		'-----------------------------------
 		Dim StRndwrTxt As StreamWriter
-		Dim ContenuFicTexte As String
 		'-----------------------------------
 		Dim StRndwrHTML As StreamWriter
 		'-----------------------------------
-		Dim NoIp As Integer
+		Dim CouleurWin32 As Integer
 		'-----------------------------------
 		Dim KI2 As Byte
 		'-----------------------------------
 		Dim ChLigneTxtAff As String
 
 		If DossierEchangeTabletteTRS = "" Then
-			TxtOFOP = ""
+			ChCodeTRS = ""
 			Exit Sub
 		End If
 
@@ -80,25 +79,25 @@ Partial Module Module_GestionTRS
 		End If
         '-----------------------------------
 
-		TxtOFOP = ""
+		ChCodeTRS = ""
 
 		' Cleared every call so conditions never see order data from a previous machine or call.
-		KTPLT.RecupDonneeOF = Nothing
-		KTPLT.RecupDonneeOF.DonneeOK = False
+		ParCreatLngTxtAff.RecupDonneeOF = Nothing
+		ParCreatLngTxtAff.RecupDonneeOF.DonneeOK = False
 		' The order is queried only when it has both a type code and a number above zero.
 		If TestVide2(LsMachine(NoMachine).OfOPActu.CodeTypeOF) <> "" AndAlso TestVideL(LsMachine(NoMachine).OfOPActu.NoOF) > 0 Then
 			BvExecCreatFicSuiviOK = True
 		End If
         '-----------------------------------
         If BvExecCreatFicSuiviOK Then
-			KTPLT.RecupDonneeOF = ConnexionGPouERPInterroge(LsMachine(NoMachine).OfOPActu.CodeTypeOF, LsMachine(NoMachine).OfOPActu.NoOF, LsMachine(NoMachine).CodeMachine, LsMachine(NoMachine).OfOPActu.NoOP)
+			ParCreatLngTxtAff.RecupDonneeOF = ConnexionGPouERPInterroge(LsMachine(NoMachine).OfOPActu.CodeTypeOF, LsMachine(NoMachine).OfOPActu.NoOF, LsMachine(NoMachine).CodeMachine, LsMachine(NoMachine).OfOPActu.NoOP)
 		Else
 			' Without a query, one piece at a time is assumed.
-			KTPLT.RecupDonneeOF.NbPceEnMemeTps = 1
+			ParCreatLngTxtAff.RecupDonneeOF.NbPceEnMemeTps = 1
 		End If
 
 		'-----------------------------------
-		KTPLT.NoIpCodeTRS = 0
+		ParCreatLngTxtAff.NoIpCodeTRS = 0
 		' Index 0 means no status code matched. The mapped code takes precedence over the client
 		' code for the lookup.
 		If LsMachine(NoMachine).CodeTRSEnCour <> "" Then
@@ -106,13 +105,13 @@ Partial Module Module_GestionTRS
 				If TestVide2(LsMachine(NoMachine).CodeTRSMAP) <> "" Then
 					'-----------------------------------
 					If LsMachine(NoMachine).CodeTRSMAP = LsCodeTRS(Ki).CodeTRS Then
-						KTPLT.NoIpCodeTRS = Ki
+						ParCreatLngTxtAff.NoIpCodeTRS = Ki
 						Exit For
 					End If
 					'-----------------------------------
 				Else
 					If LsMachine(NoMachine).CodeTRSClient = LsCodeTRS(Ki).CodeTRS Then
-						KTPLT.NoIpCodeTRS = Ki
+						ParCreatLngTxtAff.NoIpCodeTRS = Ki
 						Exit For
 					End If
 				End If
@@ -130,70 +129,70 @@ Partial Module Module_GestionTRS
 		' CodeTRS field layout: code|colour|flag|A|R|G|B. An unmatched code gets the fixed
 		' fallback colour value.
 		If TestVide2(LsMachine(NoMachine).CodeTRSMAP) <> "" Then
-			TxtOFOP = LsMachine(NoMachine).CodeTRSMAP
-			If KTPLT.NoIpCodeTRS = 0 Then
-				TxtOFOP += "|16777215"
+			ChCodeTRS = LsMachine(NoMachine).CodeTRSMAP
+			If ParCreatLngTxtAff.NoIpCodeTRS = 0 Then
+				ChCodeTRS += "|16777215"
 			Else
-				TxtOFOP += "|" & Format(LsCodeTRS(KTPLT.NoIpCodeTRS).CouleurAssocie, "0")
+				ChCodeTRS += "|" & Format(LsCodeTRS(ParCreatLngTxtAff.NoIpCodeTRS).CouleurAssocie, "0")
 			End If
 
 			' The mapped code always sends flag 1. Otherwise the flag follows
 			' TravailNRPrisEnCompte.
-			TxtOFOP += "|1"
+			ChCodeTRS += "|1"
 			'-----------------------------------
-			NoIp = LsCodeTRS(KTPLT.NoIpCodeTRS).CouleurAssocie
+			CouleurWin32 = LsCodeTRS(ParCreatLngTxtAff.NoIpCodeTRS).CouleurAssocie
 			' A colour of 0 leaves the four ARGB fields empty, so the field count stays at seven.
-			If NoIp = 0 Then
-				TxtOFOP += "||||"
+			If CouleurWin32 = 0 Then
+				ChCodeTRS += "||||"
 			Else
 				' The Win32 value is in BGR order. For example, 255 gives A 255, R 255, G 0, B 0,
 				' so the tail is "|255|255|0|0".
-				KTPLT.CouleurCodeTRS = FromArgb(CType(ColorTranslator.FromWin32(NoIp).A, Integer), CType(ColorTranslator.FromWin32(NoIp).R, Integer), CType(ColorTranslator.FromWin32(NoIp).G, Integer), CType(ColorTranslator.FromWin32(NoIp).B, Integer))
-				TxtOFOP += "|" & Format(KTPLT.CouleurCodeTRS.A, "0") & "|" & Format(KTPLT.CouleurCodeTRS.R, "0") & "|" & Format(KTPLT.CouleurCodeTRS.G, "0") & "|" & Format(KTPLT.CouleurCodeTRS.B, "0")
+				ParCreatLngTxtAff.CouleurCodeTRS = FromArgb(CType(ColorTranslator.FromWin32(CouleurWin32).A, Integer), CType(ColorTranslator.FromWin32(CouleurWin32).R, Integer), CType(ColorTranslator.FromWin32(CouleurWin32).G, Integer), CType(ColorTranslator.FromWin32(CouleurWin32).B, Integer))
+				ChCodeTRS += "|" & Format(ParCreatLngTxtAff.CouleurCodeTRS.A, "0") & "|" & Format(ParCreatLngTxtAff.CouleurCodeTRS.R, "0") & "|" & Format(ParCreatLngTxtAff.CouleurCodeTRS.G, "0") & "|" & Format(ParCreatLngTxtAff.CouleurCodeTRS.B, "0")
 			End If
 		Else
 			If LsMachine(NoMachine).CodeTRSClient = "" Then
-				TxtOFOP = LsMachine(NoMachine).CodeTRSEnCour
+				ChCodeTRS = LsMachine(NoMachine).CodeTRSEnCour
 			Else
-				TxtOFOP = LsMachine(NoMachine).CodeTRSClient
+				ChCodeTRS = LsMachine(NoMachine).CodeTRSClient
 			End If
-			If KTPLT.NoIpCodeTRS = 0 Then
+			If ParCreatLngTxtAff.NoIpCodeTRS = 0 Then
 				'-----------------------------------
-				TxtOFOP += "|16777215"
+				ChCodeTRS += "|16777215"
 			Else
-				TxtOFOP += "|" & Format(LsCodeTRS(KTPLT.NoIpCodeTRS).CouleurAssocie, "0")
+				ChCodeTRS += "|" & Format(LsCodeTRS(ParCreatLngTxtAff.NoIpCodeTRS).CouleurAssocie, "0")
 			End If
 			'-----------------------------------------------
 			If LsMachine(NoMachine).TravailNRPrisEnCompte = False Then
-				TxtOFOP += "|0"
+				ChCodeTRS += "|0"
 			Else
-                TxtOFOP += "|1"
+                ChCodeTRS += "|1"
             End If
             '-----------------------------------------------
 
-            NoIp = LsCodeTRS(KTPLT.NoIpCodeTRS).CouleurAssocie
-			If NoIp = 0 Then
-				TxtOFOP += "||||"
+            CouleurWin32 = LsCodeTRS(ParCreatLngTxtAff.NoIpCodeTRS).CouleurAssocie
+			If CouleurWin32 = 0 Then
+				ChCodeTRS += "||||"
 			Else
-				KTPLT.CouleurCodeTRS = FromArgb(CType(ColorTranslator.FromWin32(NoIp).A, Integer), CType(ColorTranslator.FromWin32(NoIp).R, Integer), CType(ColorTranslator.FromWin32(NoIp).G, Integer), CType(ColorTranslator.FromWin32(NoIp).B, Integer))
-				TxtOFOP += "|" & Format(KTPLT.CouleurCodeTRS.A, "0") & "|" & Format(KTPLT.CouleurCodeTRS.R, "0") & "|" & Format(KTPLT.CouleurCodeTRS.G, "0") & "|" & Format(KTPLT.CouleurCodeTRS.B, "0")
+				ParCreatLngTxtAff.CouleurCodeTRS = FromArgb(CType(ColorTranslator.FromWin32(CouleurWin32).A, Integer), CType(ColorTranslator.FromWin32(CouleurWin32).R, Integer), CType(ColorTranslator.FromWin32(CouleurWin32).G, Integer), CType(ColorTranslator.FromWin32(CouleurWin32).B, Integer))
+				ChCodeTRS += "|" & Format(ParCreatLngTxtAff.CouleurCodeTRS.A, "0") & "|" & Format(ParCreatLngTxtAff.CouleurCodeTRS.R, "0") & "|" & Format(ParCreatLngTxtAff.CouleurCodeTRS.G, "0") & "|" & Format(ParCreatLngTxtAff.CouleurCodeTRS.B, "0")
 			End If
 		End If
 
 
 		NoElementFicXml += 1
 		LsElementFicXml(NoElementFicXml).NomElement = "CodeTRS"
-		LsElementFicXml(NoElementFicXml).Element = TxtOFOP
+		LsElementFicXml(NoElementFicXml).Element = ChCodeTRS
 
 		'-----------------------------------------------
         If LsMachine(NoMachine).NbPieceEnMemeTps = 0 Then
 			' Zero means one piece at a time.
-			KTPLT.NbPceEnMemTpsMac = 1
+			ParCreatLngTxtAff.NbPceEnMemTpsMac = 1
 		Else
-			KTPLT.NbPceEnMemTpsMac = LsMachine(NoMachine).NbPieceEnMemeTps
+			ParCreatLngTxtAff.NbPceEnMemTpsMac = LsMachine(NoMachine).NbPieceEnMemeTps
 		End If
 		' Elapsed time in hours. For example, 5400 s gives 1.5.
-		KTPLT.TempsEnCour = RenvoiNbSeconde(LsMachine(NoMachine).DateHeureDebut, Now) / 3600
+		ParCreatLngTxtAff.TempsEnCour = RenvoiNbSeconde(LsMachine(NoMachine).DateHeureDebut, Now) / 3600
 		'-----------------------------------
 		MAJTbOFRecapRoutine(NoMachine, "MajOF", False)
 
@@ -214,14 +213,14 @@ Partial Module Module_GestionTRS
 				'-----------------------------------
 				If ParLiaisonGPERP.TxtAffTab(Ki2).LinTxtAffTablette(KI).ConditionON = True Then
                     '-----------------------------------
-                    BvTraitFicTxtOK = ConnexionGPOuERPTestCondition(ParLiaisonGPERP.TxtAffTab(Ki2).LinTxtAffTablette(KI).TexteCondition, NoMachine, KTPLT.RecupDonneeOF)
+                    BvTraitFicTxtOK = ConnexionGPOuERPTestCondition(ParLiaisonGPERP.TxtAffTab(Ki2).LinTxtAffTablette(KI).TexteCondition, NoMachine, ParCreatLngTxtAff.RecupDonneeOF)
 				Else
 					BvTraitFicTxtOK = True
                 End If
                 '-----------------------------------
                 If BvTraitFicTxtOK = True Then 'OK, création de la ligne de texte affiché
                     '-----------------------------------
-                    ChLigneTxtAff += ConnexionGPOuERPCreatFicTexteSuiviCreeUneLigne(NoMachine, ParLiaisonGPERP.TxtAffTab(Ki2).LinTxtAffTablette(KI).LigneTxt, KTPLT)
+                    ChLigneTxtAff += ConnexionGPOuERPCreatFicTexteSuiviCreeUneLigne(NoMachine, ParLiaisonGPERP.TxtAffTab(Ki2).LinTxtAffTablette(KI).LigneTxt, ParCreatLngTxtAff)
 				End If
                 '-----------------------------------
             Next
@@ -255,15 +254,15 @@ Partial Module Module_GestionTRS
                 '-----------------------------------
                 If Ki2 = 0 Then
 					ChFicLngTxtAff = DossierEchangeTabletteTRS & "Machines\" & LsMachine(NoMachine).CodeMachine & ".Txt"
-					ChFicEnID = DossierEchangeTabletteTRS & "Machines\" & LsMachine(NoMachine).CodeMachine & ".Htm"
+					ChFicHtm = DossierEchangeTabletteTRS & "Machines\" & LsMachine(NoMachine).CodeMachine & ".Htm"
 				Else
 					' Format "00" pads the display number. For example, 3 gives AT03.
-					StChnu = DossierEchangeTabletteTRS & "Machines\AT" & Format(Ki2, "00")
-					If My.Computer.FileSystem.DirectoryExists(StChnu) = False Then
-						My.Computer.FileSystem.CreateDirectory(StChnu)
+					ChDossierAT = DossierEchangeTabletteTRS & "Machines\AT" & Format(Ki2, "00")
+					If My.Computer.FileSystem.DirectoryExists(ChDossierAT) = False Then
+						My.Computer.FileSystem.CreateDirectory(ChDossierAT)
 					End If
 					ChFicLngTxtAff = DossierEchangeTabletteTRS & "Machines\AT" & Format(Ki2, "00") & "\" & LsMachine(NoMachine).CodeMachine & ".Txt"
-					ChFicEnID = DossierEchangeTabletteTRS & "Machines\AT" & Format(Ki2, "00") & "\" & LsMachine(NoMachine).CodeMachine & ".Htm"
+					ChFicHtm = DossierEchangeTabletteTRS & "Machines\AT" & Format(Ki2, "00") & "\" & LsMachine(NoMachine).CodeMachine & ".Htm"
 				End If
 			Else
 				'-----------------------------------
@@ -276,14 +275,14 @@ Partial Module Module_GestionTRS
                 '-----------------------------------
                 If Ki2 = 0 Then
 					ChFicLngTxtAff = DossierEchangeTabletteTRS & "\Machines\" & LsMachine(NoMachine).CodeMachine & ".Txt"
-					ChFicEnID = DossierEchangeTabletteTRS & "\Machines\" & LsMachine(NoMachine).CodeMachine & ".Htm"
+					ChFicHtm = DossierEchangeTabletteTRS & "\Machines\" & LsMachine(NoMachine).CodeMachine & ".Htm"
 				Else
-					StChnu = DossierEchangeTabletteTRS & "\Machines\AT" & Format(Ki2, "00")
-					If My.Computer.FileSystem.DirectoryExists(StChnu) = False Then
-						My.Computer.FileSystem.CreateDirectory(StChnu)
+					ChDossierAT = DossierEchangeTabletteTRS & "\Machines\AT" & Format(Ki2, "00")
+					If My.Computer.FileSystem.DirectoryExists(ChDossierAT) = False Then
+						My.Computer.FileSystem.CreateDirectory(ChDossierAT)
 					End If
 					ChFicLngTxtAff = DossierEchangeTabletteTRS & "\Machines\AT" & Format(Ki2, "00") & "\" & LsMachine(NoMachine).CodeMachine & ".Txt"
-					ChFicEnID = DossierEchangeTabletteTRS & "\Machines\AT" & Format(Ki2, "00") & "\" & LsMachine(NoMachine).CodeMachine & ".Htm"
+					ChFicHtm = DossierEchangeTabletteTRS & "\Machines\AT" & Format(Ki2, "00") & "\" & LsMachine(NoMachine).CodeMachine & ".Htm"
 				End If
 			End If
 
@@ -292,15 +291,14 @@ Partial Module Module_GestionTRS
             StRndwrTxt = New StreamWriter(ChFicLngTxtAff)
 			' A StreamWriter opened on a path overwrites the file, so each call replaces the whole
 			' content.
-			ContenuFicTexte = ChContenuFicXml
-			StRndwrTxt.Write(ContenuFicTexte)
+			StRndwrTxt.Write(ChContenuFicXml)
 			StRndwrTxt.Close()
             '-----------------------------------
             If ParLiaisonGPERP.FicHTMOuiNon = True Then
 				' The HTML page is written only when enabled and a template is loaded. It holds
 				' header, display text, then footer.
 				If ModHTMLMac.ExisteOn = True Then
-                    StRndwrHTML = New StreamWriter(ChFicEnID)
+                    StRndwrHTML = New StreamWriter(ChFicHtm)
                     ChContenuFicHtml = ModHTMLMac.EnteteFic
                     ChContenuFicHtml += ChLigneTxtAff & vbCrLf
                     ChContenuFicHtml += ModHTMLMac.FinFic
@@ -321,7 +319,7 @@ Partial Module Module_GestionTRS
 			If LsMachine(NoMachine).NoADP > 0 Then
 				For Ki = 1 To ParLiaisonGPERP.NbADP
 					If Ki = LsMachine(NoMachine).NoADP Then
-						ChLigneTxtAff = ConnexionGPOuERPCreatFicTexteSuiviCreeUneLigne(NoMachine, ParLiaisonGPERP.LsADP(Ki).TxtOFOP, KTPLT)
+						ChLigneTxtAff = ConnexionGPOuERPCreatFicTexteSuiviCreeUneLigne(NoMachine, ParLiaisonGPERP.LsADP(Ki).TxtOFOP, ParCreatLngTxtAff)
                         '-----------------------------------
                         If LsMachine(NoMachine).TxtOFOPADP <> ChLigneTxtAff Then
                             LsMachine(NoMachine).TxtOFOPADP = ChLigneTxtAff

@@ -22,7 +22,7 @@ Partial Module Module_GestionTRS
         ' When PubComInterceptionErrON is off, errors reach the caller instead of being logged
         ' here.
         If PubComInterceptionErrON = True Then
-            On Error GoTo ERR_Renamed
+            On Error GoTo ErrGest
         End If
 
         Dim MaConnexion As New OleDb.OleDbConnection
@@ -47,8 +47,7 @@ Partial Module Module_GestionTRS
             DonneeGPouERP(NbDonneeGPouERP).NbPceEnMemeTps = 1
             DonneeGPouERP(NbDonneeGPouERP).NbSecArretTRS = 0
         Else
-            Dim ChaineConnexion = ParLiaisonGPERP.ChaineConnexion
-            MaConnexion.ConnectionString = ChaineConnexion
+            MaConnexion.ConnectionString = ParLiaisonGPERP.ChaineConnexion
             MaConnexion.Open()
 
             Dim MyCommand As String = "" 'requete SQL
@@ -404,15 +403,15 @@ Partial Module Module_GestionTRS
             End If
             TacheAdmin = Nothing
 
-            ' An error closes it at ERR_Renamed. The path without a connection string never
+            ' An error closes it at ErrGest. The path without a connection string never
             ' opened one.
             MaConnexion.Close()
         End If
 
         ConnexionGPOuERPInterrogeBDDRoutine = True
         Exit Function
-ERR_Renamed:
-        ' The log text names the routine so the entry can be traced. The return value stays False.
+ErrGest:
+        ' The return value stays False.
         EnregistreLesLogPrg("ERREUR", "Module_GestionTRS.ConnexionGPOuERPInterrogeBDDThreadRoutine - Erreur suivante " & Err.Description)
         MaConnexion.Close()
     End Function

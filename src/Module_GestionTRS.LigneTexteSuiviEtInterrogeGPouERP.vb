@@ -297,18 +297,18 @@ Partial Module Module_GestionTRS
                                               ByVal CodeMacRech As String,
                                               ByVal BvNoOP As Integer) As TypeDonneeGPouERP
         Dim IpIndex As Integer
-        Dim TrouveInd As Boolean = True 'il y a une info non dispo
+        Dim InfoNonDispoON As Boolean = True 'il y a une info non dispo
         Dim BDDInterrogeeON As Boolean
         Dim I As Integer
 
 Reboucle:
         ' An empty cache goes straight to the database query.
         If NbDonneeGPouERP = 0 Then
-            TrouveInd = True
+            InfoNonDispoON = True
         Else
 
             'Chercher d'abbord avec le NoOP en tentant de trouver le CodeMachine
-            TrouveInd = True
+            InfoNonDispoON = True
             IpIndex = 0
             ' First pass: type, work-order number and routing machine must all match; BvNoOP = 0
             ' accepts any operation and takes the first match in cache order.
@@ -319,12 +319,12 @@ Reboucle:
                             'on a trouvé le couple recherché
                             If BvNoOP = 0 Then
                                 IpIndex = I
-                                TrouveInd = False
+                                InfoNonDispoON = False
                                 Exit For
                             Else
                                 If DonneeGPouERP(I).NoOP = BvNoOP Then
                                     IpIndex = I
-                                    TrouveInd = False
+                                    InfoNonDispoON = False
                                     Exit For
                                 End If
                             End If
@@ -342,12 +342,12 @@ Reboucle:
                             'on a trouvé le couple recherché
                             If BvNoOP = 0 Then
                                 IpIndex = I
-                                TrouveInd = False
+                                InfoNonDispoON = False
                                 Exit For
                             Else
                                 If DonneeGPouERP(I).NoOP = BvNoOP Then
                                     IpIndex = I
-                                    TrouveInd = False
+                                    InfoNonDispoON = False
                                     Exit For
                                 End If
                             End If
@@ -358,7 +358,7 @@ Reboucle:
 
         End If
 
-        If TrouveInd = True Then 'Il faut interroger la BDD
+        If InfoNonDispoON = True Then 'Il faut interroger la BDD
             If BDDInterrogeeON = False AndAlso ConnexionGPOuERPInterrogeBDDRoutine(CodeTypeOF, NoOF, BvNoOP) = True Then
                 ' A True result from the database routine restarts the search from Reboucle once;
                 ' the database is not queried again in this call.

@@ -224,14 +224,14 @@ Partial Module Module_GestionTRS
         LsMessageUDPEnvoi(IndexMessageChoisie).NoPortUdp = LsMachine(NoMachine).NoPortUdp
         LsMessageUDPEnvoi(IndexMessageChoisie).NoRelais = LsMachine(NoMachine).NoRelaisBlocage
         LsMessageUDPEnvoi(IndexMessageChoisie).NbEssaiEnvoi = 0
-        ' Each message allows two send attempts, counted from zero.
+        ' The tick sends each message up to NbEssaiEnvoiMax + 1 times.
         LsMessageUDPEnvoi(IndexMessageChoisie).NbEssaiEnvoiMax = 2
         LsMessageUDPEnvoi(IndexMessageChoisie).CodeMachine = LsMachine(NoMachine).CodeMachine
 
         LsMessageUDPEnvoi(IndexMessageChoisie).Action = ActionMessage
 
-        ' Only BLOCAGE and DEBLOCAGE map to a message code. Any other action only shows an error
-        ' box.
+        ' Only BLOCAGE and DEBLOCAGE map to a message code. Any other action shows an error box,
+        ' and the slot stays queued all the same.
         Select Case ActionMessage
 
             Case "BLOCAGE"
@@ -583,8 +583,8 @@ ErrorHandler:
 
         End If
 
-        Dim PrLgDwFRs As String
-        Dim PrEctPdFic As Boolean
+        Dim PrContenuFicHTML As String
+        Dim PrMacTrouveeON As Boolean
 
         For PrICL02 = 1 To NbMachine
 
@@ -601,11 +601,11 @@ ErrorHandler:
                 ' Each page file is rewritten in full on every call.
                 Dim PrMonFicE As New System.IO.StreamWriter(LsAtHTML(PrICL02).CheminEtNomFicHTML)
 
-                PrLgDwFRs = LsAtHTML(PrICL02).EnteteFic
+                PrContenuFicHTML = LsAtHTML(PrICL02).EnteteFic
 
                 For PrICL03 = 1 To LsAtHTML(PrICL02).NbMac
 
-                    PrEctPdFic = False
+                    PrMacTrouveeON = False
 
                     ' The first machine whose code matches is used. NoTxtAffTab chooses which of
                     ' its HTML texts is shown.
@@ -613,10 +613,10 @@ ErrorHandler:
 
                         If LsAtHTML(PrICL02).LsMac(PrICL03).CodeMac = LsMachine(PrICL04).CodeMachine Then
 
-                            PrLgDwFRs += "<div>"
-                            PrLgDwFRs += LsMachine(PrICL04).TexteHTML(LsAtHTML(PrICL02).NoTxtAffTab)
-                            PrLgDwFRs += "</div>"
-                            PrEctPdFic = True
+                            PrContenuFicHTML += "<div>"
+                            PrContenuFicHTML += LsMachine(PrICL04).TexteHTML(LsAtHTML(PrICL02).NoTxtAffTab)
+                            PrContenuFicHTML += "</div>"
+                            PrMacTrouveeON = True
 
 
                             Exit For
@@ -627,16 +627,16 @@ ErrorHandler:
 
                     ' A listed code with no matching machine still gets a div holding just the
                     ' code, so the page keeps one block per listed entry.
-                    If PrEctPdFic = False Then
+                    If PrMacTrouveeON = False Then
 
-                        PrLgDwFRs += "<div>" & LsAtHTML(PrICL02).LsMac(PrICL03).CodeMac & "</div>"
+                        PrContenuFicHTML += "<div>" & LsAtHTML(PrICL02).LsMac(PrICL03).CodeMac & "</div>"
 
                     End If
 
                 Next
 
-                PrLgDwFRs += LsAtHTML(PrICL02).FinFic
-                PrMonFicE.Write(PrLgDwFRs)
+                PrContenuFicHTML += LsAtHTML(PrICL02).FinFic
+                PrMonFicE.Write(PrContenuFicHTML)
                 PrMonFicE.Close()
 
             Next
