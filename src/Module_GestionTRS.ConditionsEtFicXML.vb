@@ -25,23 +25,20 @@ Partial Module Module_GestionTRS
 
     Public Function ConnexionGPouERPLitParamModHTML(CheminEtNomFichier As String) As ModFicHTML
         Dim LecteurHTMLAt As System.IO.StreamReader
-        Dim ModDocHTML1 As String
         Dim LigneLue As String
-        Dim EnteteFic, CorpsFic, FinFic As String
+        Dim EnteteFic, FinFic As String
         Dim IndZoneLue As Byte
         Dim DernLig As Boolean
 
         LecteurHTMLAt = New System.IO.StreamReader(CheminEtNomFichier)
-        ModDocHTML1 = ""
         DernLig = False
 
         IndZoneLue = 1  'entête
         EnteteFic = ""
-        CorpsFic = ""
         FinFic = ""
         ' Lines before the first marker line form the header, and lines between the first and
-        ' second markers form the body. Anything after the second marker is dropped. Marker lines
-        ' are not kept, and lines are joined with no line break.
+        ' second markers form the end of the page. Anything after the second marker is dropped.
+        ' Marker lines are not kept, and lines are joined with no line break.
         Do
             LigneLue = LecteurHTMLAt.ReadLine
             If LigneLue = "----------FIN----------" Then
@@ -51,7 +48,7 @@ Partial Module Module_GestionTRS
                 Case 1
                     EnteteFic = EnteteFic + LigneLue
                 Case 2
-                    CorpsFic = CorpsFic + LigneLue
+                    FinFic = FinFic + LigneLue
                 End Select
             End If
             ' ReadLine returns Nothing at end of file. That Nothing has already passed through the
@@ -63,16 +60,16 @@ Partial Module Module_GestionTRS
         LecteurHTMLAt.Close()
 
         ConnexionGPouERPLitParamModHTML = Nothing
-        ' A file with no marker puts everything in the header and leaves the body empty. Nothing
-        ' between the markers does the same. Both cases give ExisteOn = False.
+        ' A file with no marker puts everything in the header and leaves the end empty, and so
+        ' does one with nothing after the marker. Both cases give ExisteOn = False.
         If String.IsNullOrEmpty(EnteteFic) = True Then
             ConnexionGPouERPLitParamModHTML.ExisteOn = False
         Else
-            If String.IsNullOrEmpty(CorpsFic) = True Then
+            If String.IsNullOrEmpty(FinFic) = True Then
                 ConnexionGPouERPLitParamModHTML.ExisteOn = False
             Else
                 ConnexionGPouERPLitParamModHTML.EnteteFic = EnteteFic
-                ConnexionGPouERPLitParamModHTML.FinFic = CorpsFic
+                ConnexionGPouERPLitParamModHTML.FinFic = FinFic
                 ConnexionGPouERPLitParamModHTML.ExisteOn = True
             End If
 
@@ -82,7 +79,6 @@ Partial Module Module_GestionTRS
     Function ConnexionGPOuERPTestCondition(ByVal LigneConditionATester As String, ByVal NoMachine As Integer, ByRef RecupDonneeOF As TypeDonneeGPouERP) As Boolean
         'Ce module teste ou plusieurs condition s'enchainent avec @
         'Ici chaque condition est dans le format TypLong|NomChampTesteLong|Condition|Valeur short ou egal
-        Dim Res As Boolean
         Dim IndCond As Integer
         Dim LsConditionATester() As String
         Dim ResTestCond As Boolean
@@ -569,8 +565,6 @@ Partial Module Module_GestionTRS
 
         WriteXml.WriteStartElement("Ligne10")
         WriteXml.WriteWhitespace(vbCrLf)
-        ' {InfOuEgal} here and {Sup} in Ligne11 are complementary, so when both times are found
-        ' exactly one of the two lines applies.
         WriteXml.WriteElementString("Condition", "(TpsCycleMoy5CycleEnS)|{InfOuEgal}|[TpsCyclePrevEnS]")
         WriteXml.WriteWhitespace(vbCrLf)
         WriteXml.WriteElementString("Ligne", "¤div align=centerµCadence réalisée : ¤font style=""BACKGROUND-COLOR: #00FF00""µ|(TpsCycleMoy5CycleEnS)| sec|¤/fontµ¤/divµ")

@@ -34,7 +34,7 @@ Partial Module Module_GestionTRS
     ''' database, connection-level and recap actions are handled first. The remaining actions close
     ''' or update the machine's open row in PubBDDTable and may open the next one.
     ''' </summary>
-    Public Function EnregistreMessageUDPDansBDD(ByVal NoMachine As Short, ByVal TypeAction As String, Optional ByVal BvNveauTravON As Boolean = False, Optional ByVal ByValShortParam As Short = 0, Optional ByVal Date01 As Date = Nothing, Optional ByVal Date02 As Date = Nothing) As Boolean
+    Public Function EnregistreMessageUDPDansBDD(ByVal NoMachine As Short, ByVal TypeAction As String, Optional ByVal BvNveauTravON As Boolean = False, Optional ByVal ParamAction As Short = 0, Optional ByVal Date01 As Date = Nothing, Optional ByVal Date02 As Date = Nothing) As Boolean
 
         '---------------------------------------------------------------------------------------
         ' Procedure : EnregistreMessageUDPDansBDD
@@ -74,10 +74,10 @@ Partial Module Module_GestionTRS
         ' only, so a value of 10:15:30.750 is stored as 10:15:30.
         Dim DateHCour As Date = Format(Now, "General Date")
         Dim MessageUDP As MessageUDP
-        Dim CptDebutVal() As String
+        Dim LsChampMessageUDP() As String
         ' Queue.Synchronized returns a thread-safe wrapper over PileMessageUDPCpt. Dequeue on an
         ' empty queue throws InvalidOperationException.
-        Dim DCouvPC As System.Collections.Queue = Queue.Synchronized(PileMessageUDPCpt)
+        Dim PileMessageUDPCptSynchro As System.Collections.Queue = Queue.Synchronized(PileMessageUDPCpt)
 
         ' ExecuterMinuteriePrinON stays False while this function runs and is set back at
         ' FinEnregistre.
@@ -99,15 +99,15 @@ Partial Module Module_GestionTRS
 
         Select Case TypeAction
             Case "EnrMessCapt01" '--------------------------------------------------------------------------------------------
-                MessageUDP = DCouvPC.Dequeue
+                MessageUDP = PileMessageUDPCptSynchro.Dequeue
                 ' Fields are separated by "#": field 0 is the machine code and field 2 the
                 ' captured value; field 1 is not read. A message with fewer than three fields
                 ' throws IndexOutOfRangeException. Val gives 0 for non-numeric text.
-                CptDebutVal = Split(MessageUDP.Message, "#")
+                LsChampMessageUDP = Split(MessageUDP.Message, "#")
                 PubBDDTableRecap.Enr = PubBDDTableRecap.Table.NewRow
-                PubBDDTableRecap.Enr("CodeMachine") = CptDebutVal(0)
+                PubBDDTableRecap.Enr("CodeMachine") = LsChampMessageUDP(0)
                 PubBDDTableRecap.Enr("DateHCreatEnr") = MessageUDP.DateHeureMessage
-                PubBDDTableRecap.Enr("ValCapt01") = Val(CptDebutVal(2))
+                PubBDDTableRecap.Enr("ValCapt01") = Val(LsChampMessageUDP(2))
                 Call BDDAccessAjouteEnregistrement(PubBDDTableRecap, False)
                 EnregistreMessageUDPDansBDD = True
                 GoTo FinEnregistre
@@ -117,7 +117,7 @@ Partial Module Module_GestionTRS
                 GoTo FinEnregistre
 
             Case "FermetureBDD" '--------------------------------------------------------------------------------------------
-                ' BaseDeDonneeOuverteON guards the close, so a second FermetureBDD does nothing.
+                ' A second FermetureBDD reopens the base above and closes it again.
                 If BaseDeDonneeOuverteON Then
                     PubBDDTable.Table.Dispose()
                     PubConnexionBDD.Close()
@@ -404,7 +404,7 @@ Partial Module Module_GestionTRS
 
             ' This action closes the open row at DateHCour and opens a copy of it. The copy has
             ' the same codes and order, and its start counters equal the old end counters, so its
-            ' piece counts start at 0. ByValShortParam is stored as PosRel10.
+            ' piece counts start at 0. ParamAction is stored as PosRel10.
             Case "EnrPosRel10" '--------------------------------------------------------------------------------------------
                 If LsMachine(NoMachine).CptPointDynamique <> -1 Then
                     Call EnregistreMessageUDPDansBDDScindeTempsSiEnrHeureFin(NoMachine, PubBDDTable)
@@ -535,7 +535,7 @@ Partial Module Module_GestionTRS
                     PubBDDTable.Enr("TpsEnHeureT") = 0
                     PubBDDTable.Enr("CodeAjout") = "PoR10"
 
-                    LsMachine(NoMachine).PosRel10 = ByValShortParam
+                    LsMachine(NoMachine).PosRel10 = ParamAction
                     Call EnregistreMessageUDPDansBDDAjoutChpObli(PubBDDTable, NoMachine)
 
                     Call BDDAccessAjouteEnregistrement(PubBDDTable, False)
@@ -555,13 +555,13 @@ Partial Module Module_GestionTRS
             ' The split covers every machine's open row; the action ends here, as the machine
             ' section below is for one machine and NoMachine is 0.
             Case "ScindeJournee" '--------------------------------------------------------------------------------------------
-                If ByValShortParam = 0 Then
+                If ParamAction = 0 Then
                     If EnregistreMessageUDPDansBDDScindeJournee(PubBDDTable, PubConnexionBDD, 0) = False Then
                         EnregistreMessageUDPDansBDD = False
                         GoTo FinEnregistre
                     End If
                 Else
-                    If EnregistreMessageUDPDansBDDScindeJournee(PubBDDTable, PubConnexionBDD, ByValShortParam) = False Then
+                    If EnregistreMessageUDPDansBDDScindeJournee(PubBDDTable, PubConnexionBDD, ParamAction) = False Then
                         EnregistreMessageUDPDansBDD = False
                         GoTo FinEnregistre
                     End If
@@ -584,7 +584,7 @@ Partial Module Module_GestionTRS
                 EnregistreMessageUDPDansBDD = True
                 GoTo FinEnregistre
 
-            ' This case has no body and no jump, so like ScindeJournee it continues into the
+            ' This case has no body and no jump, so it continues into the
             ' machine section below. No later case matches this action, so at most the open row of
             ' NoMachine is fetched and split.
             Case "OuverturePointageTRSRecapOLD" '--------------------------------------------------------------------------------------------
@@ -1113,8 +1113,8 @@ Partial Module Module_GestionTRS
                         ' report from the machine is used when it falls on the same calendar day
                         ' and within 15 minutes of now. Example: last report 10:02, now 10:12,
                         ' difference 10, so the row ends at 10:02. Last report 09:40, difference
-                        ' 32, so the row ends at DateHCour. DateDiff counts minute boundaries
-                        ' crossed, so 10:02:59 to 10:03:00 already counts as 1. Math.Abs lets a
+                        ' 32, so the row ends at DateHCour. DateDiff counts whole minutes
+                        ' elapsed, so 14 min 59 s still counts as 14. Math.Abs lets a
                         ' report time slightly ahead of now qualify as well.
                         If PubPrdreHCourSiArret Then
                             PubBDDTable.Enr("DateHeureFin") = DateHCour

@@ -24,15 +24,14 @@ Partial Module Module_GestionTRS
             On Error GoTo PROBLEME
         End If
         Dim Ligne As String = ""
-        Dim cheminetNomFic As String = PubCheminEtNomBaseDeDonneeTRS
         Dim Dossier As String
         Dim CheminStruct As String
-        Dim DossierErreurDecoupe As String = ""
+        Dim Extension As String = ""
         Dim FichierDeLog As StreamWriter
 
         ' Renvoi juste le chemin
         ' Aucun controle d'existance
-        Dossier = RenvoiDossierPourUnCheminFichierComplet(cheminetNomFic, Ligne, DossierErreurDecoupe)
+        Dossier = RenvoiDossierPourUnCheminFichierComplet(PubCheminEtNomBaseDeDonneeTRS, Ligne, Extension)
 
         ' Vérification du chemin, pas vraiment de l'Existance
         If String.IsNullOrEmpty(Dossier) Then
@@ -69,7 +68,7 @@ Partial Module Module_GestionTRS
         Exit Sub
 
 PROBLEME:
-        ' This flag is only ever set to True here; it is not reset.
+        ' This flag is set to True only by the two log routines, and never reset.
         ProblemeCheminON = True
         MsgBox("Module_GestionTRS.EnregistreLesLogPrg : Problème d'enregistrement des LOG, vérifier les chemins vers la base de données", MsgBoxStyle.Critical, "ERREUR")
         Exit Sub
@@ -92,15 +91,14 @@ PROBLEME:
             On Error GoTo PROBLEME
         End If
         Dim Ligne As String = ""
-        Dim cheminetNomFic As String = PubCheminEtNomBaseDeDonneeTRS
         Dim Dossier As String
         Dim CheminStruct As String
-        Dim DossierErreurDecoupe As String = ""
+        Dim Extension As String = ""
         Dim FichierDeLog As StreamWriter
 
         ' Renvoi juste le chemin
         ' Aucun controle d'existance
-        Dossier = RenvoiDossierPourUnCheminFichierComplet(cheminetNomFic, Ligne, DossierErreurDecoupe)
+        Dossier = RenvoiDossierPourUnCheminFichierComplet(PubCheminEtNomBaseDeDonneeTRS, Ligne, Extension)
 
         ' Vérification du chemin, pas vraiment de l'Existance
         If String.IsNullOrEmpty(Dossier) Then

@@ -5,11 +5,11 @@ Partial Module Module_GestionTRS
 
 
     ''' <summary>
-    ''' This closes open time records at a day boundary (ByValByteParam = 0) or an hour boundary (1
+    ''' This closes open time records at a day boundary (HeureScinde = 0) or an hour boundary (1
     ''' to 24). Each closed record is then continued by a new row with the same machine state, and
     ''' True is returned only on full success.
     ''' </summary>
-    Function EnregistreMessageUDPDansBDDScindeJournee(ByRef TableTRS As GestionTableAccess, ByRef ConnexionBDD As OleDb.OleDbConnection, Optional ByVal ByValByteParam As Byte = 0) As Boolean
+    Function EnregistreMessageUDPDansBDDScindeJournee(ByRef TableTRS As GestionTableAccess, ByRef ConnexionBDD As OleDb.OleDbConnection, Optional ByVal HeureScinde As Byte = 0) As Boolean
 
         Dim LsTpsPointage() As PointageTRS
         Dim IpTableTRS As Integer, NbEnr As Short, PrendreLigneOn As Boolean
@@ -30,10 +30,10 @@ Partial Module Module_GestionTRS
             CodeDim = "For IpTableTRS = 0 To TableTRS.Table.Rows.Count - 1"
             TableTRS.Enr = TableTRS.Table.Rows(IpTableTRS)
 
-            If ByValByteParam = 0 Then
+            If HeureScinde = 0 Then
                 'On vérifie que le pointage a bien eu lieu AVANT aujourd'hui
                 DateHeureDuPointage = TableTRS.Enr!DateHeureDebut.Date
-                ' With ByValByteParam = 0, rows started today already belong to the new day and
+                ' With HeureScinde = 0, rows started today already belong to the new day and
                 ' are skipped. With any other value, every row is split whatever its date.
                 If DateHeureDuPointage.Date = Now.Date Then
                     PrendreLigneOn = False
@@ -71,7 +71,7 @@ Partial Module Module_GestionTRS
                     LsTpsPointage(NbEnr).ReglageEnCour = True
                 End If
 
-                If ByValByteParam = 0 Then
+                If HeureScinde = 0 Then
                     TableTRS.Enr!DateHeureFin = CDate(TableTRS.Enr!DateHeureDebut.Date + " " & CDate("23:59:59"))
                     ' A start later than 23:59:59, such as a fraction of a second after it, would
                     ' otherwise give an end before the start and a negative duration.
@@ -79,10 +79,10 @@ Partial Module Module_GestionTRS
                         TableTRS.Enr!DateHeureFin = TableTRS.Enr!DateHeureDebut
                     End If
                 Else
-                    ' ByValByteParam must be 1 to 24 here. The row closes at one second before
+                    ' HeureScinde must be 1 to 24 here. The row closes at one second before
                     ' that hour on its own start day. For example, 6 gives 05:59:59, and 25 would
                     ' build an hour CDate cannot read.
-                    TableTRS.Enr!DateHeureFin = CDate(TableTRS.Enr!DateHeureDebut.Date + " " & CDate(Format(CInt(ByValByteParam) - 1, "00") & ":59:59"))
+                    TableTRS.Enr!DateHeureFin = CDate(TableTRS.Enr!DateHeureDebut.Date + " " & CDate(Format(CInt(HeureScinde) - 1, "00") & ":59:59"))
                 End If
                 LsTpsPointage(NbEnr).NbSecondeMachineSpecif = TestVideL(TableTRS.Enr!NbSecMacSpe)
                 LsTpsPointage(NbEnr).NbSecondeMachineDef = TestVideL(TableTRS.Enr!NbSecMacDef)
@@ -119,7 +119,7 @@ Partial Module Module_GestionTRS
         Next IpTableTRS
 
 
-        If ByValByteParam = 0 Then
+        If HeureScinde = 0 Then
             CodeDim = "EnregistreMessageUDPDansBDDCreatEnrTablePointageRecap"
             ' This runs only at the day boundary and builds yesterday's summary, with both bounds
             ' on the same day.
@@ -153,13 +153,13 @@ Partial Module Module_GestionTRS
             LsMachine(NoMachine).CptPointDynamique = PubCptPointDynamiqueMax
             TableTRS.Enr!CodeOperation = LsTpsPointage(IpTableTRS).CodeOperation
             TableTRS.Enr!CodeMachine = LsTpsPointage(IpTableTRS).CodeMachine
-            If ByValByteParam = 0 Then
+            If HeureScinde = 0 Then
                 TableTRS.Enr!DateHeureDebut = Now.Date
             Else
-                ' The continuation starts ByValByteParam hours after today's midnight. For
+                ' The continuation starts HeureScinde hours after today's midnight. For
                 ' example, 6 gives 06:00:00 today, one second after the closed row's end only when
                 ' that row started today.
-                TableTRS.Enr!DateHeureDebut = DateAdd(DateInterval.Hour, ByValByteParam, Now.Date)
+                TableTRS.Enr!DateHeureDebut = DateAdd(DateInterval.Hour, HeureScinde, Now.Date)
             End If
             CodeDim = "LsMachine(NoMachine).DateHeureDebut = TableTRS.Enr!DateHeureDebut"
             LsMachine(NoMachine).DateHeureDebut = TableTRS.Enr!DateHeureDebut
