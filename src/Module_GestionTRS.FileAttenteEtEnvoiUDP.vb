@@ -296,11 +296,10 @@ Partial Module Module_GestionTRS
             End If
 
             '22/11/2023
-            Dim CodeTRSLu As String = EnrTxt
-            Dim CodeTRSReglageLu As String = ""
+            Dim TexteAEcrire As String = ""
             ' The last character of section 2 is a check character and must equal CalculCheckSum43
             ' of the characters before it.
-            If Microsoft.VisualBasic.Right(TexteADecouper(2), 1) <> CalculCheckSum43(CodeTRSLu) Then
+            If Microsoft.VisualBasic.Right(TexteADecouper(2), 1) <> CalculCheckSum43(EnrTxt) Then
                 EnregistreLesLogPrg("ERREUR", "Problème dans le module Module_GestionTRS.EnregistreMessageUDPDansFileAttente avec le message " & TexteRecu & ", il manque des sections!")
                 Return
             End If
@@ -313,16 +312,15 @@ Partial Module Module_GestionTRS
                 DossierEchange &= "\"
             End If
 
-            Dim TypeCodeLu As String = Left(TexteADecouper(2), 1)
-            If TypeCodeLu = "E" Then
+            If Left(TexteADecouper(2), 1) = "E" Then
 
                 ' File name: prefix, timestamp to the second, then the three-digit counter. Opened
                 ' in append mode.
                 Dim FicChgtCodeTRS As New StreamWriter(DossierEchange & "ChCTRS" & VB.Format(Now, "ddMMyyyyHHmmss") & VB.Format(CptEcrFicInfoGPAFC, "000") & ".Txt", True)
-                CodeTRSReglageLu = "CodeMachine=" & TexteADecouper(0) & vbCrLf
-                CodeTRSReglageLu = CodeTRSReglageLu & "CodeTRS=" & EnrTxt & vbCrLf
-                CodeTRSReglageLu &= "NbSecArretTRS=0" & vbCrLf
-                FicChgtCodeTRS.WriteLine(CodeTRSReglageLu)
+                TexteAEcrire = "CodeMachine=" & TexteADecouper(0) & vbCrLf
+                TexteAEcrire = TexteAEcrire & "CodeTRS=" & EnrTxt & vbCrLf
+                TexteAEcrire &= "NbSecArretTRS=0" & vbCrLf
+                FicChgtCodeTRS.WriteLine(TexteAEcrire)
                 FicChgtCodeTRS.Close()
 
                 Return
@@ -336,12 +334,12 @@ Partial Module Module_GestionTRS
             NoOp = CLng(Right(EnrTxt, 3))
 
             Dim FicChgtOF As New StreamWriter(DossierEchange & "ChgtOF" & VB.Format(Now, "ddMMyyyyHHmmss") & VB.Format(CptEcrFicInfoGPAFC, "000") & ".Txt", True)
-            CodeTRSReglageLu = "CodeMachine=" & TexteADecouper(0) & vbCrLf
-            CodeTRSReglageLu &= "CodeTypeOF=REEL" & vbCrLf
-            CodeTRSReglageLu = CodeTRSReglageLu & "NoOF=" & VB.Format(NoOf, "0") & vbCrLf
-            CodeTRSReglageLu = CodeTRSReglageLu & "NoOP=" & VB.Format(NoOp, "0") & vbCrLf
-            CodeTRSReglageLu = CodeTRSReglageLu & "CodeTRSReglage=" & CodeTRSReglage & vbCrLf
-            FicChgtOF.WriteLine(CodeTRSReglageLu)
+            TexteAEcrire = "CodeMachine=" & TexteADecouper(0) & vbCrLf
+            TexteAEcrire &= "CodeTypeOF=REEL" & vbCrLf
+            TexteAEcrire = TexteAEcrire & "NoOF=" & VB.Format(NoOf, "0") & vbCrLf
+            TexteAEcrire = TexteAEcrire & "NoOP=" & VB.Format(NoOp, "0") & vbCrLf
+            TexteAEcrire = TexteAEcrire & "CodeTRSReglage=" & CodeTRSReglage & vbCrLf
+            FicChgtOF.WriteLine(TexteAEcrire)
             FicChgtOF.Close()
 
             Return
@@ -509,7 +507,7 @@ ErrGravity:
 
         Dim CheminEtNomBaseDeDonnee As String
         Dim LibBase As String = ""
-        Dim DossierDossierBD As String
+        Dim DossierBD As String
         Dim NomFicLog As String
         Dim TexteAEcrire As String
 
@@ -518,25 +516,25 @@ ErrGravity:
         If UCase(Left(Message, 5)) = "[LOG]" Then
 
             CheminEtNomBaseDeDonnee = PubCheminEtNomBaseDeDonneeTRS
-            DossierDossierBD = RenvoiDossierPourUnCheminFichierComplet(CheminEtNomBaseDeDonnee, LibBase, "")
+            DossierBD = RenvoiDossierPourUnCheminFichierComplet(CheminEtNomBaseDeDonnee, LibBase, "")
 
             ' If no database folder can be found, nothing is logged.
-            If String.IsNullOrEmpty(DossierDossierBD) Then
+            If String.IsNullOrEmpty(DossierBD) Then
                 Return
             End If
 
-            If Right(DossierDossierBD, 1) = "\" Then
+            If Right(DossierBD, 1) = "\" Then
                 ' Logs are stored under LOGS\yy\MM\ next to the database.
-                DossierDossierBD = DossierDossierBD & "LOGS\" & VB.Format(Now, "yy") & "\" & VB.Format(Now, "MM") & "\"
+                DossierBD = DossierBD & "LOGS\" & VB.Format(Now, "yy") & "\" & VB.Format(Now, "MM") & "\"
             Else
-                DossierDossierBD = DossierDossierBD & "\LOGS\" & VB.Format(Now, "yy") & "\" & VB.Format(Now, "MM") & "\"
+                DossierBD = DossierBD & "\LOGS\" & VB.Format(Now, "yy") & "\" & VB.Format(Now, "MM") & "\"
             End If
 
-            If Not System.IO.Directory.Exists(DossierDossierBD) Then
-                System.IO.Directory.CreateDirectory(DossierDossierBD)
+            If Not System.IO.Directory.Exists(DossierBD) Then
+                System.IO.Directory.CreateDirectory(DossierBD)
             End If
 
-            NomFicLog = DossierDossierBD & "SuiLog" & VB.Format(Now, "yyMM") & ".Log"
+            NomFicLog = DossierBD & "SuiLog" & VB.Format(Now, "yyMM") & ".Log"
 
             Dim MyFile1 As StreamWriter
             MyFile1 = New StreamWriter(NomFicLog, True)
@@ -552,23 +550,23 @@ ErrGravity:
         End If
 
         CheminEtNomBaseDeDonnee = PubCheminEtNomBaseDeDonneeTRS
-        DossierDossierBD = RenvoiDossierPourUnCheminFichierComplet(CheminEtNomBaseDeDonnee, LibBase, "")
+        DossierBD = RenvoiDossierPourUnCheminFichierComplet(CheminEtNomBaseDeDonnee, LibBase, "")
 
-        If String.IsNullOrEmpty(DossierDossierBD) Then
+        If String.IsNullOrEmpty(DossierBD) Then
             Return
         End If
 
-        If Right(DossierDossierBD, 1) = "\" Then
-            DossierDossierBD = DossierDossierBD & "LOGS\" & VB.Format(Now, "yy") & "\" & VB.Format(Now, "MM") & "\"
+        If Right(DossierBD, 1) = "\" Then
+            DossierBD = DossierBD & "LOGS\" & VB.Format(Now, "yy") & "\" & VB.Format(Now, "MM") & "\"
         Else
-            DossierDossierBD = DossierDossierBD & "\LOGS\" & VB.Format(Now, "yy") & "\" & VB.Format(Now, "MM") & "\"
+            DossierBD = DossierBD & "\LOGS\" & VB.Format(Now, "yy") & "\" & VB.Format(Now, "MM") & "\"
         End If
 
-        If Not System.IO.Directory.Exists(DossierDossierBD) Then
-            System.IO.Directory.CreateDirectory(DossierDossierBD)
+        If Not System.IO.Directory.Exists(DossierBD) Then
+            System.IO.Directory.CreateDirectory(DossierBD)
         End If
 
-        NomFicLog = DossierDossierBD & "SuiCom" & VB.Format(Now, "yyMMdd") & ".Log"
+        NomFicLog = DossierBD & "SuiCom" & VB.Format(Now, "yyMMdd") & ".Log"
 
         Dim MyFile As StreamWriter
         MyFile = New StreamWriter(NomFicLog, True)

@@ -217,8 +217,6 @@ Partial Module Module_GestionTRS
                     Exit For
                 End If
             Next BvNoEnr
-            If PubComInterceptionErrON Then
-            End If
             If LsMachine(BvNoMachine).LsDispoMacAJourON = False Then
                 ' This uses the same once-only setup and sizing as the all-machines branch, so
                 ' both branches must change together.
@@ -227,8 +225,6 @@ Partial Module Module_GestionTRS
                     LsMachine(BvNoMachine).LsDispoMac(BvNoEnr) = PubLsDispoMac(BvNoEnr)
                 Next
                 LsMachine(BvNoMachine).LsDispoMacAJourON = True
-            End If
-            If PubComInterceptionErrON Then
             End If
         End If
         ' The table is disposed whether or not a row matched and whether or not the open

@@ -197,7 +197,6 @@ Partial Module Module_GestionTRS
         Dim CheminEtNomFich As String
         Dim FicPointage As StreamWriter
 
-        Dim ChaineAMemoriser As String
 
         ' The error trap is installed only when PubComInterceptionErrON is True; otherwise
         ' exceptions reach the caller.
@@ -234,9 +233,8 @@ Partial Module Module_GestionTRS
         ' There is one marker per machine in Machines\<CodeMachine>\ArretNR.Txt. Its presence
         ' means an abnormal stop is in progress.
         CheminEtNomFich = DossierEchangeLie & "\ArretNR.Txt"
-        ChaineAMemoriser = ActionAReal
 
-        Select Case ChaineAMemoriser
+        Select Case ActionAReal
             Case "DebutARRETNR"
 
                 ' Overwrite mode, so a repeated start keeps only the latest start time, day first
@@ -538,8 +536,8 @@ L1:
 
             Phase = "NbPieceEnMemeTps"
             ' A zero parts-per-cycle value is treated as 1 for the calculation. For example, a
-            ' counter going from 120 to 150 with 4 parts per cycle adds 30 * 4 = 120 to
-            ' NbPceConfCum.
+            ' counter going from 120 to 150 with 4 parts per cycle gives NbTotPceConf =
+            ' NbPceConfCum + 30 * 4.
             Dim NbPceMultiPart As Integer = If(LsMachine(BvNoMac).NbPieceEnMemeTps = 0, 1, LsMachine(BvNoMac).NbPieceEnMemeTps)
 
 
@@ -631,7 +629,7 @@ L1:
             End If
 
 
-            Dim BoolTmp As Boolean = False
+            Dim CodeTRSRec01ON As Boolean = False
             Phase = "If PubNbCodeTRSRec01 > 0 Then"
             If PubNbCodeTRSRec01 > 0 Then
                 ' PubLsCodeTRSRec01 is read 1-based, from 1 to PubNbCodeTRSRec01, so the array
@@ -639,12 +637,12 @@ L1:
                 ' CodeTRSEnCour.
                 For Cpt As Integer = 1 To PubNbCodeTRSRec01
                     If UCase(PubLsCodeTRSRec01(Cpt)) = UCase(LsMachine(BvNoMac).CodeTRSClient) Then
-                        BoolTmp = True
+                        CodeTRSRec01ON = True
                         Exit For
                     End If
                 Next
             End If
-            If BoolTmp = True Then
+            If CodeTRSRec01ON = True Then
                 TbRecapEnr!TotTpsReg01 = LsMachine(BvNoMac).TpsReg01EnHSurOF + TpsEnCourEnHeure
             Else
                 TbRecapEnr!TotTpsReg01 = LsMachine(BvNoMac).TpsReg01EnHSurOF

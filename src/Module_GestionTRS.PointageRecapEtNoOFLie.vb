@@ -101,7 +101,7 @@ Partial Module Module_GestionTRS
 
         Dim TabColHS(30) As String
         Dim IndiceColHS As Byte
-        Dim TpsTRS0282 As Single
+        Dim TotalTpsTRSRec01 As Single
 
         ' The handler is only set when interception is on. Otherwise errors are raised to the
         ' caller.
@@ -163,7 +163,7 @@ Partial Module Module_GestionTRS
         '---------
         Dim CptRet As Integer
         Dim TestCodeTRSNouv As Boolean
-        Dim TestColTRSExistExist As Boolean
+        Dim CodeTRSNouvTrouveON As Boolean
         Dim TablePointageTRS As GestionTableAccess
         TablePointageTRS = New GestionTableAccess
 
@@ -209,7 +209,7 @@ Partial Module Module_GestionTRS
 
                 'rajoute le code TRS ds le tableau temporaire s'il n'existe pas egal et qu'il reste encore de la place dans le tableau pour le mettre
                 If TestCodeTRSNouv Then
-                    TestColTRSExistExist = True
+                    CodeTRSNouvTrouveON = True
                     ' Slot numbers and column numbers are tied: slot n is stored as column
                     ' CodeTRS(n-4), so slot 5 is CodeTRS01 and slot 29 is CodeTRS25. The limit of
                     ' 30 keeps a new code within those 25 columns. A code that finds no free slot
@@ -228,7 +228,7 @@ Partial Module Module_GestionTRS
         End If
 
         ' The code row is written back only if at least one new code was added.
-        If TestColTRSExistExist Then BDDAccessModifieEnregistrement(TableTRSCodeTRS, False)
+        If CodeTRSNouvTrouveON Then BDDAccessModifieEnregistrement(TableTRSCodeTRS, False)
 
         'ferme la table
         TableTRSCodeTRS.Table.Dispose()
@@ -330,7 +330,7 @@ Partial Module Module_GestionTRS
             Dim NomDuChampTempsTRS As String
             ' This total is reset for each day and machine because it adds up several code columns
             ' of one row.
-            TpsTRS0282 = 0
+            TotalTpsTRSRec01 = 0
             'lit et stocke chaque code TRS de chaque jour
             For IndiceColTRS = 0 To TablePointageTRS.Table.Columns.Count - 1
 
@@ -372,7 +372,7 @@ Partial Module Module_GestionTRS
                         ' listed twice in the group is added twice.
                         For IndCodeTRSRegRec As Integer = 1 To PubNbCodeTRSRec01
                             If UCase(TabColHS(IndiceCodeTRS)) = UCase(PubLsCodeTRSRec01(IndCodeTRSRegRec)) Then
-                                TpsTRS0282 += TestVide1(TablePointageTRS.Enr(IndiceColTRS))
+                                TotalTpsTRSRec01 += TestVide1(TablePointageTRS.Enr(IndiceColTRS))
                             End If
                         Next IndCodeTRSRegRec
                     End If
@@ -385,7 +385,7 @@ Partial Module Module_GestionTRS
             Next
             ' For example, if the group holds A and B with A = 1.5 h and B = 0.5 h for the day,
             ' the value is 2.0.
-            TableTRSCodeTRS.Enr("TpsTRSRec01") = TpsTRS0282
+            TableTRSCodeTRS.Enr("TpsTRSRec01") = TotalTpsTRSRec01
 
             ' This log is written only when error interception is off.
             If PubComInterceptionErrON = False Then EnregistreLesLogPrg("SUIVIENR", "Ecrit la ligne Mac " & TablePointageTRS.Enr("CodeMachine") & " - Jour " & TablePointageTRS.Enr("DateDeb"))
@@ -427,7 +427,7 @@ ErrorHandler:
         Dim NbPieceEnMemeTpsMachine As Decimal
         Dim QteConf As Decimal
         Dim QteNonConf As Decimal
-        Dim QteReglCum As Decimal
+        Dim QteRegl As Decimal
 
         ' CodeErr records the step reached so the error log can show it.
         CodeErr = "If LsMachine(NoMachine).OfOPActu.NoLancementOF > 0 "
@@ -453,8 +453,8 @@ ErrorHandler:
 
             'NbPceRegl
             '---------------
-            QteReglCum = TestVideL(TabTRSEnr("NbPceRegl"))
-            LsMachine(NoMachine).NbPceReglCum += QteReglCum * NbPieceEnMemeTpsMachine
+            QteRegl = TestVideL(TabTRSEnr("NbPceRegl"))
+            LsMachine(NoMachine).NbPceReglCum += QteRegl * NbPieceEnMemeTpsMachine
 
             'TpsEnHSur0F
             '---------------

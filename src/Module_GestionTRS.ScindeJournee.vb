@@ -103,8 +103,7 @@ Partial Module Module_GestionTRS
                 NoMachine = VerifieLsMachine(LsTpsPointage(NbEnr).CodeMachine, 3, 0, "", 0, 0, 0, 0)
                 ' 10.1.0.8 : Deplacement de la ligne au dessus en dehors du test "PubComInterceptionErrON" car le numéro de ligne est erroné si une erreur précédente non interceptée a eu lieu
                 CodeDim = "EnregistreMessageUDPDansBDDMAJDonneRoutine20"
-                ' This is called before the row is saved, so anything it writes into TableTRS.Enr
-                ' goes out in the same update.
+                ' It reads TpsEnHeureT, set above, and adds the row to the order totals.
                 EnregistreMessageUDPDansBDDMAJDonneRoutine20(NoMachine, TableTRS.Enr)
 
                 BDDAccessModifieEnregistrement(TableTRS, False)
