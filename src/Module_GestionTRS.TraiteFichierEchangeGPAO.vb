@@ -7,7 +7,7 @@ Partial Module Module_GestionTRS
         If PubComInterceptionErrON Then
             On Error GoTo TraiteFichierEchangeGPAOTRS_Error
         End If
-        Dim CheminComplet, CheminEtNomFichier As String
+        Dim CheminComplet, NomFichier As String
         Dim ContenuFic As String
         Dim Coupure() As String
         Dim NbMacSauve As Short
@@ -16,7 +16,7 @@ Partial Module Module_GestionTRS
         Dim NoOFLu As Integer
         Dim CodeTypeOFLu, CodeMachineGammeLu As String
         Dim FicOK As Boolean
-        Dim NomFicTemp As String
+        Dim ExtensionFic As String
         Dim FicSuppr As String
         Dim FicTemp As System.IO.StreamReader = Nothing
         Dim DateDebTravail As Date
@@ -27,7 +27,7 @@ Partial Module Module_GestionTRS
         Dim CodeTRSReglageFichCodeTRSStr As String
         Dim FichierReDefOFConfigLigneLoc As String
         Dim FichierReDefOFConfigLigneStr As String
-        Dim NbPieceDemarrageSpecifFicConfONFic As Short
+        Dim NbPieceDemarrageSpecifFicConf As Short
         Dim ErreurSurProdON As Boolean
         Dim NbPceEnMemeTps As Integer
         Dim StParDefautVide As PubStParCFTS
@@ -35,13 +35,13 @@ Partial Module Module_GestionTRS
         Dim NomFicAssoc As String
         Dim TypeDonneeGPouERP As TypeDonneeGPouERP
         Dim NemPasPasserEnReglage As Boolean
-        Dim TestVariableIdentiqueON As Boolean
+        Dim CodeTRSFinProdON As Boolean
 
         '=== Codes posés par des marbres
         Dim CptMARBRE As Long
 
         Dim NoOPLu As Integer
-        Dim NomFicQualifNOK As String
+        Dim DossierArchive As String
 
         Static PassageAutoEnReglOnOff As Boolean = False
 
@@ -91,13 +91,13 @@ Partial Module Module_GestionTRS
                     CodeTypeOFLu = ""
                     NoOFLu = 0
                     CheminComplet = foundFile
-                    CheminEtNomFichier = ""
-                    NomFicTemp = ""
+                    NomFichier = ""
+                    ExtensionFic = ""
                     ErreurSurProdON = False
                     NbPceEnMemeTps = 0
                     CodeTRSReglageFicConf = "" 'Modif le 27/02/2017
                     NomFicAssoc = ""
-                    NbPieceDemarrageSpecifFicConfONFic = 0
+                    NbPieceDemarrageSpecifFicConf = 0
                     NemPasPasserEnReglage = False
                     NbPceEnMemeTps = 0
                     NbSecArretTRSFicMach = 0
@@ -107,14 +107,14 @@ Partial Module Module_GestionTRS
 
                     If ArchiveLesFichiersPresentON Then
                         '=== Récupère le chemin du fichier
-                        RenvoiDossierPourUnCheminFichierComplet(CheminComplet, CheminEtNomFichier, NomFicTemp)
+                        RenvoiDossierPourUnCheminFichierComplet(CheminComplet, NomFichier, ExtensionFic)
                         FicOK = True
 
                     ElseIf My.Computer.FileSystem.GetFileInfo(foundFile).Length > 0 Then
                         If Not VerifieSiFichierEnCourUtil(foundFile) Then
 
                             '=== Récupère le chemin du fichier
-                            RenvoiDossierPourUnCheminFichierComplet(CheminComplet, CheminEtNomFichier, NomFicTemp)
+                            RenvoiDossierPourUnCheminFichierComplet(CheminComplet, NomFichier, ExtensionFic)
                             FicOK = False
 
                             FicTemp = New System.IO.StreamReader(foundFile)
@@ -157,7 +157,7 @@ Partial Module Module_GestionTRS
                                             NomFicAssoc = Coupure(1)
 
                                         Case "NBPIECEDEMARRAGE"
-                                            NbPieceDemarrageSpecifFicConfONFic = Val(Coupure(1))
+                                            NbPieceDemarrageSpecifFicConf = Val(Coupure(1))
 
                                         Case "NEPASPASSERENREGL"
                                             If Coupure(1) = "1" Then
@@ -185,7 +185,7 @@ Partial Module Module_GestionTRS
 
                             Else
                                 '=== Lecture des infos dans le nom du fichier
-                                Select Case UCase(Left(CheminEtNomFichier, 6))
+                                Select Case UCase(Left(NomFichier, 6))
                                     Case "CHGTOF"
                                         If Not String.IsNullOrEmpty(CodeMachineGammeLu) And
                                                     Not String.IsNullOrEmpty(CodeTypeOFLu) And
@@ -219,11 +219,11 @@ Partial Module Module_GestionTRS
                                                 End If
 
                                                 '=== De base NbPieceDemarrageSpecif = 0 sauf si un code permettant de partir en prod (ex : suivi de DON)
-                                                If NbPieceDemarrageSpecifFicConfONFic = 0 Then
+                                                If NbPieceDemarrageSpecifFicConf = 0 Then
                                                     '=== Pas de code initialisant la prod --> on part en prod avec la valeur par défaut
                                                     LsMachine(MacEnCour).NbPieceDemarrageSpecif = 0
                                                 Else
-                                                    LsMachine(MacEnCour).NbPieceDemarrageSpecif = NbPieceDemarrageSpecifFicConfONFic
+                                                    LsMachine(MacEnCour).NbPieceDemarrageSpecif = NbPieceDemarrageSpecifFicConf
                                                 End If
 
                                                 '=== Nb de pièces en même temps
@@ -457,13 +457,13 @@ Partial Module Module_GestionTRS
                                                 '    -----------------------
                                                 '=== Si code TRS lu = code TRS fin prod alors solde de l'OF à venir
 
-                                                TestVariableIdentiqueON = False
+                                                CodeTRSFinProdON = False
 
                                                 If PubParamCodeTRSFinProd <> "" Then
-                                                    If InStr("|" & UCase(PubParamCodeTRSFinProd) & "|", "|" & UCase(CodeTRSReglageFichCodeTRSStr) & "|") > 0 Then TestVariableIdentiqueON = True
+                                                    If InStr("|" & UCase(PubParamCodeTRSFinProd) & "|", "|" & UCase(CodeTRSReglageFichCodeTRSStr) & "|") > 0 Then CodeTRSFinProdON = True
                                                 End If
 
-                                                If Not TestVariableIdentiqueON Then
+                                                If Not CodeTRSFinProdON Then
                                                     EnregistreMessageUDPDansBDD(MacEnCour, "ChangeCodeTRS", False, 0, Nothing, Nothing)
 
                                                     '=== Controle et changement si besoin du réglage engagé
@@ -495,7 +495,7 @@ Partial Module Module_GestionTRS
                                                     LsMachine(MacEnCour).OfOPAVen.NoOP = 0
                                                     EnregistreMessageUDPDansBDD(MacEnCour, "FinEtSoldeOP21", True, 0, Nothing, Nothing)
 
-                                                End If 'Si Pas TestVariableIdentiqueON
+                                                End If 'Si Pas CodeTRSFinProdON
 
                                                 FicOK = True
 
@@ -629,8 +629,8 @@ Partial Module Module_GestionTRS
                                         FicOK = True
 
                                     Case Else
-                                        EnregistreLesLogPrg("PROBLEME", "La gestion de ce type de fichier n'est pas prévu : " & CheminEtNomFichier)
-                                        FicSuppr = Left(CheminEtNomFichier, Len(CheminEtNomFichier) - (Len(NomFicTemp) + 1)) & ".ERR"
+                                        EnregistreLesLogPrg("PROBLEME", "La gestion de ce type de fichier n'est pas prévu : " & NomFichier)
+                                        FicSuppr = Left(NomFichier, Len(NomFichier) - (Len(ExtensionFic) + 1)) & ".ERR"
                                         '=== On renomme le fichier pour ne pas qu'il soit retraité à l'infini
                                         My.Computer.FileSystem.RenameFile(foundFile, FicSuppr)
                                 End Select
@@ -646,16 +646,16 @@ Partial Module Module_GestionTRS
                         '    -----------------------
                         '=== On archive les fichiers TXT qui ont été traités
                         If Right(DossierEchangeInfoGPAFC, 1) = "\" Then
-                            NomFicQualifNOK = DossierEchangeInfoGPAFC & "Archives\" & Format(Now(), "yy") & "\" &
+                            DossierArchive = DossierEchangeInfoGPAFC & "Archives\" & Format(Now(), "yy") & "\" &
                                 Format(Now(), "MM") & "\"
                         Else
-                            NomFicQualifNOK = DossierEchangeInfoGPAFC & "\Archives\" & Format(Now(), "yy") & "\" &
+                            DossierArchive = DossierEchangeInfoGPAFC & "\Archives\" & Format(Now(), "yy") & "\" &
                                 Format(Now(), "MM") & "\"
                         End If
 
                         '=== Sous-dossier de la machine seulement s'il reste dans le dossier du mois
-                        If Not String.IsNullOrEmpty(CodeMachineGammeLu) AndAlso CheminDansDossier(NomFicQualifNOK, NomFicQualifNOK & CodeMachineGammeLu & "\") Then NomFicQualifNOK = NomFicQualifNOK & CodeMachineGammeLu & "\"
-                        FicSuppr = NomFicQualifNOK & CheminEtNomFichier
+                        If Not String.IsNullOrEmpty(CodeMachineGammeLu) AndAlso CheminDansDossier(DossierArchive, DossierArchive & CodeMachineGammeLu & "\") Then DossierArchive = DossierArchive & CodeMachineGammeLu & "\"
+                        FicSuppr = DossierArchive & NomFichier
                         My.Computer.FileSystem.MoveFile(CheminComplet, FicSuppr, True)
                         FicOK = False
 

@@ -14,7 +14,7 @@ Partial Module Module_GestionTRS
     ''' </summary>
     Public Sub TraiteFichierEchangeGPAOTRSEssai(Optional ByVal ArchiveLesFichiersPresentON As Boolean = False)
 
-        Dim CodeMachine As Short
+        Dim NoMachine As Short
         Dim LaDateDebutTRS As DateTime
         Dim LaDateFinTRS As DateTime
 
@@ -26,12 +26,12 @@ Partial Module Module_GestionTRS
         Dim LigneEnrgTxt As String
         Dim NomFichierCourt As String
 
-        Dim NoRepereOFTxt As String = vbNullString
-        Dim NoRepereOPTxt As String = vbNullString
-        Dim CodeSousTraitTxt As Integer
-        Dim CodeArticleTxt As Integer = 0
+        Dim CodeMachineTxt As String = vbNullString
+        Dim CodeTypeOFTxt As String = vbNullString
+        Dim NoOFTxt As Integer
+        Dim NoOPTxt As Integer = 0
         Dim CodeTRSTxt As String = vbNullString
-        Dim CodeSousTraitREG As String = vbNullString
+        Dim CodeTRSReglageTxt As String = vbNullString
 
         Dim VarSplit() As String
 
@@ -39,13 +39,13 @@ Partial Module Module_GestionTRS
         Dim NbSecArretTRS As Short = 0
 
         Dim DeplaceFichierON As Boolean
-        Dim NoFichier As String
+        Dim ExtensionFichier As String
         Dim NomFichierTablette As String
 
         Dim StreamDeLect As StreamReader
         Dim StreamDEcri As StreamWriter
 
-        Dim NbPceEnMemeTps As Short
+        Dim NbPieceDemarrageTxt As Short
         Dim NePasPasserEnRegl As Boolean
         Dim NbPieceEnMemeTemps As Integer
 
@@ -54,25 +54,25 @@ Partial Module Module_GestionTRS
         ' Static values survive between calls. After the first call the maximum is never 0, so
         ' registry changes are only picked up on restart, and PassageAutoEnReglON never goes back
         ' to False.
-        Static NbMaxiPceEnMemeTpsON As Short
+        Static NbMaxiPceEnMemeTps As Short
         Static PassageAutoEnReglON As Boolean = False
 
         Dim PblParamNbPceEnMemeTpsON As Boolean
 
         ' The maximum must be 1 to 250; a missing, zero, negative or larger value falls back to
         ' 100.
-        If NbMaxiPceEnMemeTpsON = 0 Then
+        If NbMaxiPceEnMemeTps = 0 Then
             LigneEnrgTxt = TestVide2(Registry.GetValue(PubNomClefParamTRS, "NbPceEnMemTpsMax", ""))
             If LigneEnrgTxt = "" Then
-                NbMaxiPceEnMemeTpsON = 100
+                NbMaxiPceEnMemeTps = 100
             ElseIf Val(LigneEnrgTxt) = 0 Then
-                NbMaxiPceEnMemeTpsON = 100
+                NbMaxiPceEnMemeTps = 100
             ElseIf Val(LigneEnrgTxt) < 0 Then
-                NbMaxiPceEnMemeTpsON = 100
+                NbMaxiPceEnMemeTps = 100
             ElseIf Val(LigneEnrgTxt) > 250 Then
-                NbMaxiPceEnMemeTpsON = 100
+                NbMaxiPceEnMemeTps = 100
             Else
-                NbMaxiPceEnMemeTpsON = Val(LigneEnrgTxt)
+                NbMaxiPceEnMemeTps = Val(LigneEnrgTxt)
             End If
 
             LigneEnrgTxt = TestVide2(Registry.GetValue(PubNomClefParamTRS, "PassageAutoEnRegl", ""))
@@ -81,7 +81,7 @@ Partial Module Module_GestionTRS
             End If
         End If
 
-        CodeSousTraitREG = ""
+        CodeTRSReglageTxt = ""
         NomFichierTablette = ""
 
         If Len(DossierEchangeInfoGPAFC) <= 20 Then Exit Sub
@@ -104,25 +104,25 @@ Partial Module Module_GestionTRS
 
             ' Every parsed value is reset per file, so a key missing from one file cannot inherit
             ' the previous file's value.
-            NoRepereOFTxt = "" : CodeTRSTxt = "" : NoRepereOPTxt = "" : CodeSousTraitTxt = 0
+            CodeMachineTxt = "" : CodeTRSTxt = "" : CodeTypeOFTxt = "" : NoOFTxt = 0
             LaDateDebutTRS = Nothing : LaDateFinTRS = Nothing
             NomFichier = foundFile
 
-            NomFichierCourt = "" : NoFichier = ""
+            NomFichierCourt = "" : ExtensionFichier = ""
             PblParamNbPceEnMemeTpsON = False
             NbPieceEnMemeTemps = 0
 
-            CodeSousTraitREG = ""
+            CodeTRSReglageTxt = ""
             NomFichierTablette = ""
-            NbPceEnMemeTps = 0
+            NbPieceDemarrageTxt = 0
             NePasPasserEnRegl = False
             NbPieceEnMemeTemps = 0
 
             NbSecArretTRS = 0
-            CodeArticleTxt = 0
+            NoOPTxt = 0
 
             If ArchiveLesFichiersPresentON = True Then
-                RenvoiDossierPourUnCheminFichierComplet(NomFichier, NomFichierCourt, NoFichier)
+                RenvoiDossierPourUnCheminFichierComplet(NomFichier, NomFichierCourt, ExtensionFichier)
                 DeplaceFichierON = True
                 GoTo RenommerFichier
             Else
@@ -132,7 +132,7 @@ Partial Module Module_GestionTRS
                     EnregistreLesLogPrg("PROBLEME", "Module_GestionTRS.TraiteFichierEchangeGPAOTRS - Fichier suivant en cours d'utilisation : " & NomFichier)
                     GoTo InsertionSuivante
                 End If
-                RenvoiDossierPourUnCheminFichierComplet(NomFichier, NomFichierCourt, NoFichier)
+                RenvoiDossierPourUnCheminFichierComplet(NomFichier, NomFichierCourt, ExtensionFichier)
                 DeplaceFichierON = False
             End If
 
@@ -152,26 +152,25 @@ Partial Module Module_GestionTRS
                 ' Keys are case-insensitive; if a key repeats, the last occurrence wins.
                 Select Case UCase(VarSplit(0))
 
-                    ' The machine code is held in NoRepereOFTxt and later picks the machine and
-                    ' the archive subfolder.
+                    ' The machine code later picks the machine and the archive subfolder.
                     Case "CODEMACHINE"
-                        NoRepereOFTxt = VarSplit(1)
+                        CodeMachineTxt = VarSplit(1)
 
                     Case "CODETYPEOF"
-                        NoRepereOPTxt = VarSplit(1)
+                        CodeTypeOFTxt = VarSplit(1)
 
                     Case "NOOF"
                         ' Val gives 0 for non-numeric text.
-                        CodeSousTraitTxt = Val(VarSplit(1))
+                        NoOFTxt = Val(VarSplit(1))
 
                     Case "NOOP"
-                        CodeArticleTxt = Val(VarSplit(1))
+                        NoOPTxt = Val(VarSplit(1))
 
                     Case "CODETRS"
                         CodeTRSTxt = VarSplit(1)
 
                     Case "CODETRSREGLAGE"
-                        CodeSousTraitREG = VarSplit(1)
+                        CodeTRSReglageTxt = VarSplit(1)
 
                     Case "NBSECARRETTRS"
                         NbSecArretTRS = Val(VarSplit(1))
@@ -188,7 +187,7 @@ Partial Module Module_GestionTRS
                         NomFichierTablette = VarSplit(1)
 
                     Case "NBPIECEDEMARRAGE"
-                        NbPceEnMemeTps = Val(VarSplit(1))
+                        NbPieceDemarrageTxt = Val(VarSplit(1))
 
                     Case "NEPASPASSERENREGL"
                         If VarSplit(1) = "1" Then
@@ -206,16 +205,16 @@ ProchainLigne:
 
             StreamDeLect.Close()
 
-            EnregistreLesLogSuiviJour(NoRepereOFTxt, "FicEch", "Traitement fichier " & foundFile)
+            EnregistreLesLogSuiviJour(CodeMachineTxt, "FicEch", "Traitement fichier " & foundFile)
 
             ' With a maximum of 100, a file asking for 120 pieces at once is logged and archived
             ' without being acted on.
-            If NbPieceEnMemeTemps > NbMaxiPceEnMemeTpsON Then
+            If NbPieceEnMemeTemps > NbMaxiPceEnMemeTps Then
                 PblParamNbPceEnMemeTpsON = True
             End If
 
             If PblParamNbPceEnMemeTpsON = True Then
-                EnregistreLesLogSuiviJour(NoRepereOFTxt, "ERREUR", "Fichier " & foundFile & " impossible à traiter - Nb de pièces en même temps supérieur au maxi (" & Format(NbMaxiPceEnMemeTpsON, "0") & ")")
+                EnregistreLesLogSuiviJour(CodeMachineTxt, "ERREUR", "Fichier " & foundFile & " impossible à traiter - Nb de pièces en même temps supérieur au maxi (" & Format(NbMaxiPceEnMemeTps, "0") & ")")
                 DeplaceFichierON = True
                 GoTo RenommerFichier
             End If
@@ -224,22 +223,22 @@ ProchainLigne:
 
                 Case "CHGTOF"
 
-                    Call TraiteFichierEchangeGPAOTRSRoutineMarchePas("CHGTOF", NoRepereOFTxt, CodeTRSTxt, NoRepereOPTxt,
-                                                        CodeSousTraitTxt, CodeArticleTxt, "Fichier " & foundFile, DeplaceFichierON,
-                                                        NbPieceEnMemeTemps, NbSecArretTRS, NomFichierTablette, CodeMachine, NbMachineSurPosteTRS,
-                                                        NbPceEnMemeTps, NePasPasserEnRegl, PassageAutoEnReglON, CodeSousTraitREG)
+                    Call TraiteFichierEchangeGPAOTRSRoutineMarchePas("CHGTOF", CodeMachineTxt, CodeTRSTxt, CodeTypeOFTxt,
+                                                        NoOFTxt, NoOPTxt, "Fichier " & foundFile, DeplaceFichierON,
+                                                        NbPieceEnMemeTemps, NbSecArretTRS, NomFichierTablette, NoMachine, NbMachineSurPosteTRS,
+                                                        NbPieceDemarrageTxt, NePasPasserEnRegl, PassageAutoEnReglON, CodeTRSReglageTxt)
 
                     ' CHGTOF is always archived, whatever the routine left in DeplaceFichierON.
                     DeplaceFichierON = True
 
                 Case "CHCTRS"
                     ' An empty CODETYPEOF is treated as "REEL".
-                    If String.IsNullOrEmpty(NoRepereOPTxt) Then NoRepereOPTxt = "REEL"
+                    If String.IsNullOrEmpty(CodeTypeOFTxt) Then CodeTypeOFTxt = "REEL"
 
-                    Call TraiteFichierEchangeGPAOTRSRoutineMarchePas("CHCTRS", NoRepereOFTxt, CodeTRSTxt, NoRepereOPTxt,
-                                                        CodeSousTraitTxt, CodeArticleTxt, "Fichier " & foundFile, DeplaceFichierON,
-                                                        NbPieceEnMemeTemps, NbSecArretTRS, NomFichierTablette, CodeMachine, NbMachineSurPosteTRS,
-                                                        NbPceEnMemeTps, NePasPasserEnRegl, PassageAutoEnReglON, CodeSousTraitREG)
+                    Call TraiteFichierEchangeGPAOTRSRoutineMarchePas("CHCTRS", CodeMachineTxt, CodeTRSTxt, CodeTypeOFTxt,
+                                                        NoOFTxt, NoOPTxt, "Fichier " & foundFile, DeplaceFichierON,
+                                                        NbPieceEnMemeTemps, NbSecArretTRS, NomFichierTablette, NoMachine, NbMachineSurPosteTRS,
+                                                        NbPieceDemarrageTxt, NePasPasserEnRegl, PassageAutoEnReglON, CodeTRSReglageTxt)
 
                     ' Not forced here: the file is archived only if DeplaceFichierON is True after
                     ' the call, since ProchainFichier falls straight into RenommerFichier.
@@ -249,13 +248,13 @@ ProchainLigne:
 
                     ' With no machine code or an unknown machine, DeplaceFichierON is still False,
                     ' so the file stays and is retried.
-                    If String.IsNullOrEmpty(NoRepereOFTxt) = True Then GoTo ProchainFichier
+                    If String.IsNullOrEmpty(CodeMachineTxt) = True Then GoTo ProchainFichier
 
-                    CodeMachine = VerifieLsMachine(NoRepereOFTxt, 3, 0, "", 0, 0, 0, 0)
+                    NoMachine = VerifieLsMachine(CodeMachineTxt, 3, 0, "", 0, 0, 0, 0)
 
-                    If CodeMachine <= 0 Then GoTo ProchainFichier
+                    If NoMachine <= 0 Then GoTo ProchainFichier
 
-                    EnregistreMessageUDPDansBDD(CodeMachine, "TravailNRPrisEnCompte", False, 0, DateTime.MinValue, DateTime.MinValue)
+                    EnregistreMessageUDPDansBDD(NoMachine, "TravailNRPrisEnCompte", False, 0, DateTime.MinValue, DateTime.MinValue)
 
                     ' Set before the tablet-file steps so the file is archived even when those
                     ' steps are skipped.
@@ -291,43 +290,43 @@ ProchainLigne:
                 Case "INDOOF"
 
                     ' An unknown machine writes no answer file but still archives the request.
-                    CodeMachine = VerifieLsMachine(NoRepereOFTxt, 3, 0, "", 0, 0, 0, 0)
+                    NoMachine = VerifieLsMachine(CodeMachineTxt, 3, 0, "", 0, 0, 0, 0)
 
-                    If CodeMachine > 0 Then
+                    If NoMachine > 0 Then
                         Dim MonResultat As TypeDonneeGPouERP
                         Dim NomFichierRedressement As String
-                        Dim LigneFichTxt2 As String
+                        Dim LigneFichTxt As String
 
-                        MonResultat = ConnexionGPouERPInterroge(NoRepereOPTxt, CodeSousTraitTxt, LsMachine(CodeMachine).CodeMachine, CodeArticleTxt)
+                        MonResultat = ConnexionGPouERPInterroge(CodeTypeOFTxt, NoOFTxt, LsMachine(NoMachine).CodeMachine, NoOPTxt)
 
                         If Right(DossierEchangeTabletteTRS, 1) = "\" Then
-                            NomFichierRedressement = DossierEchangeTabletteTRS & "Machines\" & LsMachine(CodeMachine).CodeMachine & "\REDOOF.Txt"
+                            NomFichierRedressement = DossierEchangeTabletteTRS & "Machines\" & LsMachine(NoMachine).CodeMachine & "\REDOOF.Txt"
                         Else
-                            NomFichierRedressement = DossierEchangeTabletteTRS & "\Machines\" & LsMachine(CodeMachine).CodeMachine & "\REDOOF.Txt"
+                            NomFichierRedressement = DossierEchangeTabletteTRS & "\Machines\" & LsMachine(NoMachine).CodeMachine & "\REDOOF.Txt"
                         End If
 
 
-                        LigneFichTxt2 = "CodeTypeOF|" & MonResultat.CodeTypeOF & vbCrLf
-                        LigneFichTxt2 = LigneFichTxt2 & "NoOF|" & Format(MonResultat.NoOF, "0") & vbCrLf
-                        LigneFichTxt2 = LigneFichTxt2 & "NoOP|" & Format(MonResultat.NoOP, "0") & vbCrLf
-                        LigneFichTxt2 = LigneFichTxt2 & "CodeArticle|" & MonResultat.CodeArticle & vbCrLf
-                        LigneFichTxt2 = LigneFichTxt2 & "Designation|" & MonResultat.Designation & vbCrLf
+                        LigneFichTxt = "CodeTypeOF|" & MonResultat.CodeTypeOF & vbCrLf
+                        LigneFichTxt = LigneFichTxt & "NoOF|" & Format(MonResultat.NoOF, "0") & vbCrLf
+                        LigneFichTxt = LigneFichTxt & "NoOP|" & Format(MonResultat.NoOP, "0") & vbCrLf
+                        LigneFichTxt = LigneFichTxt & "CodeArticle|" & MonResultat.CodeArticle & vbCrLf
+                        LigneFichTxt = LigneFichTxt & "Designation|" & MonResultat.Designation & vbCrLf
                         ' Without a GP/ERP connection string, the machine code from the request is
                         ' echoed back.
                         If String.IsNullOrEmpty(ParLiaisonGPERP.ChaineConnexion) = True Then
-                            LigneFichTxt2 = LigneFichTxt2 & "CodeMachineGamme|" & NoRepereOFTxt & vbCrLf
+                            LigneFichTxt = LigneFichTxt & "CodeMachineGamme|" & CodeMachineTxt & vbCrLf
                         Else
-                            LigneFichTxt2 = LigneFichTxt2 & "CodeMachineGamme|" & MonResultat.CodeMachineGamme & vbCrLf
+                            LigneFichTxt = LigneFichTxt & "CodeMachineGamme|" & MonResultat.CodeMachineGamme & vbCrLf
                         End If
 
-                        LigneFichTxt2 = LigneFichTxt2 & "NbPceEnMemeTps|" & Format(MonResultat.NbPceEnMemeTps, "0") & vbCrLf
-                        LigneFichTxt2 = LigneFichTxt2 & "NbSecArretTRS|" & Format(MonResultat.NbSecArretTRS, "0") & vbCrLf
+                        LigneFichTxt = LigneFichTxt & "NbPceEnMemeTps|" & Format(MonResultat.NbPceEnMemeTps, "0") & vbCrLf
+                        LigneFichTxt = LigneFichTxt & "NbSecArretTRS|" & Format(MonResultat.NbSecArretTRS, "0") & vbCrLf
 
                         ' REDOOF.Txt is overwritten each time; the Machines\<code> folder must
                         ' already exist. A path that resolves outside the tablet folder is not written.
                         If CheminDansDossier(DossierEchangeTabletteTRS, NomFichierRedressement) = True Then
                             StreamDEcri = New StreamWriter(NomFichierRedressement, False)
-                            StreamDEcri.WriteLine(LigneFichTxt2)
+                            StreamDEcri.WriteLine(LigneFichTxt)
                             StreamDEcri.Close()
                         End If
                     End If
@@ -339,20 +338,20 @@ ProchainLigne:
                     DeplaceFichierON = True
                 Case "DBLMAC"
 
-                    CodeMachine = VerifieLsMachine(NoRepereOFTxt, 3, NoFichEnrg, "", 0, 0, 0, 0)
+                    NoMachine = VerifieLsMachine(CodeMachineTxt, 3, NoFichEnrg, "", 0, 0, 0, 0)
 
-                    If CodeMachine <> 0 Then
-                        If String.IsNullOrEmpty(LsMachine(CodeMachine).AdresseIP) = False Then
+                    If NoMachine <> 0 Then
+                        If String.IsNullOrEmpty(LsMachine(NoMachine).AdresseIP) = False Then
 
                             ' Only machines with an IP address and a blocking relay get the
                             ' unblock message and have their block state cleared.
-                            If LsMachine(CodeMachine).NoRelaisBlocage > 0 Then
+                            If LsMachine(NoMachine).NoRelaisBlocage > 0 Then
 
 
-                                AjouteMessageUDPEnvoi(CodeMachine, "DEBLOCAGE")
+                                AjouteMessageUDPEnvoi(NoMachine, "DEBLOCAGE")
 
-                                LsMachine(CodeMachine).BloqEnCourON = False
-                                LsMachine(CodeMachine).NbCycleSurBloq = 0
+                                LsMachine(NoMachine).BloqEnCourON = False
+                                LsMachine(NoMachine).NbCycleSurBloq = 0
 
                             End If
                         End If
@@ -364,9 +363,9 @@ ProchainLigne:
 
                     EnregistreLesLogPrg("PROBLEME", "La gestion de ce type de fichier n'est pas prévu : " & NomFichierCourt)
 
-                    ' The short name loses the trailing NoFichier and the character before it and
-                    ' gets ".ERR", so the "*.TXT" scan no longer picks it up; it is not archived.
-                    NomFichierABasculer = Left(NomFichierCourt, Len(NomFichierCourt) - (Len(NoFichier) + 1)) & ".ERR"
+                    ' The short name loses its extension and the dot before it and gets ".ERR",
+                    ' so the "*.TXT" scan no longer picks it up; it is not archived.
+                    NomFichierABasculer = Left(NomFichierCourt, Len(NomFichierCourt) - (Len(ExtensionFichier) + 1)) & ".ERR"
 
                     My.Computer.FileSystem.RenameFile(foundFile, NomFichierABasculer)
 
@@ -385,11 +384,11 @@ RenommerFichier:
                     FichierArchivage = DossierEchangeInfoGPAFC & "\Archives\" & Format(Now, "yy") & "\" & Format(Now, "MM") & "\"
                 End If
 
-                If String.IsNullOrEmpty(NoRepereOFTxt) = False Then
+                If String.IsNullOrEmpty(CodeMachineTxt) = False Then
                     ' The machine subfolder is used only if it stays inside the month folder;
                     ' otherwise the file goes straight into Archives\yy\MM\.
-                    If CheminDansDossier(FichierArchivage, FichierArchivage & NoRepereOFTxt & "\") = True Then
-                        FichierArchivage = FichierArchivage & NoRepereOFTxt & "\"
+                    If CheminDansDossier(FichierArchivage, FichierArchivage & CodeMachineTxt & "\") = True Then
+                        FichierArchivage = FichierArchivage & CodeMachineTxt & "\"
                     End If
                 End If
 

@@ -13,10 +13,10 @@ Partial Module Module_GestionTRS
         ' Error trapping is on only when PubComInterceptionErrON is set; otherwise runtime errors
         ' propagate to the caller, and ByRef outputs may already be partly written.
         If PubComInterceptionErrON Then
-            On Error GoTo L1
+            On Error GoTo GestionErr
         End If
         Dim CdarrFinProd As Boolean
-        Dim PubStParCFTS As Module_Aide.PubStParCFTS
+        Dim StParDefautVide As Module_Aide.PubStParCFTS
         Dim RapportGPAO As TypeDonneeGPouERP
         RapportGPAO = Nothing
         ' Action names are matched case-insensitively; any action other than these two does
@@ -89,10 +89,10 @@ Partial Module Module_GestionTRS
                         LsMachine(BrNoMachine).ReglageEnCour = True
                     ElseIf String.IsNullOrEmpty(BvCodeTRSReglageLoc) = True Then
                         LsMachine(BrNoMachine).ReglageEnCour = False
-                        If String.IsNullOrEmpty(BvCodeTrs) Then
+                        If String.IsNullOrEmpty(BvCodeTRS) Then
                             LsMachine(BrNoMachine).ReglageEnCour = False
                         Else
-                            If UCase(BvCodeTrs) = UCase(CodeTRSReglage) Then
+                            If UCase(BvCodeTRS) = UCase(CodeTRSReglage) Then
                                 LsMachine(BrNoMachine).ReglageEnCour = True
                                 LsMachine(BrNoMachine).DateHeureDebPieceReglage = Now
                             End If
@@ -186,7 +186,7 @@ Partial Module Module_GestionTRS
                 LsMachine(BrNoMachine).TpsARRETEnHSurOF = 0
                 LsMachine(BrNoMachine).TpsREGLEnHSurOF = 0
                 LsMachine(BrNoMachine).TpsReg01EnHSurOF = 0
-                ConnexionGPOuERPCreatFicTexteSuivi(BrNoMachine, False, PubStParCFTS)
+                ConnexionGPOuERPCreatFicTexteSuivi(BrNoMachine, False, StParDefautVide)
 
             Case "CHCTRS"
                 If String.IsNullOrEmpty(BvCodeMachine) OrElse String.IsNullOrEmpty(BvCodeTRS) Then
@@ -222,7 +222,7 @@ Partial Module Module_GestionTRS
                 ' the code is listed, and is stored upper-cased.
                 If NbCodeTRSMAP > 0 Then
                     For Cpt As Integer = 1 To NbCodeTRSMAP
-                        If UCase(BvCodeTRS) = UCase(CStr(LsCodeTRSMAP(Cpt))) Then
+                        If UCase(BvCodeTRS) = UCase(LsCodeTRSMAP(Cpt)) Then
                             LsMachine(BrNoMachine).CodeTRSMAP = UCase(BvCodeTRS)
                             Exit For
                         End If
@@ -290,7 +290,7 @@ Partial Module Module_GestionTRS
                             BvNomFicASup = DossierEchangeTabletteTRS & "\" & BvNomFicASup
                         End If
                         ' The delete happens only if the resolved path lies inside the exchange
-                        ' folder, so a name containing ".." or a rooted path is skipped.
+                        ' folder, so a name that resolves outside it (e.g. through "..\") is skipped.
                         If FichierDansDossier(DossierEchangeTabletteTRS, BvNomFicASup) AndAlso My.Computer.FileSystem.FileExists(BvNomFicASup) Then
                             ' The file bypasses the Recycle Bin; a failure may show an error
                             ' dialog.
@@ -300,10 +300,10 @@ Partial Module Module_GestionTRS
                         End If
                     End If
                 End If
-                ConnexionGPOuERPCreatFicTexteSuivi(BrNoMachine, False, PubStParCFTS)
+                ConnexionGPOuERPCreatFicTexteSuivi(BrNoMachine, False, StParDefautVide)
         End Select
         Exit Sub
-L1:
+GestionErr:
         EnregistreLesLogPrg("ERREUR", System.Reflection.MethodInfo.GetCurrentMethod.ReflectedType.Name & "." & System.Reflection.MethodInfo.GetCurrentMethod.Name & " - Erreur suivante : " & Err.Description)
     End Sub
 
