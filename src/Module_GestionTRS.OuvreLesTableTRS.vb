@@ -19,7 +19,7 @@ Partial Module Module_GestionTRS
 
     ''' <summary>
     ''' Rebuilds the in-memory machine state and the availability calendar at startup. Returns True
-    ''' only when every step succeeded.
+    ''' when the base opens, the latest records load and the final recap update succeeds.
     ''' </summary>
     Public Function OuvreLesTableTRS() As Boolean
 
@@ -28,49 +28,48 @@ Partial Module Module_GestionTRS
         ' -	 retourne vrai quand tout ce c'est bien passé
 
 
-        Dim CBEC As Boolean, CCEC As Boolean, [CDEC] As Boolean, CEEC As Boolean, CFEC As Boolean, CGEC As Boolean, CHEC As Boolean
+        Dim CLundiLuON As Boolean, CMardiLuON As Boolean, CMercrediLuON As Boolean, CJeudiLuON As Boolean, CVendrediLuON As Boolean, CSamediLuON As Boolean, CDimancheLuON As Boolean
 
         Dim CDispoLundi As Boolean, CDispoMardi As Boolean, CDispoMercredi As Boolean, CDispoJeudi As Boolean
         Dim CDispoVendredi As Boolean, CDispoSamedi As Boolean, CDispoDimanche As Boolean
 
         Dim CDateDernierJourPlann As Date, CDateEnc As Date, CDateAjout As Date
 
-        Dim PCSqlMaj As String
+        Dim Clef As String
 
-        Dim Qp As Short, SQL As String
+        Dim NoMachine As Short, SQL As String
 
-        Dim CTrNet As String, CTrNum As Integer
+        Dim ValeurLue As String, NoOFLu As Integer
 
         Dim Y As Integer
 
         Dim CptDispoAnOk As Integer
-        Dim CIEEC As Integer
-        Dim CTrANet2 As GestionTableAccess
+        Dim CptLundi As Integer
+        Dim TablePointageTRS As GestionTableAccess
 
-        Dim ActElab As Boolean
+        Dim MachineRestaureeON As Boolean
 
-        CTrANet2 = Nothing
+        TablePointageTRS = Nothing
 
         ' Initialisation des indicateurs de jour:
 
-        CBEC = False : CCEC = False : [CDEC] = False : CEEC = False : CFEC = False : CGEC = False : CHEC = False
-        CIEEC = 0
+        CLundiLuON = False : CMardiLuON = False : CMercrediLuON = False : CJeudiLuON = False : CVendrediLuON = False : CSamediLuON = False : CDimancheLuON = False
+        CptLundi = 0
 
-        ' Stays False unless every step up to the recap update succeeds.
+        ' Stays False unless the final recap update is reached and succeeds.
         OuvreLesTableTRS = False
 
-        ActElab = False
+        MachineRestaureeON = False
 
-        Dim TmpTable2 As GestionTableAccess
-        TmpTable2 = New GestionTableAccess
-        Dim ch As OleDbConnection
-        ch = Nothing
-
-
-        If EnregistreMessageUDPDansBDDOuvertureBDD(ch, CTrANet2, TmpTable2, False) Then
+        Dim TbCpt01 As GestionTableAccess
+        TbCpt01 = New GestionTableAccess
+        Dim ConnexionBDD As OleDbConnection
+        ConnexionBDD = Nothing
 
 
-            TmpTable2 = New GestionTableAccess
+        If EnregistreMessageUDPDansBDDOuvertureBDD(ConnexionBDD, TablePointageTRS, TbCpt01, False) Then
+
+
             If EnregistreMessageUDPDansBDD(0, "OuvertureConnexionBDD", False) Then
 
                 ' Rows that carry an OF but no operation get NoOP = 0 because the later aggregate
@@ -80,150 +79,149 @@ Partial Module Module_GestionTRS
                 SQL = SQL + "Table_PointageTRS.NoOP = 0"
                 SQL = SQL + " WHERE (((Table_PointageTRS.NoOF) Is Not Null) And ((Table_PointageTRS.NoOP) Is Null));"
 
-                BDDAccessExecuteRequeteAction(SQL, ch)
+                BDDAccessExecuteRequeteAction(SQL, ConnexionBDD)
 
                 ' Cloture automatique des enregistrements du jour ouverts au rechargement de GTRS :
                 ' --------------------------------------------------------------------------------
-                Dim i As Integer, CDateDuJour As Date
-                Dim CTrA As GestionTableAccess
+                Dim i As Integer
+                Dim TableDispoMacAn As GestionTableAccess
                 Dim CDateEnregistrement As Date
 
-                For i = 0 To CTrANet2.Table.Rows.Count - 1
+                For i = 0 To TablePointageTRS.Table.Rows.Count - 1
 
-                    CTrANet2.Enr = CTrANet2.Table.Rows(i)
+                    TablePointageTRS.Enr = TablePointageTRS.Table.Rows(i)
 
                     ' Si l'enregistrement n'est pas fermé :
 
-                    CDateEnregistrement = CTrANet2.Enr("DateHeureDebut")
+                    CDateEnregistrement = TablePointageTRS.Enr("DateHeureDebut")
                     ' Only records started before today are closed. Today's open records stay
                     ' open.
                     If CDateEnregistrement.Date < Now.Date Then
 
                         ' On calcule le Nombre de pce conf et NC et on correcte le TpsT :
 
-                        If TestVideL(CTrANet2.Enr("CptPceConfFin")) - TestVideL(CTrANet2.Enr("CptPceConfDeb")) > 0 Then
-                            CTrANet2.Enr("NbPceConf") = TestVideL(CTrANet2.Enr("CptPceConfFin")) - TestVideL(CTrANet2.Enr("CptPceConfDeb"))
+                        If TestVideL(TablePointageTRS.Enr("CptPceConfFin")) - TestVideL(TablePointageTRS.Enr("CptPceConfDeb")) > 0 Then
+                            TablePointageTRS.Enr("NbPceConf") = TestVideL(TablePointageTRS.Enr("CptPceConfFin")) - TestVideL(TablePointageTRS.Enr("CptPceConfDeb"))
                         Else
-                            CTrANet2.Enr("NbPceConf") = 0
+                            TablePointageTRS.Enr("NbPceConf") = 0
                         End If
 
-                        If TestVideL(CTrANet2.Enr("CptPceNonConfFin")) - TestVideL(CTrANet2.Enr("CptPceNonConfDeb")) > 0 Then
-                            CTrANet2.Enr("NbPceNonConf") = TestVideL(CTrANet2.Enr("CptPceNonConfFin")) - TestVideL(CTrANet2.Enr("CptPceNonConfDeb"))
+                        If TestVideL(TablePointageTRS.Enr("CptPceNonConfFin")) - TestVideL(TablePointageTRS.Enr("CptPceNonConfDeb")) > 0 Then
+                            TablePointageTRS.Enr("NbPceNonConf") = TestVideL(TablePointageTRS.Enr("CptPceNonConfFin")) - TestVideL(TablePointageTRS.Enr("CptPceNonConfDeb"))
                         Else
-                            CTrANet2.Enr("NbPceNonConf") = 0
+                            TablePointageTRS.Enr("NbPceNonConf") = 0
                         End If
 
 
-                        CDateDuJour = CDateEnregistrement.Date
                         ' The record is closed at 23:59:59 on its own start day. The value is
                         ' built through a string, so CStr and CDate must agree on the current date
                         ' format.
-                        CTrANet2.Enr("DateHeureFin") = CDate(CStr(CDateDuJour) + " " + CStr(CDate("23:59:59")))
+                        TablePointageTRS.Enr("DateHeureFin") = CDate(CStr(CDateEnregistrement.Date) + " " + CStr(CDate("23:59:59")))
 
                         ' Seconds divided by 3600 give hours. A record started at 08:00:00 lasts
                         ' 57599 s, about 16.00 h.
-                        CTrANet2.Enr("TpsEnHeureT") = RenvoiNbSeconde(CTrANet2.Enr("DateHeureDebut"), CTrANet2.Enr("DateHeureFin")) / 3600
+                        TablePointageTRS.Enr("TpsEnHeureT") = RenvoiNbSeconde(TablePointageTRS.Enr("DateHeureDebut"), TablePointageTRS.Enr("DateHeureFin")) / 3600
 
-                        CTrANet2.Enr("ClotureAutoDemON") = True
-                        CTrANet2.Enr("CodeMAJ") = "OuvTb"
+                        TablePointageTRS.Enr("ClotureAutoDemON") = True
+                        TablePointageTRS.Enr("CodeMAJ") = "OuvTb"
 
-                        BDDAccessModifieEnregistrement(CTrANet2, False)
+                        BDDAccessModifieEnregistrement(TablePointageTRS, False)
 
                     End If
 
                     ' The ERP is queried for every row that has an OF, whether it was closed above
                     ' or not.
-                    If Not String.IsNullOrEmpty(TestVide2(CTrANet2.Enr("CodeTypeOF"))) Then
-                        If TestVideL(CTrANet2.Enr("NoOF")) > 0 Then
-                            ConnexionGPouERPInterroge(CTrANet2.Enr("CodeTypeOF"), CTrANet2.Enr("NoOF"), CTrANet2.Enr("CodeMachine"), TestVideL(CTrANet2.Enr("NoOp")))
+                    If Not String.IsNullOrEmpty(TestVide2(TablePointageTRS.Enr("CodeTypeOF"))) Then
+                        If TestVideL(TablePointageTRS.Enr("NoOF")) > 0 Then
+                            ConnexionGPouERPInterroge(TablePointageTRS.Enr("CodeTypeOF"), TablePointageTRS.Enr("NoOF"), TablePointageTRS.Enr("CodeMachine"), TestVideL(TablePointageTRS.Enr("NoOp")))
                         End If
                     End If
 
                 Next
 
-                ' The table is released before CTrANet2 is reused for the next queries.
-                CTrANet2.Table.Dispose()
+                ' The table is released before TablePointageTRS is reused for the next queries.
+                TablePointageTRS.Table.Dispose()
 
 
                 SQL = "SELECT Table_PointageTRSDispoMacAn.* FROM Table_PointageTRSDispoMacAn ORDER BY Table_PointageTRSDispoMacAn.DateJour;"
 
 
-                CTrA = New GestionTableAccess
-                CTrA.NomTable = "Table_PointageTRSDispoMacAn"
+                TableDispoMacAn = New GestionTableAccess
+                TableDispoMacAn.NomTable = "Table_PointageTRSDispoMacAn"
 
-                If Not OuvertureTableOuRequeteAccess2016(ch, CTrA, SQL) Then
-                    EnregistreLesLogPrg("ERREUR", "Module_GestionTRS.OuvreLesTableTRS, impossible d'ouvrir la table " + CTrA.NomTable + " avec le SQL suivant : " + SQL)
+                If Not OuvertureTableOuRequeteAccess2016(ConnexionBDD, TableDispoMacAn, SQL) Then
+                    EnregistreLesLogPrg("ERREUR", "Module_GestionTRS.OuvreLesTableTRS, impossible d'ouvrir la table " + TableDispoMacAn.NomTable + " avec le SQL suivant : " + SQL)
                 End If
 
-                PubNbDispoMac = CTrA.Table.Rows.Count
+                PubNbDispoMac = TableDispoMacAn.Table.Rows.Count
                 ' Entries are stored from index 1, so index 0 is unused. PubNoJourPlanEnJour stays
                 ' 0 when today is not in the calendar.
                 ReDim PubLsDispoMac(PubNbDispoMac)
 
                 PubNoJourPlanEnJour = 0
 
-                For i = 0 To CTrA.Table.Rows.Count - 1
+                For i = 0 To TableDispoMacAn.Table.Rows.Count - 1
 
-                    CTrA.Enr = CTrA.Table.Rows(i)
+                    TableDispoMacAn.Enr = TableDispoMacAn.Table.Rows(i)
 
                     If CptDispoAnOk < 7 Then
 
 
                         ' The template week starts after the third Monday in the date-ordered
-                        ' calendar. Until CIEEC reaches 3, only Mondays are counted. After that,
+                        ' calendar. Until CptLundi reaches 3, only Mondays are counted. After that,
                         ' the first occurrence of each weekday is recorded once, until seven days
                         ' are collected.
-                        If CIEEC < 3 Then
+                        If CptLundi < 3 Then
                             ' With Sunday as first day, 1 is Sunday, 2 is Monday and 7 is
                             ' Saturday.
-                            Select Case Weekday(CTrA.Enr("DateJour"), FirstDayOfWeek.Sunday)
+                            Select Case Weekday(TableDispoMacAn.Enr("DateJour"), FirstDayOfWeek.Sunday)
                                 Case 2
-                                    CIEEC = CIEEC + 1
+                                    CptLundi = CptLundi + 1
                             End Select
 
                         Else
 
-                            Select Case Weekday(CTrA.Enr("DateJour"), FirstDayOfWeek.Sunday)
+                            Select Case Weekday(TableDispoMacAn.Enr("DateJour"), FirstDayOfWeek.Sunday)
 
                                 Case 2
-                                    CIEEC = CIEEC + 1
-                                    If CBEC = True Then Exit Select
-                                    CDispoLundi = CTrA.Enr("TravailON")
+                                    CptLundi = CptLundi + 1
+                                    If CLundiLuON = True Then Exit Select
+                                    CDispoLundi = TableDispoMacAn.Enr("TravailON")
                                     CptDispoAnOk = CptDispoAnOk + 1
-                                    CBEC = True
+                                    CLundiLuON = True
 
                                 Case 3
-                                    If CCEC = True Then Exit Select
-                                    CDispoMardi = CTrA.Enr("TravailON")
+                                    If CMardiLuON = True Then Exit Select
+                                    CDispoMardi = TableDispoMacAn.Enr("TravailON")
                                     CptDispoAnOk = CptDispoAnOk + 1
-                                    CCEC = True
+                                    CMardiLuON = True
 
                                 Case 4
-                                    If [CDEC] = True Then Exit Select
-                                    CDispoMercredi = CTrA.Enr("TravailON")
+                                    If CMercrediLuON = True Then Exit Select
+                                    CDispoMercredi = TableDispoMacAn.Enr("TravailON")
                                     CptDispoAnOk = CptDispoAnOk + 1
-                                    [CDEC] = True
+                                    CMercrediLuON = True
 
                                 Case 5
-                                    If CEEC = True Then Exit Select
-                                    CDispoJeudi = CTrA.Enr("TravailON")
+                                    If CJeudiLuON = True Then Exit Select
+                                    CDispoJeudi = TableDispoMacAn.Enr("TravailON")
                                     CptDispoAnOk = CptDispoAnOk + 1
-                                    CEEC = True
+                                    CJeudiLuON = True
                                 Case 6
-                                    If CFEC = True Then Exit Select
-                                    CDispoVendredi = CTrA.Enr("TravailON")
+                                    If CVendrediLuON = True Then Exit Select
+                                    CDispoVendredi = TableDispoMacAn.Enr("TravailON")
                                     CptDispoAnOk = CptDispoAnOk + 1
-                                    CFEC = True
+                                    CVendrediLuON = True
                                 Case 7
-                                    If CGEC = True Then Exit Select
-                                    CDispoSamedi = CTrA.Enr("TravailON")
+                                    If CSamediLuON = True Then Exit Select
+                                    CDispoSamedi = TableDispoMacAn.Enr("TravailON")
                                     CptDispoAnOk = CptDispoAnOk + 1
-                                    CGEC = True
+                                    CSamediLuON = True
                                 Case 1
-                                    If CHEC = True Then Exit Select
-                                    CDispoDimanche = CTrA.Enr("TravailON")
+                                    If CDimancheLuON = True Then Exit Select
+                                    CDispoDimanche = TableDispoMacAn.Enr("TravailON")
                                     CptDispoAnOk = CptDispoAnOk + 1
-                                    CHEC = True
+                                    CDimancheLuON = True
                             End Select
 
                         End If
@@ -232,10 +230,10 @@ Partial Module Module_GestionTRS
 
 
                     ' Rows are ordered by DateJour, so CDateEnc ends as the last planned day.
-                    CDateEnc = CTrA.Enr("DateJour")
+                    CDateEnc = TableDispoMacAn.Enr("DateJour")
 
-                    PubLsDispoMac(i + 1).DateJour = CTrA.Enr("DateJour")
-                    PubLsDispoMac(i + 1).TravailON = CTrA.Enr("TravailON")
+                    PubLsDispoMac(i + 1).DateJour = TableDispoMacAn.Enr("DateJour")
+                    PubLsDispoMac(i + 1).TravailON = TableDispoMacAn.Enr("TravailON")
 
                     If PubLsDispoMac(i + 1).DateJour.Date = Now.Date Then PubNoJourPlanEnJour = i + 1
 
@@ -255,42 +253,42 @@ Partial Module Module_GestionTRS
                         CDateAjout = DateAdd(DateInterval.Day, i, CDateEnc)
                         If CDateAjout > CDateDernierJourPlann Then Exit For
 
-                        CTrA.Enr = CTrA.Table.NewRow
+                        TableDispoMacAn.Enr = TableDispoMacAn.Table.NewRow
 
-                        CTrA.Enr("DateJour") = CDateAjout
+                        TableDispoMacAn.Enr("DateJour") = CDateAjout
 
                         Select Case Weekday(CDateAjout, FirstDayOfWeek.Sunday)
 
                             Case 2
-                                CTrA.Enr("TravailON") = True
+                                TableDispoMacAn.Enr("TravailON") = True
                             Case 3
-                                CTrA.Enr("TravailON") = True
+                                TableDispoMacAn.Enr("TravailON") = True
                             Case 4
-                                CTrA.Enr("TravailON") = True
+                                TableDispoMacAn.Enr("TravailON") = True
                             Case 5
-                                CTrA.Enr("TravailON") = True
+                                TableDispoMacAn.Enr("TravailON") = True
                             Case 6
-                                CTrA.Enr("TravailON") = True
+                                TableDispoMacAn.Enr("TravailON") = True
                             Case 7
                                 ' Only the learned Saturday and Sunday values are reused. Monday
                                 ' to Friday are always added as working days, whatever the
                                 ' template week says. With fewer usable calendar rows, both stay
                                 ' False.
-                                CTrA.Enr("TravailON") = CDispoSamedi
+                                TableDispoMacAn.Enr("TravailON") = CDispoSamedi
                             Case 1
-                                CTrA.Enr("TravailON") = CDispoDimanche
+                                TableDispoMacAn.Enr("TravailON") = CDispoDimanche
 
                         End Select
 
-                        BDDAccessAjouteEnregistrement(CTrA, False)
+                        BDDAccessAjouteEnregistrement(TableDispoMacAn, False)
 
                     Next
 
                 End If
 
-                CTrA.Table.Dispose()
+                TableDispoMacAn.Table.Dispose()
 
-                CTrA = Nothing
+                TableDispoMacAn = Nothing
 
                 ' The per-machine latest-record table is emptied and refilled. Only records that
                 ' have a CodeTRS and started in the last 90 days count, so a machine idle longer
@@ -298,7 +296,7 @@ Partial Module Module_GestionTRS
                 SQL = "DELETE Table_PointageTRSMaxNoPointParMac.CodeMachine "
                 SQL = SQL + "FROM Table_PointageTRSMaxNoPointParMac;"
 
-                BDDAccessExecuteRequeteAction(SQL, ch)
+                BDDAccessExecuteRequeteAction(SQL, ConnexionBDD)
 
                 SQL = "INSERT INTO Table_PointageTRSMaxNoPointParMac "
                 SQL = SQL + "( CodeMachine, MaxDeCompteurInfo ) "
@@ -307,12 +305,12 @@ Partial Module Module_GestionTRS
                 SQL = SQL + "WHERE (((Table_PointageTRS.CodeTRS) Is Not Null) And ((Table_PointageTRS.DateHeureDebut)>=Now()-90)) "
                 SQL = SQL + "GROUP BY Table_PointageTRS.CodeMachine;"
 
-                BDDAccessExecuteRequeteAction(SQL, ch)
+                BDDAccessExecuteRequeteAction(SQL, ConnexionBDD)
 
 
                 PauseEnSeconde(1)
 
-                ' Chargement au démarrage des derniers don\nes de pointage des machines dans la mémoire GTRS
+                ' Chargement au démarrage des derniers données de pointage des machines dans la mémoire GTRS
 
                 SQL = "Select Table_PointageTRS.* "
                 SQL = SQL + "FROM Table_PointageTRSMaxNoPointParMac "
@@ -321,119 +319,119 @@ Partial Module Module_GestionTRS
                 ' record.
                 SQL = SQL + "On Table_PointageTRSMaxNoPointParMac.MaxDeCompteurInfo = Table_PointageTRS.CompteurInfo;"
 
-                If OuvertureTableOuRequeteAccess2016(ch, CTrANet2, SQL) Then
+                If OuvertureTableOuRequeteAccess2016(ConnexionBDD, TablePointageTRS, SQL) Then
 
 
-                    For i = 0 To CTrANet2.Table.Rows.Count - 1
+                    For i = 0 To TablePointageTRS.Table.Rows.Count - 1
 
-                        CTrANet2.Enr = CTrANet2.Table.Rows(i)
+                        TablePointageTRS.Enr = TablePointageTRS.Table.Rows(i)
 
-                        Qp = VerifieLsMachine(CTrANet2.Enr("CodeMachine"), 4, CTrANet2.Enr("CompteurMachine"), TestVide2(CTrANet2.Enr("CodeTypeOF")), TestVideL(CTrANet2.Enr("NoOF")), TestVideL(CTrANet2.Enr("CptPceConfFin")), TestVideL(CTrANet2.Enr("CptPceNonConfFin")), TestVideL(CTrANet2.Enr("NoOP")))
+                        NoMachine = VerifieLsMachine(TablePointageTRS.Enr("CodeMachine"), 4, TablePointageTRS.Enr("CompteurMachine"), TestVide2(TablePointageTRS.Enr("CodeTypeOF")), TestVideL(TablePointageTRS.Enr("NoOF")), TestVideL(TablePointageTRS.Enr("CptPceConfFin")), TestVideL(TablePointageTRS.Enr("CptPceNonConfFin")), TestVideL(TablePointageTRS.Enr("NoOP")))
 
 
                         If PubChgtCTrsLieOFRepOfPrec Then
 
                             ' These registry values are only applied when the stored NoOF is
                             ' numeric and nonzero. Val returns 0 for text, so text is skipped.
-                            PCSqlMaj = PubNomClefParamTRS + "\" + LsMachine(Qp).CodeMachine + "\NoOFAvtNoOFLieCTrs"
-                            CTrNet = TestVide2(Registry.GetValue(PCSqlMaj, "NoOF", ""))
+                            Clef = PubNomClefParamTRS + "\" + LsMachine(NoMachine).CodeMachine + "\NoOFAvtNoOFLieCTrs"
+                            ValeurLue = TestVide2(Registry.GetValue(Clef, "NoOF", ""))
 
-                            If Not String.IsNullOrEmpty(CTrNet) Then
-                                CTrNum = Val(CTrNet)
-                                If CTrNum <> 0 Then
+                            If Not String.IsNullOrEmpty(ValeurLue) Then
+                                NoOFLu = Val(ValeurLue)
+                                If NoOFLu <> 0 Then
                                     ' Néousr renseignons les infos enregistrées en Regis
 
                                     ' Récupérons puis déclarons le type De l'OF
-                                    CTrNet = TestVide2(Registry.GetValue(PCSqlMaj, "CodeTypeOF", ""))
-                                    LsMachine(Qp).CdTpOFAvtChgtLieCTrs = CTrNet
+                                    ValeurLue = TestVide2(Registry.GetValue(Clef, "CodeTypeOF", ""))
+                                    LsMachine(NoMachine).CdTpOFAvtChgtLieCTrs = ValeurLue
                                     ' Récupérons puis déclarons le NoOF
-                                    LsMachine(Qp).NoOFAvtChgtLieCTrs = CTrNum
+                                    LsMachine(NoMachine).NoOFAvtChgtLieCTrs = NoOFLu
 
 
                                     'Récupérons puis déclarons le NoLancemement
-                                    CTrNet = TestVide2(Registry.GetValue(PCSqlMaj, "NoLancement", ""))
-                                    LsMachine(Qp).NoLancAvtChgtLieCTrs = Val(CTrNet)
+                                    ValeurLue = TestVide2(Registry.GetValue(Clef, "NoLancement", ""))
+                                    LsMachine(NoMachine).NoLancAvtChgtLieCTrs = Val(ValeurLue)
 
 
                                     ' Récupérons puis déclarons le NoOP
-                                    CTrNet = TestVide2(Registry.GetValue(PCSqlMaj, "NoOP", ""))
-                                    LsMachine(Qp).NoOPAvtChgtLieCTrs = Val(CTrNet)
+                                    ValeurLue = TestVide2(Registry.GetValue(Clef, "NoOP", ""))
+                                    LsMachine(NoMachine).NoOPAvtChgtLieCTrs = Val(ValeurLue)
 
-                                    CTrNet = TestVide2(Registry.GetValue(PCSqlMaj, "CptDynTbOFRecap", ""))
+                                    ValeurLue = TestVide2(Registry.GetValue(Clef, "CptDynTbOFRecap", ""))
                                     ' An empty value leaves CptDynRecChgtLieCTrs unchanged.
-                                    If Not String.IsNullOrEmpty(CTrNet) Then LsMachine(Qp).CptDynRecChgtLieCTrs = Val(CTrNet)
+                                    If Not String.IsNullOrEmpty(ValeurLue) Then LsMachine(NoMachine).CptDynRecChgtLieCTrs = Val(ValeurLue)
                                 End If
                             End If
                         End If
 
-                        LsMachine(Qp).CptConfDeb = TestVideL(CTrANet2.Enr("CptPceConfDeb"))
-                        LsMachine(Qp).CptNCDeb = TestVideL(CTrANet2.Enr("CptPceNonConfDeb"))
-                        LsMachine(Qp).DateHeureDebut = CTrANet2.Enr("DateHeureDebut")
+                        LsMachine(NoMachine).CptConfDeb = TestVideL(TablePointageTRS.Enr("CptPceConfDeb"))
+                        LsMachine(NoMachine).CptNCDeb = TestVideL(TablePointageTRS.Enr("CptPceNonConfDeb"))
+                        LsMachine(NoMachine).DateHeureDebut = TablePointageTRS.Enr("DateHeureDebut")
 
 
                         ' Any code other than work, setting or normal stop is restored as a stop.
                         ' The client code from the record is kept when present.
-                        Select Case CTrANet2.Enr("CodeTRS")
+                        Select Case TablePointageTRS.Enr("CodeTRS")
                             Case CodeTRSTravail
-                                LsMachine(Qp).CodeTRSEnCour = CodeTRSTravail
+                                LsMachine(NoMachine).CodeTRSEnCour = CodeTRSTravail
                                 ' Only a machine restored in work gets FinProdAEnrON.
-                                LsMachine(Qp).FinProdAEnrON = True
-                                LsMachine(Qp).CodeTRSClient = CodeTRSTravail
+                                LsMachine(NoMachine).FinProdAEnrON = True
+                                LsMachine(NoMachine).CodeTRSClient = CodeTRSTravail
                             Case CodeTRSReglage
-                                LsMachine(Qp).CodeTRSEnCour = CodeTRSReglage
-                                LsMachine(Qp).CodeTRSClient = CodeTRSReglage
+                                LsMachine(NoMachine).CodeTRSEnCour = CodeTRSReglage
+                                LsMachine(NoMachine).CodeTRSClient = CodeTRSReglage
                             Case CodeTRSArretNormal
-                                LsMachine(Qp).CodeTRSEnCour = CodeTRSArretNormal
-                                LsMachine(Qp).CodeTRSClient = CodeTRSArretNormal
+                                LsMachine(NoMachine).CodeTRSEnCour = CodeTRSArretNormal
+                                LsMachine(NoMachine).CodeTRSClient = CodeTRSArretNormal
                             Case Else
-                                LsMachine(Qp).CodeTRSEnCour = CodeTRSArret
-                                If Not String.IsNullOrEmpty(TestVide2(CTrANet2.Enr("CodeTRSClient"))) Then
-                                    LsMachine(Qp).CodeTRSClient = CTrANet2.Enr("CodeTRSClient")
+                                LsMachine(NoMachine).CodeTRSEnCour = CodeTRSArret
+                                If Not String.IsNullOrEmpty(TestVide2(TablePointageTRS.Enr("CodeTRSClient"))) Then
+                                    LsMachine(NoMachine).CodeTRSClient = TablePointageTRS.Enr("CodeTRSClient")
                                 Else
-                                    LsMachine(Qp).CodeTRSClient = CodeTRSArret
+                                    LsMachine(NoMachine).CodeTRSClient = CodeTRSArret
                                 End If
                         End Select
 
-                        LsMachine(Qp).CodeTRSMAP = ""
+                        LsMachine(NoMachine).CodeTRSMAP = ""
                         If NbCodeTRSMAP > 0 Then
                             For Y = 1 To NbCodeTRSMAP
                                 ' The match ignores case, and the code is stored in upper case.
                                 ' LsCodeTRSMAP is read from index 1.
-                                If UCase(CTrANet2.Enr("CodeTRS")) = UCase(LsCodeTRSMAP(Y)) Then
-                                    LsMachine(Qp).CodeTRSMAP = UCase(CTrANet2.Enr("CodeTRS"))
+                                If UCase(TablePointageTRS.Enr("CodeTRS")) = UCase(LsCodeTRSMAP(Y)) Then
+                                    LsMachine(NoMachine).CodeTRSMAP = UCase(TablePointageTRS.Enr("CodeTRS"))
                                     Exit For
                                 End If
                             Next
                         End If
 
                         ' This is the record's position in this result, starting at 0.
-                        LsMachine(Qp).CptPointDynamique = i
+                        LsMachine(NoMachine).CptPointDynamique = i
 
 
                         ' ReglageEnCour is only set to True here, never reset.
-                        If TestVideL(CTrANet2.Enr("TypePointageEnCour")) = 1 Then LsMachine(Qp).ReglageEnCour = True
+                        If TestVideL(TablePointageTRS.Enr("TypePointageEnCour")) = 1 Then LsMachine(NoMachine).ReglageEnCour = True
 
-                        LsMachine(Qp).DateHeureDerniereInfo = Now
+                        LsMachine(NoMachine).DateHeureDerniereInfo = Now
 
-                        LsMachine(Qp).NbSecondeMachineDef = TestVideL(CTrANet2.Enr("NbSecMacDef"))
-                        LsMachine(Qp).NbSecondeMachineSpecif = TestVideL(CTrANet2.Enr("NbSecMacSpe"))
-                        LsMachine(Qp).NbPieceDemarrageSpecif = TestVideL(CTrANet2.Enr("NbPceDemSpecif"))
+                        LsMachine(NoMachine).NbSecondeMachineDef = TestVideL(TablePointageTRS.Enr("NbSecMacDef"))
+                        LsMachine(NoMachine).NbSecondeMachineSpecif = TestVideL(TablePointageTRS.Enr("NbSecMacSpe"))
+                        LsMachine(NoMachine).NbPieceDemarrageSpecif = TestVideL(TablePointageTRS.Enr("NbPceDemSpecif"))
 
-                        LsMachine(Qp).OfOPActu.NoLancementOF = TestVideL(CTrANet2.Enr("NoLancement"))
-                        LsMachine(Qp).NbPieceEnMemeTps = CTrANet2.Enr("NbPieceEnMemeTps")
+                        LsMachine(NoMachine).OfOPActu.NoLancementOF = TestVideL(TablePointageTRS.Enr("NoLancement"))
+                        LsMachine(NoMachine).NbPieceEnMemeTps = TablePointageTRS.Enr("NbPieceEnMemeTps")
 
                         If GererCodeTRSAvtArret Then
 
                             ' Without a saved previous code, the current CodeTRS is used.
-                            If Not String.IsNullOrEmpty(TestVide2(CTrANet2.Enr("CodeTRSAvtArret"))) Then
-                                LsMachine(Qp).CodeTRSAvtArNor = CTrANet2.Enr("CodeTRSAvtArret")
+                            If Not String.IsNullOrEmpty(TestVide2(TablePointageTRS.Enr("CodeTRSAvtArret"))) Then
+                                LsMachine(NoMachine).CodeTRSAvtArNor = TablePointageTRS.Enr("CodeTRSAvtArret")
                             Else
-                                LsMachine(Qp).CodeTRSAvtArNor = CTrANet2.Enr("CodeTRS")
+                                LsMachine(NoMachine).CodeTRSAvtArNor = TablePointageTRS.Enr("CodeTRS")
                             End If
 
                         End If
 
-                        ActElab = True
+                        MachineRestaureeON = True
 
                     Next
 
@@ -460,18 +458,18 @@ Partial Module Module_GestionTRS
 
                     ' If the aggregate cannot be opened, the function returns False before the
                     ' recap update.
-                    If Not OuvertureTableOuRequeteAccess2016(ch, CTrANet2, SQL) Then Return False
+                    If Not OuvertureTableOuRequeteAccess2016(ConnexionBDD, TablePointageTRS, SQL) Then Return False
 
 
-                    For i = 0 To CTrANet2.Table.Rows.Count - 1
+                    For i = 0 To TablePointageTRS.Table.Rows.Count - 1
 
-                        CTrANet2.Enr = CTrANet2.Table.Rows(i)
+                        TablePointageTRS.Enr = TablePointageTRS.Table.Rows(i)
 
                         For Y = 1 To NbMachine
 
                             ' Modification 1.0.18
 
-                            If UCase(Dimen(LsMachine(Y).CodeMachine)) = UCase(Dimen(CTrANet2.Enr("CodeMachine"))) Then
+                            If UCase(Dimen(LsMachine(Y).CodeMachine)) = UCase(Dimen(TablePointageTRS.Enr("CodeMachine"))) Then
 
                                 If LsMachine(Y).OfOPActu.NoOF <> 0 Then
 
@@ -485,17 +483,17 @@ Partial Module Module_GestionTRS
 
                                     ' on cumule provisoireemnt les NbPceConf et le NonConf dans LsMachine(Y)
 
-                                    LsMachine(Y).NbPceConfCum += TestVideL(CTrANet2.Enr("SommeDeNbPceConf"))
-                                    LsMachine(Y).NbPceNonConfCum += TestVideL(CTrANet2.Enr("SommeDeNbPceNonConf"))
-                                    LsMachine(Y).NbPceReglCum += TestVideL(CTrANet2.Enr("SommeDeNbPceRegl"))
+                                    LsMachine(Y).NbPceConfCum += TestVideL(TablePointageTRS.Enr("SommeDeNbPceConf"))
+                                    LsMachine(Y).NbPceNonConfCum += TestVideL(TablePointageTRS.Enr("SommeDeNbPceNonConf"))
+                                    LsMachine(Y).NbPceReglCum += TestVideL(TablePointageTRS.Enr("SommeDeNbPceRegl"))
 
-                                    LsMachine(Y).DateHeureDebOF = CTrANet2.Enr("MinDeDateHeureDebut")
+                                    LsMachine(Y).DateHeureDebOF = TablePointageTRS.Enr("MinDeDateHeureDebut")
 
-                                    LsMachine(Y).TpsTotEnHSurOF = CTrANet2.Enr("SommeDeTpsEnHeureT")
-                                    LsMachine(Y).TpsDPRODEnHSurOF = CTrANet2.Enr("SommeDeTpsDProd")
-                                    LsMachine(Y).TpsARRETEnHSurOF = CTrANet2.Enr("SommeDeTpsARRET")
-                                    LsMachine(Y).TpsREGLEnHSurOF = CTrANet2.Enr("SommeDeTpsREGL")
-                                    LsMachine(Y).TpsReg01EnHSurOF = CTrANet2.Enr("SommeDeTpsReg01")
+                                    LsMachine(Y).TpsTotEnHSurOF = TablePointageTRS.Enr("SommeDeTpsEnHeureT")
+                                    LsMachine(Y).TpsDPRODEnHSurOF = TablePointageTRS.Enr("SommeDeTpsDProd")
+                                    LsMachine(Y).TpsARRETEnHSurOF = TablePointageTRS.Enr("SommeDeTpsARRET")
+                                    LsMachine(Y).TpsREGLEnHSurOF = TablePointageTRS.Enr("SommeDeTpsREGL")
+                                    LsMachine(Y).TpsReg01EnHSurOF = TablePointageTRS.Enr("SommeDeTpsReg01")
 
                                     Exit For
 
@@ -506,11 +504,11 @@ Partial Module Module_GestionTRS
 
                     Next
 
-                    CTrANet2.Table.Dispose()
+                    TablePointageTRS.Table.Dispose()
 
                     ' RecalculeIndex is only requested when at least one machine record was
                     ' restored.
-                    If ActElab Then EnregistreMessageUDPDansBDD(0, "RecalculeIndex", False)
+                    If MachineRestaureeON Then EnregistreMessageUDPDansBDD(0, "RecalculeIndex", False)
 
                     EnregistreMessageUDPDansBDD(0, "MiseAjourDonneeMacEtPlan", False)
 
