@@ -10,10 +10,7 @@ Public Class Form_ParametreApplication
         ' Errors are routed to the message box only when PubComInterceptionErrON is set. Otherwise
         ' they propagate to the caller. The same rule applies to every handler here.
         If PubComInterceptionErrON Then On Error GoTo GestionErr
-        Dim RepMsgBox As String
-
-        RepMsgBox = LigneCdeCompactage.Text
-        If RepMsgBox = "" Then
+        If LigneCdeCompactage.Text = "" Then
             MsgBox("Merci de renseigner la ligne de commande de compactage pour utiliser cette fonction!", vbCritical, "DESOLE")
             Exit Sub
         End If
@@ -117,17 +114,17 @@ GestionErr:
 
         If PubComInterceptionErrON Then On Error GoTo GestionErr
 
-        Dim ObjFolderBrewserDialog As New FolderBrowserDialog
+        Dim ObjFolderBrowserDialog As New FolderBrowserDialog
         Dim Chemin As String
 
         Chemin = NomDossierEchangeInfoGPAFC.Text
         If Not String.IsNullOrEmpty(Chemin) Then
-            ObjFolderBrewserDialog.SelectedPath = Chemin
+            ObjFolderBrowserDialog.SelectedPath = Chemin
         End If
 
         ' The result is not tested. SelectedPath is copied back whatever button closed the dialog.
-        ObjFolderBrewserDialog.ShowDialog()
-        Chemin = ObjFolderBrewserDialog.SelectedPath
+        ObjFolderBrowserDialog.ShowDialog()
+        Chemin = ObjFolderBrowserDialog.SelectedPath
         NomDossierEchangeInfoGPAFC.Text = Chemin
 
         Exit Sub
@@ -140,18 +137,18 @@ GestionErr:
 
         If PubComInterceptionErrON Then On Error GoTo GestionErr
 
-        Dim ObjFolderBrewserDialog As New FolderBrowserDialog
+        Dim ObjFolderBrowserDialog As New FolderBrowserDialog
         Dim Chemin As String
 
         Chemin = NomDossierEchangeTabletteTRS.Text
         If Not String.IsNullOrEmpty(Chemin) Then
-            ObjFolderBrewserDialog.SelectedPath = Chemin
+            ObjFolderBrowserDialog.SelectedPath = Chemin
         End If
 
         ' Same pattern as the GP exchange folder: preset from the field, then SelectedPath is
         ' copied back.
-        ObjFolderBrewserDialog.ShowDialog()
-        Chemin = ObjFolderBrewserDialog.SelectedPath
+        ObjFolderBrowserDialog.ShowDialog()
+        Chemin = ObjFolderBrowserDialog.SelectedPath
         NomDossierEchangeTabletteTRS.Text = Chemin
 
         Exit Sub
@@ -557,8 +554,7 @@ GestionErr:
     End Sub
 
     Private Sub Form_ParametreApplication_FormClosed(sender As Object, e As FormClosedEventArgs) Handles MyBase.FormClosed
-        ' Logs CloseReason so that a close from the compaction button can be told apart from a
-        ' normal close in the log.
+        ' Logs CloseReason when the form closes.
         EnregistreLesLogPrg("APPLICATION", "Sortie du formulaire " & Me.Name & " pour la raison suivante : " & e.CloseReason.ToString)
     End Sub
 

@@ -400,8 +400,7 @@ GestionErreur:
                 End If
 
 
-                Dim CheminEtNomBaseSystemTRS = ChoixBase & "System.Mdw"
-                System.IO.File.WriteAllBytes(CheminEtNomBaseSystemTRS, My.Resources.System)
+                System.IO.File.WriteAllBytes(ChoixBase & "System.Mdw", My.Resources.System)
 
                 Dim CheminSysteme = ChoixBase & "EchTab"
                 If My.Computer.FileSystem.DirectoryExists(CheminSysteme) = False Then
@@ -633,8 +632,8 @@ GestionErreur:
             PubNbCodeTRSRec01 = UBound(TbParam) + 1
             ReDim PubLsCodeTRSRec01(PubNbCodeTRSRec01)
 
-            For NumMachine As Integer = 1 To PubNbCodeTRSRec01
-                PubLsCodeTRSRec01(NumMachine) = TbParam(NumMachine - 1)
+            For NoCode As Integer = 1 To PubNbCodeTRSRec01
+                PubLsCodeTRSRec01(NoCode) = TbParam(NoCode - 1)
             Next
 
         End If
@@ -725,8 +724,8 @@ GestionErreur:
             PubNbCodeTRSFinProd = UBound(TbParam) + 1
             ReDim PubLsCodeTRSFinProd(PubNbCodeTRSFinProd)
 
-            For NumMachine As Integer = 1 To PubNbCodeTRSFinProd
-                PubLsCodeTRSFinProd(NumMachine) = TbParam(NumMachine - 1)
+            For NoCode As Integer = 1 To PubNbCodeTRSFinProd
+                PubLsCodeTRSFinProd(NoCode) = TbParam(NoCode - 1)
             Next
 
         End If
@@ -835,7 +834,7 @@ GestionErreur:
         Exit Sub
 
 GestionErreur:
-        ' Err is copied first, since later calls can reset it.
+        ' ObjErreurAppli refers to Err itself, not a copy; its Description is read at once below.
         Dim ObjErreurAppli As ErrObject = Err
         Dim VarErreurDep As Boolean = False
 
@@ -905,8 +904,8 @@ GestionErreur:
     Private Sub Minuterie_Tick(sender As Object, e As EventArgs) Handles Minuterie.Tick
         Static NbPassageGestionFicEchange As Byte
         Dim MsgToTreat As MessageUDP
-        Dim VarNoCtrl As Boolean
-        Dim NumeroCarteTmp As Short
+        Dim FinReglageON As Boolean
+        Dim NoMachine As Short
         Dim NbDePassage As Short
         Dim MsgTbInfoUDP() As String
         Dim ValCptM As Integer
@@ -1140,13 +1139,13 @@ GestionErreur:
                             MsgToTreat.TraiteON = True
                             Continue For
                         End If
-                        NumeroCarteTmp = VerifieLsMachine(TbInfoTmp(0), 3, 0, "", 0, 0, 0, 0)
+                        NoMachine = VerifieLsMachine(TbInfoTmp(0), 3, 0, "", 0, 0, 0, 0)
 
 
                         'Si on a pas d'info sur en cour sur le relais, suppression des info sur le relais
-                        LsMachine(NumeroCarteTmp).NoRelaisBlocage = 0
-                        LsMachine(NumeroCarteTmp).AdresseIP = ""
-                        LsMachine(NumeroCarteTmp).NoPortUdp = 0
+                        LsMachine(NoMachine).NoRelaisBlocage = 0
+                        LsMachine(NoMachine).AdresseIP = ""
+                        LsMachine(NoMachine).NoPortUdp = 0
                         ' Relay, port and IP were cleared above for every message. They are set
                         ' again only when both port and relay are above zero, so one message
                         ' without them drops the relay known from earlier messages.
@@ -1154,9 +1153,9 @@ GestionErreur:
                             If Val(MsgTbInfoUDP(2)) > 0 Then
                                 If UBound(MsgTbInfoUDP) >= 3 AndAlso String.IsNullOrEmpty(MsgTbInfoUDP(3)) = False Then
                                     If Val(MsgTbInfoUDP(3)) > 0 Then
-                                        LsMachine(NumeroCarteTmp).NoRelaisBlocage = Val(MsgTbInfoUDP(3))
-                                        LsMachine(NumeroCarteTmp).NoPortUdp = Val(MsgTbInfoUDP(2))
-                                        LsMachine(NumeroCarteTmp).AdresseIP = MsgToTreat.AdresseIP
+                                        LsMachine(NoMachine).NoRelaisBlocage = Val(MsgTbInfoUDP(3))
+                                        LsMachine(NoMachine).NoPortUdp = Val(MsgTbInfoUDP(2))
+                                        LsMachine(NoMachine).AdresseIP = MsgToTreat.AdresseIP
                                     End If
                                 End If
                             End If
@@ -1165,7 +1164,7 @@ GestionErreur:
 
                         ValCptM = Val(MsgTbInfoUDP(1))
 
-                        LsMachine(NumeroCarteTmp).CompteurAEnrON = True
+                        LsMachine(NoMachine).CompteurAEnrON = True
 
                         Select Case UCase(TbInfoTmp(1))
                             Case UCase("CptPceConf"), UCase("BT01")
@@ -1174,14 +1173,14 @@ GestionErreur:
                                 ' counted again from zero. If the machine had reported since
                                 ' start-up and was in production, the running production is closed
                                 ' with FinProdDem before the start counters are reset.
-                                If LsMachine(NumeroCarteTmp).CptConfFin > ValCptM Then
+                                If LsMachine(NoMachine).CptConfFin > ValCptM Then
 
                                     'Sauf au début de l'application
-                                    If LsMachine(NumeroCarteTmp).DateHeureDerniereInfo > CDate("01/01/2010") Then
-                                        If LsMachine(NumeroCarteTmp).CodeTRSEnCour = (CodeTRSTravail) Then
+                                    If LsMachine(NoMachine).DateHeureDerniereInfo > CDate("01/01/2010") Then
+                                        If LsMachine(NoMachine).CodeTRSEnCour = (CodeTRSTravail) Then
                                             'Dans le cas d'un redémarrage de carte
-                                            EnregistreLesLogPrg("RedemCarte", "Message " & MsgToTreat.Message & " - CompteurEnCour =" & Str(ValCptM) & " - Compteur précédent, LsMachine(NoMachine).CptConfFin =" & Str(LsMachine(NumeroCarteTmp).CptConfFin))
-                                            If EnregistreMessageUDPDansBDD(NumeroCarteTmp, "FinProdDem", False, 0, Date.MinValue, Date.MinValue) = False Then
+                                            EnregistreLesLogPrg("RedemCarte", "Message " & MsgToTreat.Message & " - CompteurEnCour =" & Str(ValCptM) & " - Compteur précédent, LsMachine(NoMachine).CptConfFin =" & Str(LsMachine(NoMachine).CptConfFin))
+                                            If EnregistreMessageUDPDansBDD(NoMachine, "FinProdDem", False, 0, Date.MinValue, Date.MinValue) = False Then
                                                 MsgBox("Problème dans l'enregistrement de la production!", vbCritical, "ERREUR")
                                             End If
                                         End If
@@ -1190,71 +1189,71 @@ GestionErreur:
                                     ' The non-conforming end counter is zeroed as well, because a
                                     ' box that restarted has lost both counters, not only the one
                                     ' in this message.
-                                    LsMachine(NumeroCarteTmp).CptMacDeb = 0
-                                    LsMachine(NumeroCarteTmp).CptConfDeb = 0
-                                    LsMachine(NumeroCarteTmp).CptNCDeb = 0
-                                    LsMachine(NumeroCarteTmp).CptNCFin = 0 'en conf et début de semaine for, il se peut qu'il n'y ai pas pièce non conforme
-                                    If LsMachine(NumeroCarteTmp).ReglageEnCour = True Then
-                                        LsMachine(NumeroCarteTmp).NbPieceReglageDeSuite = 0
-                                        LsMachine(NumeroCarteTmp).DateHeureDebPieceReglage = CDate("01/01/2010")
+                                    LsMachine(NoMachine).CptMacDeb = 0
+                                    LsMachine(NoMachine).CptConfDeb = 0
+                                    LsMachine(NoMachine).CptNCDeb = 0
+                                    LsMachine(NoMachine).CptNCFin = 0 'en conf et début de semaine for, il se peut qu'il n'y ai pas pièce non conforme
+                                    If LsMachine(NoMachine).ReglageEnCour = True Then
+                                        LsMachine(NoMachine).NbPieceReglageDeSuite = 0
+                                        LsMachine(NoMachine).DateHeureDebPieceReglage = CDate("01/01/2010")
                                     End If
                                 End If
-                                LsMachine(NumeroCarteTmp).CptConfFin = ValCptM
-                                If LsMachine(NumeroCarteTmp).ReglageEnCour = True Then
+                                LsMachine(NoMachine).CptConfFin = ValCptM
+                                If LsMachine(NoMachine).ReglageEnCour = True Then
                                     ' After a box restart during setup the previous value is
                                     ' brought down to the new one first, so the delta below is
                                     ' zero and never negative. Example: previous 40, now 47 adds
                                     ' 7; previous 40, now 3 adds 0 and keeps 3 as the base.
-                                    If LsMachine(NumeroCarteTmp).CptConfFin < LsMachine(NumeroCarteTmp).CptConfFinPrec Then
+                                    If LsMachine(NoMachine).CptConfFin < LsMachine(NoMachine).CptConfFinPrec Then
                                         '06/06/2024 - Demarrage d'un réglage apres un POOF Boitier on raffraichi la valeur comptuer
-                                        LsMachine(NumeroCarteTmp).CptConfFinPrec = LsMachine(NumeroCarteTmp).CptConfFin
+                                        LsMachine(NoMachine).CptConfFinPrec = LsMachine(NoMachine).CptConfFin
                                     End If
                                     'On fait le cumul de toutes les pièces du même réglage
-                                    LsMachine(NumeroCarteTmp).NbPieceReglageDeSuite = LsMachine(NumeroCarteTmp).NbPieceReglageDeSuite + (LsMachine(NumeroCarteTmp).CptConfFin - LsMachine(NumeroCarteTmp).CptConfFinPrec)
-                                    LsMachine(NumeroCarteTmp).CptConfFinPrec = LsMachine(NumeroCarteTmp).CptConfFin
+                                    LsMachine(NoMachine).NbPieceReglageDeSuite = LsMachine(NoMachine).NbPieceReglageDeSuite + (LsMachine(NoMachine).CptConfFin - LsMachine(NoMachine).CptConfFinPrec)
+                                    LsMachine(NoMachine).CptConfFinPrec = LsMachine(NoMachine).CptConfFin
 
                                     ' 01/01/2010 marks "no first setup part yet". The first
                                     ' counted part during setup takes the time of its own message,
                                     ' not the time of this tick.
-                                    If LsMachine(NumeroCarteTmp).DateHeureDebPieceReglage = CDate("01/01/2010") Then
+                                    If LsMachine(NoMachine).DateHeureDebPieceReglage = CDate("01/01/2010") Then
                                         'récupération Heure Du Message UPD
-                                        LsMachine(NumeroCarteTmp).DateHeureDebPieceReglage = MsgToTreat.DateHeureMessage
+                                        LsMachine(NoMachine).DateHeureDebPieceReglage = MsgToTreat.DateHeureMessage
                                     End If
                                 End If
                             Case UCase("CptPceNonConf")
 
                                 ' Same box-restart rule as for conforming parts, with the
                                 ' conforming end counter cleared in its place.
-                                If LsMachine(NumeroCarteTmp).CptNCFin > ValCptM Then
+                                If LsMachine(NoMachine).CptNCFin > ValCptM Then
 
                                     'Sauf au démarrage de l'application
-                                    If LsMachine(NumeroCarteTmp).DateHeureDerniereInfo > CDate("01/01/2010") Then
-                                        If LsMachine(NumeroCarteTmp).CodeTRSEnCour = (CodeTRSTravail) Then
+                                    If LsMachine(NoMachine).DateHeureDerniereInfo > CDate("01/01/2010") Then
+                                        If LsMachine(NoMachine).CodeTRSEnCour = (CodeTRSTravail) Then
                                             'Dans le cas de redémarrage de carte
-                                            EnregistreLesLogPrg("RedemCarte", "Message " & MsgToTreat.Message & " - CompteurEnCour =" & Str(ValCptM) & " - Compteur précédent, LsMachine(NoMachine).CptNCFin =" & Str(LsMachine(NumeroCarteTmp).CptNCFin))
-                                            If EnregistreMessageUDPDansBDD(NumeroCarteTmp, "FinProdDem", False, 0, Date.MinValue, Date.MinValue) = False Then
+                                            EnregistreLesLogPrg("RedemCarte", "Message " & MsgToTreat.Message & " - CompteurEnCour =" & Str(ValCptM) & " - Compteur précédent, LsMachine(NoMachine).CptNCFin =" & Str(LsMachine(NoMachine).CptNCFin))
+                                            If EnregistreMessageUDPDansBDD(NoMachine, "FinProdDem", False, 0, Date.MinValue, Date.MinValue) = False Then
                                                 MsgBox("Problème dans l'enregistrement de la production!", vbCritical, "ERREUR")
                                             End If
                                         End If
                                     End If
 
-                                    LsMachine(NumeroCarteTmp).CptMacDeb = 0
-                                    LsMachine(NumeroCarteTmp).CptConfDeb = 0
-                                    LsMachine(NumeroCarteTmp).CptConfFin = 0 'en conf et début de semaine for, il se peut qu'il n'y ai pas pièce non conforme
-                                    LsMachine(NumeroCarteTmp).CptNCDeb = 0
-                                    If LsMachine(NumeroCarteTmp).ReglageEnCour = True Then
-                                        LsMachine(NumeroCarteTmp).NbPieceReglageDeSuite = 0
-                                        LsMachine(NumeroCarteTmp).DateHeureDebPieceReglage = CDate("01/01/2010")
+                                    LsMachine(NoMachine).CptMacDeb = 0
+                                    LsMachine(NoMachine).CptConfDeb = 0
+                                    LsMachine(NoMachine).CptConfFin = 0 'en conf et début de semaine for, il se peut qu'il n'y ai pas pièce non conforme
+                                    LsMachine(NoMachine).CptNCDeb = 0
+                                    If LsMachine(NoMachine).ReglageEnCour = True Then
+                                        LsMachine(NoMachine).NbPieceReglageDeSuite = 0
+                                        LsMachine(NoMachine).DateHeureDebPieceReglage = CDate("01/01/2010")
                                     End If
                                 End If
-                                LsMachine(NumeroCarteTmp).CptNCFin = ValCptM
+                                LsMachine(NoMachine).CptNCFin = ValCptM
                             Case UCase("PosRel")
                                 ' Only relay value 10 is handled. It sets DateHeureDerniereInfo
                                 ' back to the 01/01/2010 marker, which leaves this machine out of
                                 ' the production and end-of-production checks in the machine loop.
                                 If UBound(TbInfoTmp) >= 2 AndAlso Val(TbInfoTmp(2)) = 10 Then
                                     'Message RAS
-                                    LsMachine(NumeroCarteTmp).DateHeureDerniereInfo = CDate("01/01/2010")
+                                    LsMachine(NoMachine).DateHeureDerniereInfo = CDate("01/01/2010")
                                 Else
                                     EnregistreLesLogPrg("RelaisPasPrevu", "Le relais du message UDP : " & MsgToTreat.Message & " n'est pas prévu!")
                                 End If
@@ -1265,7 +1264,7 @@ GestionErreur:
 
                         ' Example: 120 conforming plus 5 non-conforming gives a machine count of
                         ' 125.
-                        LsMachine(NumeroCarteTmp).CptMacFin = LsMachine(NumeroCarteTmp).CptConfFin + LsMachine(NumeroCarteTmp).CptNCFin
+                        LsMachine(NoMachine).CptMacFin = LsMachine(NoMachine).CptConfFin + LsMachine(NoMachine).CptNCFin
 
                         'Fin du traitement d'une ligne
                         MsgToTreat.TraiteON = True
@@ -1277,70 +1276,70 @@ GestionErreur:
             'Parcours des machines
             NomSuivi = "BoucleMachine"
 
-            For NumeroCarteTmp = 1 To NbMachine
+            For NoMachine = 1 To NbMachine
 
-                VarNoCtrl = False
+                FinReglageON = False
 
                 ' DateHeureDerniereInfo later than 01/01/2010 means the machine has reported since
                 ' start-up or since its last relay-10 message. Machines still on the marker are
                 ' never recorded.
-                If LsMachine(NumeroCarteTmp).DateHeureDerniereInfo > CDate("01/01/2010") Then
-                    If LsMachine(NumeroCarteTmp).CompteurAEnrON = True Then
+                If LsMachine(NoMachine).DateHeureDerniereInfo > CDate("01/01/2010") Then
+                    If LsMachine(NoMachine).CompteurAEnrON = True Then
 
                         ' Setup ends once the parts counted in a row reach the machine's specific
                         ' start-up count, or the default count when no specific one is set. The
                         ' FinReglage record also clears the pending-counter flag, so no EnrProd
                         ' record follows in the same tick.
-                        If LsMachine(NumeroCarteTmp).ReglageEnCour = True Then
-                            If LsMachine(NumeroCarteTmp).NbPieceDemarrageSpecif > 0 Then
-                                If LsMachine(NumeroCarteTmp).NbPieceReglageDeSuite >= LsMachine(NumeroCarteTmp).NbPieceDemarrageSpecif Then
-                                    VarNoCtrl = True
+                        If LsMachine(NoMachine).ReglageEnCour = True Then
+                            If LsMachine(NoMachine).NbPieceDemarrageSpecif > 0 Then
+                                If LsMachine(NoMachine).NbPieceReglageDeSuite >= LsMachine(NoMachine).NbPieceDemarrageSpecif Then
+                                    FinReglageON = True
                                 End If
                             Else
-                                If LsMachine(NumeroCarteTmp).NbPieceReglageDeSuite >= LsMachine(NumeroCarteTmp).NbPieceDemarrage Then
-                                    VarNoCtrl = True
+                                If LsMachine(NoMachine).NbPieceReglageDeSuite >= LsMachine(NoMachine).NbPieceDemarrage Then
+                                    FinReglageON = True
                                 End If
                             End If
-                            If VarNoCtrl = True Then
-                                NomSuivi = "EnregistreMessageUDPDansBDD(NoMachine, 'FinReglage') - Machine n° " & Format(NumeroCarteTmp, "0")
-                                If EnregistreMessageUDPDansBDD(NumeroCarteTmp, "FinReglage", False, 0, Date.MinValue, Date.MinValue) = False Then
+                            If FinReglageON = True Then
+                                NomSuivi = "EnregistreMessageUDPDansBDD(NoMachine, 'FinReglage') - Machine n° " & Format(NoMachine, "0")
+                                If EnregistreMessageUDPDansBDD(NoMachine, "FinReglage", False, 0, Date.MinValue, Date.MinValue) = False Then
                                     MsgBox("Problème dans l'enregistrement de la production!", vbCritical, "ERREUR")
                                 End If
-                                LsMachine(NumeroCarteTmp).CompteurAEnrON = False
+                                LsMachine(NoMachine).CompteurAEnrON = False
                             End If
                         End If
 
-                        If LsMachine(NumeroCarteTmp).CompteurAEnrON = True Then
+                        If LsMachine(NoMachine).CompteurAEnrON = True Then
                             ' Production is written at most once every 10 seconds per machine. A
                             ' successful write also closes any open unplanned-stop file, because
                             ' parts were made.
-                            If DateDiff(DateInterval.Second, LsMachine(NumeroCarteTmp).DateHeureDernierEnr, Now) > 10 Then
-                                NomSuivi = "EnregistreMessageUDPDansBDD(NoMachine, 'EnrProd') - Machine n° " & Format(NumeroCarteTmp, "0")
-                                If EnregistreMessageUDPDansBDD(NumeroCarteTmp, "EnrProd", False, 0, Date.MinValue, Date.MinValue) = False Then
+                            If DateDiff(DateInterval.Second, LsMachine(NoMachine).DateHeureDernierEnr, Now) > 10 Then
+                                NomSuivi = "EnregistreMessageUDPDansBDD(NoMachine, 'EnrProd') - Machine n° " & Format(NoMachine, "0")
+                                If EnregistreMessageUDPDansBDD(NoMachine, "EnrProd", False, 0, Date.MinValue, Date.MinValue) = False Then
                                     MsgBox("Problème dans l'enregistrement de la production!", vbCritical, "ERREUR")
                                 Else 'Si l'enregistrement c'est bien passé la production à bien ce fait !!!! ;-), donc le défaut n'existe plus !!!!!
-                                    GestionFicArretNR(NumeroCarteTmp, "FinARRETNR")
+                                    GestionFicArretNR(NoMachine, "FinARRETNR")
                                 End If
 
-                                LsMachine(NumeroCarteTmp).CompteurAEnrON = False
-                                LsMachine(NumeroCarteTmp).DateHeureDernierEnr = Now
-                                LsMachine(NumeroCarteTmp).FinProdAEnrON = True
+                                LsMachine(NoMachine).CompteurAEnrON = False
+                                LsMachine(NoMachine).DateHeureDernierEnr = Now
+                                LsMachine(NoMachine).FinProdAEnrON = True
 
                             End If
                         End If
                     End If
 
                     NomSuivi = "If LsMachine(NoMachine).FinProdAEnrON = True Then"
-                    If LsMachine(NumeroCarteTmp).FinProdAEnrON = True Then
+                    If LsMachine(NoMachine).FinProdAEnrON = True Then
 
-                        Dim NbSecondeDernierInfo = DateDiff(DateInterval.Second, LsMachine(NumeroCarteTmp).DateHeureDerniereInfo, Now)
+                        Dim NbSecondeDernierInfo = DateDiff(DateInterval.Second, LsMachine(NoMachine).DateHeureDerniereInfo, Now)
                         ' A specific idle time of zero falls back to the machine default. The idle
                         ' time is measured from the last message received, not from the last
                         ' write.
-                        If LsMachine(NumeroCarteTmp).NbSecondeMachineSpecif = 0 Then
-                            NbSecondeSpecif = LsMachine(NumeroCarteTmp).NbSecondeMachineDef
+                        If LsMachine(NoMachine).NbSecondeMachineSpecif = 0 Then
+                            NbSecondeSpecif = LsMachine(NoMachine).NbSecondeMachineDef
                         Else
-                            NbSecondeSpecif = LsMachine(NumeroCarteTmp).NbSecondeMachineSpecif
+                            NbSecondeSpecif = LsMachine(NoMachine).NbSecondeMachineSpecif
                         End If
 
 
@@ -1348,52 +1347,52 @@ GestionErreur:
                         ' parts. Outside setup, production is closed with FinProd.
                         If NbSecondeDernierInfo > NbSecondeSpecif Then
 
-                            If LsMachine(NumeroCarteTmp).ReglageEnCour = True Then
-                                LsMachine(NumeroCarteTmp).NbPieceReglageDeSuite = 0
-                                LsMachine(NumeroCarteTmp).DateHeureDebPieceReglage = CDate("01/01/2010")
+                            If LsMachine(NoMachine).ReglageEnCour = True Then
+                                LsMachine(NoMachine).NbPieceReglageDeSuite = 0
+                                LsMachine(NoMachine).DateHeureDebPieceReglage = CDate("01/01/2010")
                             Else
-                                NomSuivi = "EnregistreMessageUDPDansBDD(NoMachine, 'FinProd') - Machine n° " & Format(NumeroCarteTmp, "0")
-                                If EnregistreMessageUDPDansBDD(NumeroCarteTmp, "FinProd", False, 0, Date.MinValue, Date.MinValue) = False Then
+                                NomSuivi = "EnregistreMessageUDPDansBDD(NoMachine, 'FinProd') - Machine n° " & Format(NoMachine, "0")
+                                If EnregistreMessageUDPDansBDD(NoMachine, "FinProd", False, 0, Date.MinValue, Date.MinValue) = False Then
                                     MsgBox("Problème dans l'enregistrement de la production!", vbCritical, "ERREUR")
                                 Else
                                     ' With an idle time of zero, an unplanned stop file is closed
                                     ' instead of opened.
                                     If NbSecondeSpecif > 0 Then
-                                        GestionFicArretNR(NumeroCarteTmp, "DebutARRETNR")
+                                        GestionFicArretNR(NoMachine, "DebutARRETNR")
                                     Else
-                                        GestionFicArretNR(NumeroCarteTmp, "FinARRETNR")
+                                        GestionFicArretNR(NoMachine, "FinARRETNR")
                                     End If
 
                                 End If
                             End If
 
-                            LsMachine(NumeroCarteTmp).FinProdAEnrON = False
+                            LsMachine(NoMachine).FinProdAEnrON = False
                         End If
                     End If
                 End If
 
-                NomSuivi = "Select Case LsMachine(NoMachine).CodeTRSEnCour - Machine n° " & Format(NumeroCarteTmp, "0") & " sur " & Format(NbMachine, "0") & LsMachine(NumeroCarteTmp).CodeMachine & " - OF " & Format(LsMachine(NumeroCarteTmp).OfOPActu.NoOF, "0")
+                NomSuivi = "Select Case LsMachine(NoMachine).CodeTRSEnCour - Machine n° " & Format(NoMachine, "0") & " sur " & Format(NbMachine, "0") & LsMachine(NoMachine).CodeMachine & " - OF " & Format(LsMachine(NoMachine).OfOPActu.NoOF, "0")
 
-                Select Case LsMachine(NumeroCarteTmp).CodeTRSEnCour
+                Select Case LsMachine(NoMachine).CodeTRSEnCour
                     Case CodeTRSArretNormal, CodeTRSArret, CodeTRSReglage
                         ' For stop and setup codes the shift hours of the current weekday are
                         ' checked. Each weekday case passes that day's two shifts from the
                         ' machine.
                         Select Case Weekday(Now)
                             Case vbMonday
-                                VerifieHeureARRETEtARRETNR(NumeroCarteTmp, LsMachine(NumeroCarteTmp).CodeTRSEnCour, LsMachine(NumeroCarteTmp).HeureDebEquipe01LU, LsMachine(NumeroCarteTmp).HeureFinEquipe01LU, LsMachine(NumeroCarteTmp).HeureDebEquipe02LU, LsMachine(NumeroCarteTmp).HeureFinEquipe02LU)
+                                VerifieHeureARRETEtARRETNR(NoMachine, LsMachine(NoMachine).CodeTRSEnCour, LsMachine(NoMachine).HeureDebEquipe01LU, LsMachine(NoMachine).HeureFinEquipe01LU, LsMachine(NoMachine).HeureDebEquipe02LU, LsMachine(NoMachine).HeureFinEquipe02LU)
                             Case vbTuesday
-                                VerifieHeureARRETEtARRETNR(NumeroCarteTmp, LsMachine(NumeroCarteTmp).CodeTRSEnCour, LsMachine(NumeroCarteTmp).HeureDebEquipe01MA, LsMachine(NumeroCarteTmp).HeureFinEquipe01MA, LsMachine(NumeroCarteTmp).HeureDebEquipe02MA, LsMachine(NumeroCarteTmp).HeureFinEquipe02MA)
+                                VerifieHeureARRETEtARRETNR(NoMachine, LsMachine(NoMachine).CodeTRSEnCour, LsMachine(NoMachine).HeureDebEquipe01MA, LsMachine(NoMachine).HeureFinEquipe01MA, LsMachine(NoMachine).HeureDebEquipe02MA, LsMachine(NoMachine).HeureFinEquipe02MA)
                             Case vbWednesday
-                                VerifieHeureARRETEtARRETNR(NumeroCarteTmp, LsMachine(NumeroCarteTmp).CodeTRSEnCour, LsMachine(NumeroCarteTmp).HeureDebEquipe01ME, LsMachine(NumeroCarteTmp).HeureFinEquipe01ME, LsMachine(NumeroCarteTmp).HeureDebEquipe02ME, LsMachine(NumeroCarteTmp).HeureFinEquipe02ME)
+                                VerifieHeureARRETEtARRETNR(NoMachine, LsMachine(NoMachine).CodeTRSEnCour, LsMachine(NoMachine).HeureDebEquipe01ME, LsMachine(NoMachine).HeureFinEquipe01ME, LsMachine(NoMachine).HeureDebEquipe02ME, LsMachine(NoMachine).HeureFinEquipe02ME)
                             Case vbThursday
-                                VerifieHeureARRETEtARRETNR(NumeroCarteTmp, LsMachine(NumeroCarteTmp).CodeTRSEnCour, LsMachine(NumeroCarteTmp).HeureDebEquipe01JE, LsMachine(NumeroCarteTmp).HeureFinEquipe01JE, LsMachine(NumeroCarteTmp).HeureDebEquipe02JE, LsMachine(NumeroCarteTmp).HeureFinEquipe02JE)
+                                VerifieHeureARRETEtARRETNR(NoMachine, LsMachine(NoMachine).CodeTRSEnCour, LsMachine(NoMachine).HeureDebEquipe01JE, LsMachine(NoMachine).HeureFinEquipe01JE, LsMachine(NoMachine).HeureDebEquipe02JE, LsMachine(NoMachine).HeureFinEquipe02JE)
                             Case vbFriday
-                                VerifieHeureARRETEtARRETNR(NumeroCarteTmp, LsMachine(NumeroCarteTmp).CodeTRSEnCour, LsMachine(NumeroCarteTmp).HeureDebEquipe01VE, LsMachine(NumeroCarteTmp).HeureFinEquipe01VE, LsMachine(NumeroCarteTmp).HeureDebEquipe02VE, LsMachine(NumeroCarteTmp).HeureFinEquipe02VE)
+                                VerifieHeureARRETEtARRETNR(NoMachine, LsMachine(NoMachine).CodeTRSEnCour, LsMachine(NoMachine).HeureDebEquipe01VE, LsMachine(NoMachine).HeureFinEquipe01VE, LsMachine(NoMachine).HeureDebEquipe02VE, LsMachine(NoMachine).HeureFinEquipe02VE)
                             Case vbSaturday
-                                VerifieHeureARRETEtARRETNR(NumeroCarteTmp, LsMachine(NumeroCarteTmp).CodeTRSEnCour, LsMachine(NumeroCarteTmp).HeureDebEquipe01SA, LsMachine(NumeroCarteTmp).HeureFinEquipe01SA, LsMachine(NumeroCarteTmp).HeureDebEquipe02SA, LsMachine(NumeroCarteTmp).HeureFinEquipe02SA)
+                                VerifieHeureARRETEtARRETNR(NoMachine, LsMachine(NoMachine).CodeTRSEnCour, LsMachine(NoMachine).HeureDebEquipe01SA, LsMachine(NoMachine).HeureFinEquipe01SA, LsMachine(NoMachine).HeureDebEquipe02SA, LsMachine(NoMachine).HeureFinEquipe02SA)
                             Case vbSunday
-                                VerifieHeureARRETEtARRETNR(NumeroCarteTmp, LsMachine(NumeroCarteTmp).CodeTRSEnCour, LsMachine(NumeroCarteTmp).HeureDebEquipe01DI, LsMachine(NumeroCarteTmp).HeureFinEquipe01DI, LsMachine(NumeroCarteTmp).HeureDebEquipe02DI, LsMachine(NumeroCarteTmp).HeureFinEquipe02DI)
+                                VerifieHeureARRETEtARRETNR(NoMachine, LsMachine(NoMachine).CodeTRSEnCour, LsMachine(NoMachine).HeureDebEquipe01DI, LsMachine(NoMachine).HeureFinEquipe01DI, LsMachine(NoMachine).HeureDebEquipe02DI, LsMachine(NoMachine).HeureFinEquipe02DI)
                         End Select
 
                 End Select

@@ -30,7 +30,7 @@ Partial Module Module_GestionTRS
 
         Dim DifTemps As Integer
         Dim NbSecondeLimite As Integer
-        Dim ON_OFF As Boolean
+        Dim SansHeureEquipeON As Boolean
 
         ' Select Case takes the first matching branch, so if two of the code variables hold the
         ' same text, only the earlier branch ever runs.
@@ -90,18 +90,18 @@ Partial Module Module_GestionTRS
                 End If
 
             Case CodeTRSArret
-                ON_OFF = False
+                SansHeureEquipeON = False
                 ' Both shift 1 bounds at midnight means no shift hours for the day. The stop is
-                ' recorded at once and ON_OFF skips all hour checks below.
+                ' recorded at once and SansHeureEquipeON skips all hour checks below.
                 If HeureDebEquipe01.TimeOfDay = CDate("30/12/1899 00:00").TimeOfDay Then
                     If HeureFinEquipe01.TimeOfDay = CDate("30/12/1899 00:00").TimeOfDay Then
                         If EnregistreMessageUDPDansBDD(NoMachine, "EnregistreARRETSuiteARRETNR", False, 0, Date.MinValue, Date.MinValue) = False Then
                             EnregistreLesLogPrg("PROBLEME", "VerifieHeureARRETEtARRETNR.Case CodeTRSArret, problème dans l'enregistrement de la production!")
                         End If
-                        ON_OFF = True
+                        SansHeureEquipeON = True
                     End If
                 End If
-                If ON_OFF = False Then
+                If SansHeureEquipeON = False Then
                     If HeureFinEquipe01.TimeOfDay > CDate("30/12/1899 00:00").TimeOfDay Then
                         If HeureFinEquipe02.TimeOfDay > CDate("30/12/1899 00:00").TimeOfDay Then
                             ' Two shifts: the gap between the end of shift 1 and the start of
@@ -137,16 +137,16 @@ Partial Module Module_GestionTRS
             ' Setup follows the same windows as a stop. The difference is that it is only closed
             ' once the machine has been silent longer than its limit.
             Case CodeTRSReglage
-                ON_OFF = False
+                SansHeureEquipeON = False
                 If HeureDebEquipe01.TimeOfDay = CDate("30/12/1899 00:00").TimeOfDay Then
                     If HeureFinEquipe01.TimeOfDay = CDate("30/12/1899 00:00").TimeOfDay Then
                         If EnregistreMessageUDPDansBDD(NoMachine, "EnregistreARRETSuiteReglage", False, 0, Date.MinValue, Date.MinValue) = False Then
                             EnregistreLesLogPrg("PROBLEME", "VerifieHeureARRETEtARRETNR.Case CodeTRSReglage, problème dans l'enregistrement de la production!")
                         End If
-                        ON_OFF = True
+                        SansHeureEquipeON = True
                     End If
                 End If
-                If ON_OFF = False Then
+                If SansHeureEquipeON = False Then
                     If HeureFinEquipe01.TimeOfDay > CDate("30/12/1899 00:00").TimeOfDay Then
                         If HeureFinEquipe02.TimeOfDay > CDate("30/12/1899 00:00").TimeOfDay Then
                             If Now > Now.Date + HeureFinEquipe01.TimeOfDay And Now < Now.Date + HeureDebEquipe02.TimeOfDay Then
