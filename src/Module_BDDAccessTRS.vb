@@ -592,8 +592,9 @@ PubErr:
     End Function
     ''' <summary>
     ''' Applies, in ascending order, every upgrade numbered above VersionEnCour, writing one row to
-    ''' Table_RevisionBaseDeDonnee after each. Nothing here catches exceptions, so an ADOX or OleDb
-    ''' error leaves the function and skips the remaining upgrades.
+    ''' Table_RevisionBaseDeDonnee after each (after upgrade 22 only when Table_CodeTRSRegr01 is
+    ''' filled). Apart from upgrade 22's fallback from Jet to ACE, nothing here catches exceptions,
+    ''' so an ADOX or OleDb error leaves the function and skips the remaining upgrades.
     ''' </summary>
     Private Function VerificationStructureBaseDeDonneeTRSMAJ(ByRef VersionEnCour As Integer, ByVal CheminEtNomBaseDeDonneeAccess As String, ByVal CheminEtNomBaseDeDonneeSystem As String) As Boolean
 

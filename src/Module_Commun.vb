@@ -19,7 +19,7 @@ Public Module Module_Commun
 
     ''' <summary>
     ''' Une table ou une requête ouverte : la DataTable, son adaptateur, le DataSet qui la porte et l'enregistrement en cours.
-    ''' Structure (copie par valeur) : les modules la déclarent sans New et se passent ses membres ByRef.
+    ''' Structure (copie par valeur) : les modules se la passent, ou passent ses membres, ByRef.
     ''' </summary>
     Public Structure GestionTableAccess
         Public NomTable As String
