@@ -193,11 +193,13 @@ Public Class EchangeTests
             ' Lines whose conditions all hold, placeholders followed by a line break, ¤ and µ for < and >; no cycle
             ' measured yet, so a condition on it fails; an empty (NoOF) prints nothing.
             Dim Texte As String = "<h1>M01" & vbCrLf & "</h1>DPROD" & vbCrLf & "Production" & vbCrLf & vbCrLf & "Produit, blocable"
+            ' The display's file is written last in a pass, after the machine's own files.
+            Dim Affichage As String = Chemin(Essai, "EchTab", "Machines", "AT01", "M01.Txt")
+            Assert.True(Attendre(Function() File.Exists(Affichage) AndAlso File.ReadAllText(Affichage).Contains("Vue atelier M01")))
             Assert.Contains("<TexteAff>" & vbCrLf & Texte & vbCrLf & "</TexteAff>", File.ReadAllText(Chemin(Essai, "EchTab", "Machines", "M01.Txt")))
             Assert.Contains("<body>" & Texte & vbCrLf & "</body>", File.ReadAllText(Chemin(Essai, "EchTab", "Machines", "M01.Htm")))
-            Assert.Contains("Vue atelier M01", File.ReadAllText(Chemin(Essai, "EchTab", "Machines", "AT01", "M01.Txt")))
             ' A display's file holds its own text only.
-            Assert.DoesNotContain("Produit, blocable", File.ReadAllText(Chemin(Essai, "EchTab", "Machines", "AT01", "M01.Txt")))
+            Assert.DoesNotContain("Produit, blocable", File.ReadAllText(Affichage))
             ' The text of the ADP display the box declares is sent to it.
             Envoyer(Boite, "M01#BT01#0#0|ADP|0|1|0")
             Assert.True(Recu(Boite, "A11@Poste M01" & vbCrLf))
