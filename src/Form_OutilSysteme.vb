@@ -3,8 +3,8 @@ Imports System.Data.OleDb
 Public Class Form_OutilSysteme
 
     ''' <summary>
-    ''' Stays Nothing until a button is first pressed. VB treats Nothing as equal to "", so a press asks
-    ''' for the address until one is given, which is then kept while the form is open.
+    ''' Stays Nothing until a button is first pressed. VB treats Nothing as equal to "", so a
+    ''' press asks for the address until one is given, which is then kept while the form is open.
     ''' </summary>
     Private AdIpBoitTest As String
 

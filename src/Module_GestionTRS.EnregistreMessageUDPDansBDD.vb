@@ -584,9 +584,9 @@ Partial Module Module_GestionTRS
                 EnregistreMessageUDPDansBDD = True
                 GoTo FinEnregistre
 
-            ' This case has no body and no jump, so it continues into the
-            ' machine section below. No later case matches this action, so at most the open row of
-            ' NoMachine is fetched and split.
+            ' This case has no body and no jump, so it continues into the machine section below.
+            ' No later case matches this action, so at most the open row of NoMachine is fetched
+            ' and split.
             Case "OuverturePointageTRSRecapOLD" '--------------------------------------------------------------------------------------------
 
             Case "MiseAjourPointageTRSRecap" '--------------------------------------------------------------------------------------------

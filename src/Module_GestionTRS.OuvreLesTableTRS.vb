@@ -310,7 +310,7 @@ Partial Module Module_GestionTRS
 
                 PauseEnSeconde(1)
 
-                ' Chargement au démarrage des derniers données de pointage des machines dans la mémoire GTRS
+                ' Chargement au démarrage des dernières données de pointage des machines dans la mémoire GTRS
 
                 SQL = "Select Table_PointageTRS.* "
                 SQL = SQL + "FROM Table_PointageTRSMaxNoPointParMac "
