@@ -27,8 +27,9 @@ Public Class Formulaire_SuiviTRS
             On Error GoTo GestionErreur
         End If
 
-        ' Restoring acts only on a minimized form; any other state is left alone.
-        If Me.WindowState <> FormWindowState.Minimized Then
+        ' Restoring acts only on a minimized or hidden form (Mono reads a hidden form back as Normal); a
+        ' form already shown is left alone.
+        If Me.WindowState <> FormWindowState.Minimized And Me.Visible = True Then
             Exit Sub
         End If
 

@@ -8,8 +8,9 @@ Imports Microsoft.Win32
 ''' or message contains the text (a text starting with "1:" answers once); "@seconds|action" acts once that many seconds after the start of each process.
 ''' Actions, separated by ';': Oui, Non, OK, Annuler (dialog result); texte=... (input box); dossier=... (folder dialog);
 ''' clic=Control (click); champ=Control=value (control text, or True/False for a check box); lire=Control (text, checked
-''' state, or a grid's rows, cells joined by ",", rows by ";", to the journal); Form.Method (call a form's handler; a
-''' Validating handler's Cancel goes to the journal); "FormType:" before an action aims it at that open form.
+''' state, or a grid's rows, cells joined by ",", rows by ";", to the journal); visible=Form (whether that open form
+''' shows, to the journal); Form.Method (call a form's handler; a Validating handler's Cancel goes to the journal);
+''' "FormType:" before an action aims it at that open form.
 ''' registre.txt ("Sub\Name=Value" lines under ParamTRS) is written before the first start, then deleted.
 ''' commande.txt, written by a test while the program runs, holds actions done at once (on the main form), then deleted.
 ''' Written: journal.txt (forms met, actions, "pret" once the program listens for UDP), pids.txt, registre-fin.txt
@@ -128,6 +129,7 @@ Module Pilote
                 Else
                     Champ.Text = Valeur.Substring(Valeur.IndexOf("="c) + 1)
                 End If
+            Case "visible" : Journal("visible|" & Valeur & "|" & Application.OpenForms(Valeur).Visible)
             Case "lire"
                 Dim Controle As Control = Fenetre.Controls.Find(Valeur, True)(0)
                 If TypeOf Controle Is DataGridView Then
